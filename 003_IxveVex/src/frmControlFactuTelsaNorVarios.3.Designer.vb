@@ -1,0 +1,64 @@
+Partial Class frmControlFactuTelsaNorVarios
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Label14 As System.Windows.Forms.Label
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents GroupBox8 As System.Windows.Forms.GroupBox
+    Friend WithEvents btnBuscarClienteHasta3 As System.Windows.Forms.Button
+    Friend WithEvents btnBuscarClienteHasta2 As System.Windows.Forms.Button
+    Friend WithEvents btnBuscarClienteHasta1 As System.Windows.Forms.Button
+    Friend WithEvents btnBuscarClienteDesde3 As System.Windows.Forms.Button
+    Friend WithEvents btnBuscarClienteDesde2 As System.Windows.Forms.Button
+    Friend WithEvents btnBuscarClienteDesde1 As System.Windows.Forms.Button
+    Friend WithEvents txtNomHastaCliente As System.Windows.Forms.TextBox
+    Friend WithEvents txtNomDesdeCliente As System.Windows.Forms.TextBox
+    Friend WithEvents txtHastaCliente As System.Windows.Forms.TextBox
+    Friend WithEvents Label15 As System.Windows.Forms.Label
+    Friend WithEvents txtDesdeCliente As System.Windows.Forms.TextBox
+    Friend WithEvents Label16 As System.Windows.Forms.Label
+    Friend WithEvents ToolStripButton1 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator5 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
+    Friend WithEvents PanelCrear As System.Windows.Forms.Panel
+    Friend WithEvents Panel4 As System.Windows.Forms.Panel
+    Friend WithEvents TxtHastaF As System.Windows.Forms.TextBox
+    Friend WithEvents DtpHastaF As System.Windows.Forms.DateTimePicker
+    Friend WithEvents TxtDesdeF As System.Windows.Forms.TextBox
+    Friend WithEvents DtpDesdeF As System.Windows.Forms.DateTimePicker
+    Friend WithEvents Label17 As System.Windows.Forms.Label
+    Friend WithEvents Label18 As System.Windows.Forms.Label
+    Friend WithEvents BtnCancelF As System.Windows.Forms.Button
+    Friend WithEvents BtnOkF As System.Windows.Forms.Button
+    Friend WithEvents Label25 As System.Windows.Forms.Label
+    Private WithEvents gridDatos As C1.Win.C1TrueDBGrid.C1TrueDBGrid
+    Private WithEvents gridBuscar As C1.Win.C1TrueDBGrid.C1TrueDBGrid
+    Friend WithEvents GroupBox6 As System.Windows.Forms.GroupBox
+    Friend WithEvents rbEspecial As System.Windows.Forms.RadioButton
+    Friend WithEvents rbNormal As System.Windows.Forms.RadioButton
+    Friend WithEvents GroupBox4 As System.Windows.Forms.GroupBox
+    Friend WithEvents optSin As System.Windows.Forms.RadioButton
+    Friend WithEvents optCon As System.Windows.Forms.RadioButton
+    Friend WithEvents btnConfigMailB As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btnConfigMailC As System.Windows.Forms.ToolStripButton
+    Friend WithEvents PanelCuentaCorreoB As System.Windows.Forms.Panel
+    Friend WithEvents Panel6 As System.Windows.Forms.Panel
+    Friend WithEvents chkSSLB As System.Windows.Forms.CheckBox
+    Friend WithEvents txtFirmaB As System.Windows.Forms.RichTextBox
+    Friend WithEvents txtPuertoSMTPB As System.Windows.Forms.TextBox
+    Friend WithEvents Label19 As System.Windows.Forms.Label
+    Friend WithEvents Label20 As System.Windows.Forms.Label
+    Friend WithEvents btnCancelMAilB As System.Windows.Forms.Button
+    Friend WithEvents txtCCOB As System.Windows.Forms.TextBox
+    Friend WithEvents btnOKMailB As System.Windows.Forms.Button
+    Friend WithEvents Label21 As System.Windows.Forms.Label
+    Friend WithEvents txtAsuntoB As System.Windows.Forms.TextBox
+    Friend WithEvents txtSMTPB As System.Windows.Forms.TextBox
+    Friend WithEvents Label22 As System.Windows.Forms.Label
+    Friend WithEvents Label23 As System.Windows.Forms.Label
+    Friend WithEvents txtPasswordB As System.Windows.Forms.TextBox
+    Friend WithEvents Label24 As System.Windows.Forms.Label
+    Friend WithEvents txtUsuarioB As System.Windows.Forms.TextBox
+    Friend WithEvents Label26 As System.Windows.Forms.Label
+    Friend WithEvents txtNombreMostrarB As System.Windows.Forms.TextBox
+
+End Class

@@ -1,0 +1,61 @@
+Imports System.Data.SqlClient
+Imports System.Windows.Forms.VisualStyles.VisualStyleElement
+Imports System.Xml.Serialization
+Imports IxveVex.Formularios
+Imports SybeVio
+
+Partial Public Class frmFormulariosOCSUM
+
+    Function GetPendienteActivacionDirectas(ByVal Provincia As String, ByVal Distribuidor As String, ByVal CEntrada As String, ByVal CSalida As String, ByVal TipoCambio As String, ByVal TipoPunto As String, ByVal Tarifa As String) As IxveVex.MensajeSolicitudesRealizadasDatosSolicitudesDetallePdteActivacion
+        Try
+
+            Dim consulta As SqlCommand
+            ' tipo filter: with both flags at 1 every tipo is read, with only AltaDirecta at 1
+            ' tipo 1 is excluded, otherwise tipo 2 and 3 are excluded.
+            If Datos.AltaDirecta = 1 And Datos.CambiosSuministros = 1 Then
+                ' A request counts as pending if neither activated nor rejected by fechaFin;
+                ' activation or rejection after fechaFin still counts as pending.
+                consulta = New SqlCommand("Select Provincia,Nombreprovincia,Distribuidor,NombreDistribuidor,CEntrada,NombreCEntrada,TipoCambio,CSalida,NombreCSalida,TipoPunto,Tarifa,NombreTarifa,sum(PdteActivacion) as PdteActivacion, RetrasoActivadas as Retraso,sum(TMActivadas) as TM from " & Datos.TablaPropia & " where  PdteActivacion<>0 and (FechaActivacion is null or FechaActivacion>@fechaFin) and (FechaRechazo is null or FechaRechazo>@fechaFin) group by Provincia,Nombreprovincia,Distribuidor,NombreDistribuidor,CEntrada,NombreCEntrada,TipoCambio,CSalida,NombreCSalida,TipoPunto,Tarifa,NombreTarifa, RetrasoActivadas ", Datos.db)
+            ElseIf Datos.AltaDirecta = 1 Then
+                consulta = New SqlCommand("Select Provincia,Nombreprovincia,Distribuidor,NombreDistribuidor,CEntrada,NombreCEntrada,TipoCambio,CSalida,NombreCSalida,TipoPunto,Tarifa,NombreTarifa,sum(PdteActivacion) as PdteActivacion, RetrasoActivadas as Retraso,sum(TMActivadas) as TM from " & Datos.TablaPropia & " where tipo<>1 and PdteActivacion<>0 and (FechaActivacion is null or FechaActivacion>@fechaFin) and (FechaRechazo is null or FechaRechazo>@fechaFin) group by Provincia,Nombreprovincia,Distribuidor,NombreDistribuidor,CEntrada,NombreCEntrada,TipoCambio,CSalida,NombreCSalida,TipoPunto,Tarifa,NombreTarifa, RetrasoActivadas ", Datos.db)
+            Else
+                consulta = New SqlCommand("Select Provincia,Nombreprovincia,Distribuidor,NombreDistribuidor,CEntrada,NombreCEntrada,TipoCambio,CSalida,NombreCSalida,TipoPunto,Tarifa,NombreTarifa,sum(PdteActivacion) as PdteActivacion, RetrasoActivadas as Retraso,sum(TMActivadas) as TM from " & Datos.TablaPropia & " where tipo<>2 and tipo<>3 and PdteActivacion<>0 and (FechaActivacion is null or FechaActivacion>@fechaFin) and (FechaRechazo is null or FechaRechazo>@fechaFin) group by Provincia,Nombreprovincia,Distribuidor,NombreDistribuidor,CEntrada,NombreCEntrada,TipoCambio,CSalida,NombreCSalida,TipoPunto,Tarifa,NombreTarifa, RetrasoActivadas ", Datos.db)
+            End If
+            consulta.Parameters.AddWithValue("@fechaFin", Datos.fechaFin)
+
+            Dim da As New SqlDataAdapter(consulta)
+            Dim ds As New DataTable
+            da.Fill(ds)
+            dvPendientesActivacion = New DataView(ds)
+            ' Exact match on all seven values, so an empty argument matches only rows whose column
+            ' is empty.
+            Dim filtro As String = "Provincia = '" & Provincia & "' and Distribuidor = '" & Distribuidor & "' and CEntrada = '" & CEntrada & "' and CSalida='" & CSalida & "' and TipoCambio = '" & TipoCambio & "' and TipoPunto = '" & TipoPunto & "' and Tarifa = '" & Tarifa & "' "
+            dvPendientesActivacion.RowFilter = filtro
+            If dvPendientesActivacion.ToTable.Rows.Count = 0 Then
+                ' No match returns a message with default field values.
+                Return New IxveVex.MensajeSolicitudesRealizadasDatosSolicitudesDetallePdteActivacion
+            Else
+                Dim mPend As New IxveVex.MensajeSolicitudesRealizadasDatosSolicitudesDetallePdteActivacion
+                ' Rows are also grouped by RetrasoActivadas, so one filter match can give several
+                ' rows; only the first is read.
+                If dvPendientesActivacion.ToTable.Rows(0)("Retraso") = 1 Then
+                    ' Retraso 1 gives "00", 2 gives "05", and any other value gives "15".
+                    mPend.TipoRetraso = "00"
+                ElseIf dvPendientesActivacion.ToTable.Rows(0)("Retraso") = 2 Then
+                    mPend.TipoRetraso = "05"
+                Else
+                    mPend.TipoRetraso = "15"
+                End If
+                mPend.NumSolicitudesPdteActivacion = dvPendientesActivacion.ToTable.Rows(0)("PdteActivacion").ToString
+                ' Incidents are always reported as 0 here.
+                mPend.NumIncidencias = 0
+                Return mPend
+            End If
+        Catch ex As Exception
+            ' Any error is shown to the user, and a default message is returned so the caller gets
+            ' a value either way.
+            MessageBox.Show(ex.Message)
+            Return New IxveVex.MensajeSolicitudesRealizadasDatosSolicitudesDetallePdteActivacion
+        End Try
+    End Function
+End Class

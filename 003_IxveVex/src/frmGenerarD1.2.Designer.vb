@@ -1,0 +1,54 @@
+Partial Class frmGenerarD1
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents TxtHasta As System.Windows.Forms.TextBox
+    Friend WithEvents TxtDesde As System.Windows.Forms.TextBox
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents DTPDesde As System.Windows.Forms.DateTimePicker
+    Friend WithEvents DTPHasta As System.Windows.Forms.DateTimePicker
+    Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
+    Friend WithEvents chbsin As System.Windows.Forms.CheckBox
+    Friend WithEvents chb01 As System.Windows.Forms.CheckBox
+    Friend WithEvents chb03 As System.Windows.Forms.CheckBox
+    Friend WithEvents chb02 As System.Windows.Forms.CheckBox
+    Friend WithEvents chb00 As System.Windows.Forms.CheckBox
+    Friend WithEvents GroupBox3 As System.Windows.Forms.GroupBox
+    Friend WithEvents btnCliHasta As System.Windows.Forms.Button
+    Friend WithEvents txtNomCli2 As System.Windows.Forms.TextBox
+    Friend WithEvents txtCodCli2 As System.Windows.Forms.TextBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents btnCliDesde As System.Windows.Forms.Button
+    Friend WithEvents txtNomCli1 As System.Windows.Forms.TextBox
+    Friend WithEvents txtCodCli1 As System.Windows.Forms.TextBox
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents btnCT As System.Windows.Forms.Button
+    Friend WithEvents txtNomCT As System.Windows.Forms.TextBox
+    Friend WithEvents txtCodCT As System.Windows.Forms.TextBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents btnRLec As System.Windows.Forms.Button
+    Friend WithEvents txtNomRL As System.Windows.Forms.TextBox
+    Friend WithEvents txtCodRL As System.Windows.Forms.TextBox
+    Friend WithEvents lblRuta As System.Windows.Forms.Label
+    Friend WithEvents gridDatos As C1.Win.C1TrueDBGrid.C1TrueDBGrid
+    Friend WithEvents gridBusquedas As C1.Win.C1TrueDBGrid.C1TrueDBGrid
+    Friend WithEvents GroupBox4 As System.Windows.Forms.GroupBox
+    Friend WithEvents ToolBar As System.Windows.Forms.ToolStrip
+    Friend WithEvents Primero As System.Windows.Forms.ToolStripButton
+    Friend WithEvents Anterior As System.Windows.Forms.ToolStripButton
+    Friend WithEvents Siguiente As System.Windows.Forms.ToolStripButton
+    Friend WithEvents Ultimo As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents Salir As System.Windows.Forms.ToolStripButton
+    Friend WithEvents Visualizar As System.Windows.Forms.ToolStripButton
+    Friend WithEvents Imprimir As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator4 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents GenerarD1 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents pnlXML As System.Windows.Forms.Panel
+    Friend WithEvents btnGenerar As System.Windows.Forms.Button
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents cbEstado As System.Windows.Forms.ComboBox
+    Friend WithEvents ImportarEx As System.Windows.Forms.ToolStripButton
+End Class

@@ -1,0 +1,65 @@
+Partial Class frmGenerarD1
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents btnCodCliHasta As System.Windows.Forms.Button
+    Friend WithEvents btnCodCliDesde As System.Windows.Forms.Button
+    Friend WithEvents txtCUPSHasta As System.Windows.Forms.TextBox
+    Friend WithEvents txtCUPSDesde As System.Windows.Forms.TextBox
+    Friend WithEvents GridClientes As C1.Win.C1TrueDBGrid.C1TrueDBGrid
+    Friend WithEvents btnCUPSHasta As System.Windows.Forms.Button
+    Friend WithEvents btnCUPSDesde As System.Windows.Forms.Button
+    Friend WithEvents ToolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents selectAll As System.Windows.Forms.ToolStripButton
+    Friend WithEvents unselectAll As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents Explorer As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents ToolStripSeparator5 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents word As System.Windows.Forms.ToolStripButton
+    Friend WithEvents pnlWord As System.Windows.Forms.Panel
+    Friend WithEvents btnCartas As System.Windows.Forms.Button
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents cbCartas As System.Windows.Forms.ComboBox
+    Friend WithEvents pnlImportarExcel As System.Windows.Forms.Panel
+    Friend WithEvents btnImportarauto As System.Windows.Forms.Button
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents cbHoja As System.Windows.Forms.ComboBox
+    Friend WithEvents txtRutaExcel As System.Windows.Forms.TextBox
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents btnImportarManual As System.Windows.Forms.Button
+    Friend WithEvents btnRutaExcel As System.Windows.Forms.Button
+    Friend WithEvents GroupBox5 As System.Windows.Forms.GroupBox
+    Friend WithEvents txtPotHasta As System.Windows.Forms.TextBox
+    Friend WithEvents lbPotHasta As System.Windows.Forms.Label
+    Friend WithEvents txtPotDesde As System.Windows.Forms.TextBox
+    Friend WithEvents lbPotDesde As System.Windows.Forms.Label
+    Friend WithEvents rbPot As System.Windows.Forms.RadioButton
+    Friend WithEvents rbTipo As System.Windows.Forms.RadioButton
+    Friend WithEvents cbTipoPot As System.Windows.Forms.ComboBox
+    Friend WithEvents lbTipo As System.Windows.Forms.Label
+    Friend WithEvents lbLoading As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents cbTipoPer As System.Windows.Forms.ComboBox
+    Friend WithEvents txtMes As System.Windows.Forms.TextBox
+    Friend WithEvents txtAño As System.Windows.Forms.TextBox
+    Friend WithEvents Label14 As System.Windows.Forms.Label
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+    Friend WithEvents pnlProceso As System.Windows.Forms.Panel
+    Friend WithEvents Label16 As System.Windows.Forms.Label
+    Friend WithEvents Label15 As System.Windows.Forms.Label
+    Friend WithEvents TPlano As System.Windows.Forms.ToolStripButton
+    Friend WithEvents gbPerMensual As System.Windows.Forms.GroupBox
+    Friend WithEvents chkMantenerPer As System.Windows.Forms.CheckBox
+    Friend WithEvents ToolStripSeparator6 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btnFicherosCNMC As System.Windows.Forms.ToolStripButton
+    Friend WithEvents pbr As System.Windows.Forms.ProgressBar
+    Friend WithEvents Label17 As System.Windows.Forms.Label
+    Friend WithEvents dtpFechaGen As System.Windows.Forms.DateTimePicker
+    Friend WithEvents Timer1 As System.Windows.Forms.Timer
+    Friend WithEvents panelCargando As System.Windows.Forms.Panel
+    Friend WithEvents Label18 As System.Windows.Forms.Label
+    Friend WithEvents PanelComprobacion As System.Windows.Forms.Panel
+    Friend WithEvents Label20 As System.Windows.Forms.Label
+    Friend WithEvents btnOkComprobar As System.Windows.Forms.Button
+
+End Class

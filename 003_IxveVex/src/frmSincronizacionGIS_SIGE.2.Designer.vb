@@ -1,0 +1,67 @@
+Partial Class frmSincronizacionGIS_SIGE
+    Inherits System.Windows.Forms.Form
+#Region " Código generado por el Diseñador de Windows Forms "
+    Friend WithEvents ToolBar As System.Windows.Forms.ToolStrip
+    Friend WithEvents Salir As System.Windows.Forms.ToolStripButton
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents Explorer As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents btnBuscarCentroNom As System.Windows.Forms.Button
+    Friend WithEvents btnMarcarSincronizarAbonados As System.Windows.Forms.Button
+    Friend WithEvents txtNomCentro As System.Windows.Forms.TextBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents tabControl1 As System.Windows.Forms.TabControl
+    Friend WithEvents tabAbonados As System.Windows.Forms.TabPage
+    Friend WithEvents tabCentros As System.Windows.Forms.TabPage
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents btnBuscarCentroCod As System.Windows.Forms.Button
+    Friend WithEvents txtCodCentro As System.Windows.Forms.TextBox
+    Friend WithEvents txtCodAbonado As System.Windows.Forms.TextBox
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents txtCUPS As System.Windows.Forms.TextBox
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents dtpFechaHasta As System.Windows.Forms.DateTimePicker
+    Friend WithEvents dtpFechaDesde As System.Windows.Forms.DateTimePicker
+    Friend WithEvents txtPoblacion As System.Windows.Forms.TextBox
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents txtNumero As System.Windows.Forms.TextBox
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents txtCalle As System.Windows.Forms.TextBox
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents txtDNI As System.Windows.Forms.TextBox
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents txtNombreAbonado As System.Windows.Forms.TextBox
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents txtContador As System.Windows.Forms.TextBox
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents gridDatos As C1.Win.C1TrueDBGrid.C1TrueDBGrid
+    Friend WithEvents gridBuscar As C1.Win.C1TrueDBGrid.C1TrueDBGrid
+    Friend WithEvents btnBuscarAbonados As System.Windows.Forms.Button
+    Friend WithEvents lblResultados As System.Windows.Forms.Label
+    Friend WithEvents txtFechaHasta As System.Windows.Forms.TextBox
+    Friend WithEvents txtFechaDesde As System.Windows.Forms.TextBox
+    Friend WithEvents btnVerMarcados As System.Windows.Forms.Button
+    Friend WithEvents pnlMarcados As System.Windows.Forms.Panel
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+    Friend WithEvents btnCerrarPanelMarcados As System.Windows.Forms.Button
+    Friend WithEvents gridMarcados As C1.Win.C1TrueDBGrid.C1TrueDBGrid
+    Friend WithEvents btnEnviarAbonados As System.Windows.Forms.Button
+    Friend WithEvents lblResultadosMarcados As System.Windows.Forms.Label
+    Friend WithEvents btnDesmarcarSincronizarAbonados As System.Windows.Forms.Button
+    Friend WithEvents chkSeleccionarTodos As System.Windows.Forms.CheckBox
+    Friend WithEvents btnExcelAbonados As System.Windows.Forms.Button
+    Friend WithEvents btnDesmarcarTodos As System.Windows.Forms.Button
+    Friend WithEvents txtCPCentro As System.Windows.Forms.TextBox
+    Friend WithEvents Label17 As System.Windows.Forms.Label
+    Friend WithEvents txtCalleCentro As System.Windows.Forms.TextBox
+    Friend WithEvents Label15 As System.Windows.Forms.Label
+    Friend WithEvents txtPoblacionCentro As System.Windows.Forms.TextBox
+    Friend WithEvents Label16 As System.Windows.Forms.Label
+    Friend WithEvents btnBuscarCentroCod2 As System.Windows.Forms.Button
+    Friend WithEvents txtCodCentro2 As System.Windows.Forms.TextBox
+    Friend WithEvents Label14 As System.Windows.Forms.Label
+    Friend WithEvents txtNomCentro2 As System.Windows.Forms.TextBox
+    Friend WithEvents btnBuscarCentroNom2 As System.Windows.Forms.Button
+#End Region
+End Class

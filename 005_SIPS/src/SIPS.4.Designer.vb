@@ -1,0 +1,67 @@
+Partial Class SIPS
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents txtDis As System.Windows.Forms.TextBox
+    Friend WithEvents txtTar As System.Windows.Forms.TextBox
+    Friend WithEvents Label43 As System.Windows.Forms.Label
+    Friend WithEvents pnlTraspasoBusqueda As System.Windows.Forms.Panel
+    Friend WithEvents btnTraspasarSeleccionadosBus As System.Windows.Forms.Button
+    Friend WithEvents btnTraspasarMostradosBus As System.Windows.Forms.Button
+    Friend WithEvents btnImportarExcelBus As System.Windows.Forms.Button
+    Friend WithEvents btnExportarBus As System.Windows.Forms.Button
+    Friend WithEvents C1XLBook1 As C1.C1Excel.C1XLBook
+    Friend WithEvents btnLimpiarBus As System.Windows.Forms.Button
+    Friend WithEvents ContextMenu1 As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents cmdVerCurvas As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmdVerDetalle As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents chkContrato As System.Windows.Forms.CheckBox
+    Friend WithEvents pnlProgresoImportacion As System.Windows.Forms.Panel
+    Friend WithEvents lblProgresoImportacion As System.Windows.Forms.Label
+    Friend WithEvents CargandoImportacion As System.Windows.Forms.PictureBox
+    Friend WithEvents btnCancelarBusqueda As System.Windows.Forms.Button
+    Friend WithEvents btnConfigurar As System.Windows.Forms.Button
+    Friend WithEvents pnlConfigurar As System.Windows.Forms.Panel
+    Friend WithEvents Panel15 As System.Windows.Forms.Panel
+    Friend WithEvents btnGuardarConfigurar As System.Windows.Forms.Button
+    Friend WithEvents Label62 As System.Windows.Forms.Label
+    Friend WithEvents txtNResultados As System.Windows.Forms.TextBox
+    Friend WithEvents btnCerrarConfigurar As System.Windows.Forms.Button
+    Friend WithEvents Label63 As System.Windows.Forms.Label
+    Friend WithEvents chkExportarConsumos As System.Windows.Forms.CheckBox
+    Friend WithEvents cmbFiltroProvincia As System.Windows.Forms.ComboBox
+    Friend WithEvents txtFiltroProvincia As System.Windows.Forms.TextBox
+    Friend WithEvents tabBuscarV1 As System.Windows.Forms.TabPage
+
+    Friend WithEvents pnlImportarExcelV1 As System.Windows.Forms.Panel
+    Friend WithEvents Panel2 As System.Windows.Forms.Panel
+    Friend WithEvents btnBuscarCupsV1 As System.Windows.Forms.Button
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents txtHojaImportarV1 As System.Windows.Forms.TextBox
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents txtFicheroImportarV1 As System.Windows.Forms.TextBox
+    Friend WithEvents btnFicheroImportarV1 As System.Windows.Forms.Button
+    Friend WithEvents btnCerrarImportarV1 As System.Windows.Forms.Button
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents Button5 As System.Windows.Forms.Button
+    Friend WithEvents pnlDetalle1V1 As System.Windows.Forms.Panel
+    Friend WithEvents Panel9 As System.Windows.Forms.Panel
+    Friend WithEvents btnConfigurarV1 As System.Windows.Forms.Button
+    Friend WithEvents pnlCargandoV1 As System.Windows.Forms.Panel
+    Friend WithEvents btnCancelarBusquedaV1 As System.Windows.Forms.Button
+    Friend WithEvents lblEstadoV1 As System.Windows.Forms.Label
+    Friend WithEvents PictureBox1 As System.Windows.Forms.PictureBox
+    Friend WithEvents pnlProgresoImportacionV1 As System.Windows.Forms.Panel
+    Friend WithEvents Label16 As System.Windows.Forms.Label
+    Friend WithEvents PictureBox2 As System.Windows.Forms.PictureBox
+    Friend WithEvents pnlExportarV1 As System.Windows.Forms.Panel
+    Friend WithEvents pnlExportar2V1 As System.Windows.Forms.Panel
+    Friend WithEvents btnCerrarExportarV1 As System.Windows.Forms.Button
+    Friend WithEvents Label17 As System.Windows.Forms.Label
+    Friend WithEvents btnExportarInfoV1 As System.Windows.Forms.Button
+    Friend WithEvents btnExportarConsumosV1 As System.Windows.Forms.Button
+    Friend WithEvents pnlNoEncontradosV1 As System.Windows.Forms.Panel
+    Friend WithEvents Panel20 As System.Windows.Forms.Panel
+    Friend WithEvents lblNoEncontradosV1 As System.Windows.Forms.Label
+    Friend WithEvents txtNoEncontradosV1 As System.Windows.Forms.TextBox
+    Friend WithEvents Button15 As System.Windows.Forms.Button
+End Class
