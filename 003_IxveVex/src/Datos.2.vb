@@ -147,7 +147,7 @@ Partial Module Datos
 
             Case Is = 14
 
-                frmGenerarFicheroSIPS.ShowDialog()
+                frmGenerarFicherosSIPS_V2.ShowDialog()
 
 
             Case Is = 15
@@ -291,7 +291,7 @@ Partial Module Datos
                     FacturasXml_2017_GAS.ShowDialog()
                 End If
             Case Is = 61
-                frmConsultaFacturasMLPerfiladas.ShowDialog()
+                frmConsutalFacturasMLPerfiladasNuevo.ShowDialog()
             Case Is = 62
                 frmConsultaFacturasMLPerfiladosPorPeriodos.ShowDialog()
             Case Is = 63
@@ -503,7 +503,7 @@ Partial Module Datos
 
                 Dim pass As String = temp(11)
 
-                Dim DataDis As New DatadisConsole.DataDisInterface(USER, pass, String.Empty)
+                Dim DataDis As New DatadisConsole.DataDisInterface(USER, pass, UrlDatadis)
 
                 ' CInt and CBool throw on text they cannot convert. The power must be a whole
                 ' number, and the flags must read True/False or be numeric.
@@ -558,7 +558,7 @@ Partial Module Datos
                 USER = "<usuario>"
                 pass = "<password>"
 
-                Dim DataDis As New DatadisConsole.DataDisInterface(USER, pass, String.Empty)
+                Dim DataDis As New DatadisConsole.DataDisInterface(USER, pass, UrlDatadis)
 
                 Dim peticionEstado As New DatadisConsole.ClasesPeticion.GetEstado With {
                     .guid = guid,

@@ -291,7 +291,6 @@ Err_:
             Dim FicheroNoFirmado = Path.GetDirectoryName(Ruta) & "\NoFirmado"
             Dim RutaNoFirmado As String = Path.GetDirectoryName(Ruta) & "\NoFirmado\" & filename
             'Asignamos correctamente la ruta del certificado
-            Dim aliasCert = aliasCErt
             Dim rutaCarpetaTemporal As String = Path.GetDirectoryName(Ruta) & "\NoFirmado\"
             Dim certificado As X509Certificate2 = FindCertificateBySubject(aliasCert)
             ' With no matching certificate nothing is moved or written, and the file stays
@@ -419,7 +418,6 @@ Err_:
 
             Dim RutaNoFirmado As String = Path.GetDirectoryName(Ruta) & "\VeriFactuEnviados\" & filename
             'Asignamos correctamente la ruta del certificado
-            Dim aliasCert = aliasCErt
             Dim rutaCarpetaTemporal As String = Path.GetDirectoryName(Ruta) & "\VeriFactuEnviados\"
             Dim certificado As X509Certificate2 = FindCertificateBySubject(aliasCert)
             If Not certificado Is Nothing Then

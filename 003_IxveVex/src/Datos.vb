@@ -113,6 +113,7 @@ Partial Module Datos
     Public TablaXML As String
     Public TablaPdf As String
     Public RutaAutoFacturaE As String
+    Public UrlDatadis As String
 
     ''' <summary>
     ''' CoD must be set before this is called, because it alone picks the settings file. Keys
@@ -157,6 +158,7 @@ Partial Module Datos
         rutaCIR = objIni.IniGet(RutaIni, "SIPSCIR", "Ruta", "")
 
         RutaAutoFacturaE = objIni.IniGet(RutaIni, "FacturaE", "RutaServidor", "")
+        UrlDatadis = objIni.IniGet(RutaIni, "Datadis", "URL", "")
 
         ' Only the exact value "S" turns Regularizacion on. A missing key or any other text leaves
         ' it False.

@@ -106,9 +106,9 @@ Partial Public Class FacturasXml
                         ' Only the first invoice of the message is read. When FacturaATR is
                         ' absent, OtrasFacturas is expected to be present.
                         If objetoFactura.Facturas.FacturaATR IsNot Nothing Then
-                            numFactura = objetoFactura.Facturas.FacturaATR.Item(0).DatosGeneralesFacturaATR.DatosGeneralesFactura.NumeroFactura
+                            numFactura = objetoFactura.Facturas.FacturaATR(0).DatosGeneralesFacturaATR.DatosGeneralesFactura.NumeroFactura
                         Else
-                            numFactura = objetoFactura.Facturas.OtrasFacturas.Item(0).DatosGeneralesOtrasFacturas.DatosGeneralesFactura.NumeroFactura
+                            numFactura = objetoFactura.Facturas.OtrasFacturas(0).DatosGeneralesOtrasFacturas.DatosGeneralesFactura.NumeroFactura
                         End If
 
                         Dim codigoEmisora As String = objetoFactura.Cabecera.CodigoREEEmpresaEmisora
@@ -126,13 +126,13 @@ Partial Public Class FacturasXml
 
                         If existeFacturaXML Is Nothing Then
                             If objetoFactura.Facturas.FacturaATR IsNot Nothing Then
-                                tipoFactura = objetoFactura.Facturas.FacturaATR.Item(0).DatosGeneralesFacturaATR.DatosGeneralesFactura.TipoFactura
-                                cupsXml = objetoFactura.Facturas.FacturaATR.Item(0).DatosGeneralesFacturaATR.DireccionSuministro.CUPS
-                                fechaFactura = objetoFactura.Facturas.FacturaATR.Item(0).DatosGeneralesFacturaATR.DatosGeneralesFactura.FechaFactura
+                                tipoFactura = objetoFactura.Facturas.FacturaATR(0).DatosGeneralesFacturaATR.DatosGeneralesFactura.TipoFactura
+                                cupsXml = objetoFactura.Facturas.FacturaATR(0).DatosGeneralesFacturaATR.DireccionSuministro.CUPS
+                                fechaFactura = objetoFactura.Facturas.FacturaATR(0).DatosGeneralesFacturaATR.DatosGeneralesFactura.FechaFactura
                             Else
-                                tipoFactura = objetoFactura.Facturas.OtrasFacturas.Item(0).DatosGeneralesOtrasFacturas.DatosGeneralesFactura.TipoFactura
-                                cupsXml = objetoFactura.Facturas.OtrasFacturas.Item(0).DatosGeneralesOtrasFacturas.DireccionSuministro.CUPS
-                                fechaFactura = objetoFactura.Facturas.OtrasFacturas.Item(0).DatosGeneralesOtrasFacturas.DatosGeneralesFactura.FechaFactura
+                                tipoFactura = objetoFactura.Facturas.OtrasFacturas(0).DatosGeneralesOtrasFacturas.DatosGeneralesFactura.TipoFactura
+                                cupsXml = objetoFactura.Facturas.OtrasFacturas(0).DatosGeneralesOtrasFacturas.DireccionSuministro.CUPS
+                                fechaFactura = objetoFactura.Facturas.OtrasFacturas(0).DatosGeneralesOtrasFacturas.DatosGeneralesFactura.FechaFactura
                             End If
 
                             Dim cmd6 As SqlCommand
@@ -243,7 +243,7 @@ Partial Public Class FacturasXml
                             End If
                             If objetoFactura.Facturas.FacturaATR IsNot Nothing Then
                                 ' Any indicator other than N counts as rectificative.
-                                If objetoFactura.Facturas.FacturaATR.Item(0).DatosGeneralesFacturaATR.DatosGeneralesFactura.IndicativoFacturaRectificadora <>
+                                If objetoFactura.Facturas.FacturaATR(0).DatosGeneralesFacturaATR.DatosGeneralesFactura.IndicativoFacturaRectificadora <>
                                         IxveVex.Facturacion.TipoFacturaRectificadora.N Then
                                     dv.RowFilter = "Codigo=10"
                                     If tipoIncidencia = 0 Then
@@ -252,7 +252,7 @@ Partial Public Class FacturasXml
                                     textoIncidencias += dv(0).Item("Texto") & ". "
                                 End If
                             Else
-                                If objetoFactura.Facturas.OtrasFacturas.Item(0).DatosGeneralesOtrasFacturas.DatosGeneralesFactura.IndicativoFacturaRectificadora <>
+                                If objetoFactura.Facturas.OtrasFacturas(0).DatosGeneralesOtrasFacturas.DatosGeneralesFactura.IndicativoFacturaRectificadora <>
                                         IxveVex.Facturacion.TipoFacturaRectificadora.N Then
                                     dv.RowFilter = "Codigo=10"
                                     If tipoIncidencia = 0 Then

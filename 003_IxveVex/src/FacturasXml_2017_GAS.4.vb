@@ -57,7 +57,7 @@ Partial Public Class FacturasXml_2017_GAS
                     Dim dts As New DataSet
                     ' When this returns False, the file is reported and skipped, and the loop
                     ' moves on to the next file.
-                    If Not OBJ.ReadXMLFromPath(dts, fi.FullName, "") Then
+                    If Not Utilidades.OBJ.ReadXMLFromPath(dts, fi.FullName, "") Then
                         MessageBox.Show("El fichero " & fi.Name & " no es el tipo de fichero esperado.", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
                         importado = False
                     End If

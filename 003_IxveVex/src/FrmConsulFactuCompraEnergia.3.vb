@@ -51,7 +51,7 @@ Partial Public Class FrmConsulFactuCompraEnergia
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
-    Private Sub RBProveedor_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub RBProveedor_CheckedChanged(sender As Object, e As EventArgs) Handles RBProveedor.CheckedChanged
         Try
             ' A new view is built and bound on every change, so the grid position goes back to the
             ' first row.
@@ -70,7 +70,7 @@ Partial Public Class FrmConsulFactuCompraEnergia
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
-    Private Sub Primero_Click(sender As Object, e As EventArgs)
+    Private Sub Primero_Click(sender As Object, e As EventArgs) Handles Primero.Click
         Try
             If gridGen.RowCount = 0 Then Exit Sub
             ' Both grids are moved to the same row index so they stay in step.
@@ -81,7 +81,7 @@ Partial Public Class FrmConsulFactuCompraEnergia
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
-    Private Sub Ultimo_Click(sender As Object, e As EventArgs)
+    Private Sub Ultimo_Click(sender As Object, e As EventArgs) Handles Ultimo.Click
         Try
             If gridGen.RowCount = 0 Then Exit Sub
             gridGen.Bookmark = gridGen.RowCount - 1
@@ -91,7 +91,7 @@ Partial Public Class FrmConsulFactuCompraEnergia
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
-    Private Sub Anterior_Click(sender As Object, e As EventArgs)
+    Private Sub Anterior_Click(sender As Object, e As EventArgs) Handles Anterior.Click
         Try
             If gridGen.RowCount = 0 Then Exit Sub
             ' Stays on the first row instead of going below index 0, but the lines are still
@@ -105,7 +105,7 @@ Partial Public Class FrmConsulFactuCompraEnergia
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
-    Private Sub Siguiente_Click(sender As Object, e As EventArgs)
+    Private Sub Siguiente_Click(sender As Object, e As EventArgs) Handles Siguiente.Click
         Try
             If gridGen.RowCount = 0 Then Exit Sub
             ' Stays on the last row at the end, but the lines are still reloaded.
@@ -118,7 +118,7 @@ Partial Public Class FrmConsulFactuCompraEnergia
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
-    Private Sub BtnCodProv_Click(sender As Object, e As EventArgs)
+    Private Sub BtnCodProv_Click(sender As Object, e As EventArgs) Handles BtnCodProv.Click
         Try
             ' The three lookup buttons share GridBuscar and tell their lists apart by X (99, 100,
             ' 101). Pressing the same button again only hides the list.
@@ -152,7 +152,7 @@ Partial Public Class FrmConsulFactuCompraEnergia
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
-    Private Sub BtnNomProv1_Click(sender As Object, e As EventArgs)
+    Private Sub BtnNomProv1_Click(sender As Object, e As EventArgs) Handles BtnNomProv1.Click
         Try
             If GridBuscar.Visible = True And GridBuscar.Location.X = 100 And GridBuscar.Location.Y = 127 Then
                 GridBuscar.Visible = False
@@ -187,7 +187,7 @@ Partial Public Class FrmConsulFactuCompraEnergia
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
-    Private Sub BtnNomProv2_Click(sender As Object, e As EventArgs)
+    Private Sub BtnNomProv2_Click(sender As Object, e As EventArgs) Handles BtnNomProv2.Click
         Try
             If GridBuscar.Visible = True And GridBuscar.Location.X = 101 And GridBuscar.Location.Y = 127 Then
                 GridBuscar.Visible = False
@@ -221,11 +221,11 @@ Partial Public Class FrmConsulFactuCompraEnergia
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
-    Private Sub Salir_Click(sender As Object, e As EventArgs)
+    Private Sub Salir_Click(sender As Object, e As EventArgs) Handles Salir.Click
         Me.Close()
 
     End Sub
-    Private Sub DTPDesde_CloseUp(sender As Object, e As EventArgs)
+    Private Sub DTPDesde_CloseUp(sender As Object, e As EventArgs) Handles DTPDesde.CloseUp
         Try
             If CType(sender, DateTimePicker).Name.ToUpper = "DTPDESDE" Then
                 ' The picker value is copied into the text box and then goes through the same
@@ -241,7 +241,7 @@ Partial Public Class FrmConsulFactuCompraEnergia
         End Try
 
     End Sub
-    Private Sub TxtDesde_KeyPress(sender As Object, e As KeyPressEventArgs)
+    Private Sub TxtDesde_KeyPress(sender As Object, e As KeyPressEventArgs) Handles TxtDesde.KeyPress
         Try
             If Asc(e.KeyChar) = 13 Then
                 TxtHasta.Focus()
@@ -258,7 +258,7 @@ Partial Public Class FrmConsulFactuCompraEnergia
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
-    Private Sub GridBuscar_DoubleClick(sender As Object, e As EventArgs)
+    Private Sub GridBuscar_DoubleClick(sender As Object, e As EventArgs) Handles GridBuscar.DoubleClick
         Try
             ' All three lookup positions share Y=127, so a double-click from any of them fills the
             ' supplier.
@@ -306,7 +306,7 @@ Partial Public Class FrmConsulFactuCompraEnergia
         End Try
 
     End Sub
-    Private Sub TxtCodProv_KeyPress(sender As Object, e As KeyPressEventArgs)
+    Private Sub TxtCodProv_KeyPress(sender As Object, e As KeyPressEventArgs) Handles TxtCodProv.KeyPress
         Try
             If Asc(e.KeyChar) = 13 Then
                 ComboTipo.Focus()
@@ -318,7 +318,7 @@ Partial Public Class FrmConsulFactuCompraEnergia
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
-    Private Sub TxtCodProv_Leave(sender As Object, e As EventArgs)
+    Private Sub TxtCodProv_Leave(sender As Object, e As EventArgs) Handles TxtCodProv.Leave
         Try
             If TxtCodProv.Text <> "" Then
                 cmdAux = New SqlCommand("Select distinct PoolComprasFacturasDatos.proveedor,TablaProveedores.[pro-raz] from PoolComprasFacturasDatos left join TablaProveedores on PoolComprasFacturasDatos.empresa=TablaProveedores.[pro-emp] and PoolComprasFacturasDatos.Proveedor=TablaProveedores.[pro-cod] where PoolComprasFacturasDatos.empresa=@empresa and PoolComprasFacturasDatos.proveedor=@Proveedor", db)
@@ -364,7 +364,7 @@ Partial Public Class FrmConsulFactuCompraEnergia
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
-    Private Sub TxtDesde_Leave(sender As Object, e As EventArgs)
+    Private Sub TxtDesde_Leave(sender As Object, e As EventArgs) Handles TxtDesde.Leave
         Try
             If Not TxtDesde.Text = "" Then
                 If IsDate(TxtDesde.Text) Then
@@ -396,7 +396,7 @@ Partial Public Class FrmConsulFactuCompraEnergia
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
-    Private Sub TxtHasta_KeyPress(sender As Object, e As KeyPressEventArgs)
+    Private Sub TxtHasta_KeyPress(sender As Object, e As KeyPressEventArgs) Handles TxtHasta.KeyPress
         Try
             If Asc(e.KeyChar) = 13 Then
                 e.Handled = True
@@ -411,7 +411,7 @@ Partial Public Class FrmConsulFactuCompraEnergia
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
-    Private Sub TxtHasta_Leave(sender As Object, e As EventArgs)
+    Private Sub TxtHasta_Leave(sender As Object, e As EventArgs) Handles TxtHasta.Leave
         Try
             If Not TxtHasta.Text = "" Then
                 If IsDate(TxtHasta.Text) Then
@@ -440,7 +440,7 @@ Partial Public Class FrmConsulFactuCompraEnergia
         End Try
     End Sub
 
-    Private Sub GridGen1_RowColChange(sender As Object, e As C1.Win.C1TrueDBGrid.RowColChangeEventArgs)
+    Private Sub GridGen1_RowColChange(sender As Object, e As C1.Win.C1TrueDBGrid.RowColChangeEventArgs) Handles GridGen1.RowColChange
         Try
             ' Skips loading lines while there are no invoices.
             If dtGen.Rows.Count > 0 Then

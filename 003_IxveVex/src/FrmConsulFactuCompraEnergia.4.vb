@@ -6,7 +6,7 @@ Partial Public Class FrmConsulFactuCompraEnergia
 
 
 
-    Private Sub GridLineas_FormatText(ByVal sender As Object, ByVal e As C1.Win.C1TrueDBGrid.FormatTextEventArgs)
+    Private Sub GridLineas_FormatText(ByVal sender As Object, ByVal e As C1.Win.C1TrueDBGrid.FormatTextEventArgs) Handles GridLineas.FormatText
         Try
             ' Only the literal text "0" is blanked. Other values become two-decimal text with
             ' group separators, for example 1234.5 as "1,234.50", using the current culture's
@@ -100,7 +100,7 @@ Partial Public Class FrmConsulFactuCompraEnergia
 
     End Sub
 
-    Private Sub Imprimir_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Imprimir_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Imprimir.Click
 
         Try
 
@@ -109,7 +109,7 @@ Partial Public Class FrmConsulFactuCompraEnergia
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
-    Private Sub Tab1_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Tab1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Tab1.Click
         Try
             ' Lines are queried again every time the second tab is chosen, so they always reflect
             ' the current invoice row.
@@ -122,7 +122,7 @@ Partial Public Class FrmConsulFactuCompraEnergia
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
-    Private Sub ComboTipo_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub ComboTipo_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles ComboTipo.KeyPress
         Try
             ' Enter moves on to TxtDesde and selects its text, so typing replaces it. Handled
             ' stops the combo from processing the key itself.
@@ -136,7 +136,7 @@ Partial Public Class FrmConsulFactuCompraEnergia
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
-    Private Sub ComboTipo_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ComboTipo_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ComboTipo.SelectedIndexChanged
         Try
             ' Tipo starts at 0, so choosing index 0 before any other selection does not reload.
             ' Reselecting the current type does not reload either.
@@ -152,7 +152,7 @@ Partial Public Class FrmConsulFactuCompraEnergia
 
     End Sub
 
-    Private Sub TxtNomProv_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub TxtNomProv_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TxtNomProv.KeyPress
         Try
             If Asc(e.KeyChar) = Keys.Enter Then
                 ComboTipo.Focus()
@@ -163,7 +163,7 @@ Partial Public Class FrmConsulFactuCompraEnergia
         End Try
     End Sub
 
-    Private Sub GridBuscar_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub GridBuscar_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles GridBuscar.KeyPress
 
         Try
             If Asc(e.KeyChar) = Keys.Enter Then
@@ -187,7 +187,7 @@ Partial Public Class FrmConsulFactuCompraEnergia
         End Try
     End Sub
 
-    Private Sub btnTraspaso_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnTraspaso_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnTraspaso.Click
         ' After any failing step, the message is shown and Resume Next carries on. The panel is
         ' still displayed with whatever fields were cleared.
         On Error GoTo L0

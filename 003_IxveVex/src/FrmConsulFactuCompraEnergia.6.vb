@@ -150,7 +150,7 @@ vbError:
 
     End Sub
 
-    Private Sub btnBuscarTipoPago1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnBuscarTipoPago1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBuscarTipoPago1.Click
         On Error GoTo vbError
 
 
@@ -239,7 +239,7 @@ vbError:
 
     End Sub
 
-    Private Sub txtCodDoc_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub txtCodDoc_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtCodDoc.KeyPress
         On Error GoTo vbError
 
         Dim KeyAscii As Short = Asc(e.KeyChar)
@@ -261,7 +261,7 @@ vbError:
         Resume Next
     End Sub
 
-    Private Sub txtCodPago_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub txtCodPago_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtCodPago.KeyPress
         On Error GoTo vbError
 
         Dim KeyAscii As Short = Asc(e.KeyChar)
@@ -284,7 +284,7 @@ vbError:
     End Sub
 
 
-    Private Sub txtCodDoc_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub txtCodDoc_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtCodDoc.LostFocus
         On Error GoTo vbError
 
         Dim co As SqlCommand
@@ -323,7 +323,7 @@ vbError:
         MessageBox.Show(Err.Description, "Welnerio")
         Resume Next
     End Sub
-    Private Sub txtCodPago_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub txtCodPago_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtCodPago.LostFocus
         On Error GoTo vbError
 
         Dim co As SqlCommand
@@ -365,10 +365,10 @@ vbError:
     Private Sub gridGen_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles gridGen.Click
 
     End Sub
-    Private Sub TxtCodProv_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub TxtCodProv_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TxtCodProv.TextChanged
 
     End Sub
-    Private Sub ToolBar_ItemClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ToolStripItemClickedEventArgs)
+    Private Sub ToolBar_ItemClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ToolStripItemClickedEventArgs) Handles ToolBar.ItemClicked
 
     End Sub
     Private Sub ExcelExportacion_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExcelExportacion.Click

@@ -114,7 +114,7 @@ Partial Public Class FrmFactuCompraPool
             ds.ReadXml(rutaArchivoXML, XmlReadMode.Auto)
 
             Dim Xhelp As New XmlHelper
-            Dim objfacturae As Facturae = Xhelp.Deserialize(New System.Xml.Serialization.XmlSerializer(New EFacturaEs.Facturae().GetType()), contenidoXML)
+            Dim objfacturae As EFacturaEs.Facturae = Xhelp.Deserialize(New System.Xml.Serialization.XmlSerializer(New EFacturaEs.Facturae().GetType()), contenidoXML)
 
             Dim lineas As Integer = objfacturae.Invoices(0).TaxesOutputs.Count()
 

@@ -13,7 +13,7 @@ Partial Public Class FrmFactuCompraPool
     ''' company gets a separate table; for company "01" and user "ANA" it is "TablaConceptos01ANA".
     ''' A failure at any step skips all later steps, including the combo defaults.
     ''' </summary>
-    Private Sub FrmFactuCompraPool_Load(sender As System.Object, e As System.EventArgs)
+    Private Sub FrmFactuCompraPool_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
         Try
             '# Nombre de la tabla temporal de conceptos
             TablaConceptos = "TablaConceptos" & CodigoEmpresa.Trim & CodigoUsuario.Trim
@@ -112,7 +112,7 @@ Partial Public Class FrmFactuCompraPool
     ''' <summary>
     ''' On an empty table nothing happens, which keeps iMover from pointing past the rows.
     ''' </summary>
-    Private Sub Primero_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Primero_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Primero.Click
         Try
             If dtMover.Rows.Count > 0 Then
                 Me.iMover = 0
@@ -124,7 +124,7 @@ Partial Public Class FrmFactuCompraPool
     End Sub
 
 
-    Private Sub Ultimo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Ultimo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Ultimo.Click
         Try
             If dtMover.Rows.Count > 0 Then
                 ' The count check above is needed because an empty table would give -1 here.
@@ -136,7 +136,7 @@ Partial Public Class FrmFactuCompraPool
         End Try
     End Sub
 
-    Private Sub Anterior_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Anterior_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Anterior.Click
         Try
             If dtMover.Rows.Count > 0 Then
                 ' Stops at the first row instead of wrapping, so iMover never drops below 0.
@@ -150,7 +150,7 @@ Partial Public Class FrmFactuCompraPool
         End Try
     End Sub
 
-    Private Sub Siguiente_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Siguiente_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Siguiente.Click
         Try
             If dtMover.Rows.Count > 0 Then
                 ' Stops at the last row instead of wrapping, so iMover never reaches Rows.Count.

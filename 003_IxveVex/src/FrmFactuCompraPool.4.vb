@@ -61,7 +61,7 @@ Partial Public Class FrmFactuCompraPool
         End Try
 
     End Sub
-    Private Sub TxtCodProv_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub TxtCodProv_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TxtCodProv.KeyPress
         Try
             ' Keys.Enter has the value 13, the same as the carriage-return character code, so this
             ' detects the Enter key in KeyPress.
@@ -86,10 +86,10 @@ Partial Public Class FrmFactuCompraPool
 
     End Sub
 
-    Private Sub Salir_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Salir_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Salir.Click
         Me.Close()
     End Sub
-    Private Sub TxtCodProv_Leave(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub TxtCodProv_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles TxtCodProv.Leave
         Try
 
             If TxtCodProv.Text <> "" Then
@@ -202,7 +202,7 @@ Partial Public Class FrmFactuCompraPool
     ''' <summary>
     ''' Enter in the name field moves on exactly as Enter in the supplier code does.
     ''' </summary>
-    Private Sub TxtNomProv_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub TxtNomProv_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TxtNomProv.KeyPress
         Try
             If Asc(e.KeyChar) = Keys.Enter Then
                 If Primero.Enabled = False Then
@@ -220,7 +220,7 @@ Partial Public Class FrmFactuCompraPool
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
-    Private Sub ComboTipo_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub ComboTipo_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles ComboTipo.KeyPress
         Try
             If Asc(e.KeyChar) = Keys.Enter Then
                 TxtSerie.Focus()
@@ -242,7 +242,7 @@ Partial Public Class FrmFactuCompraPool
 
     End Sub
 
-    Private Sub TxtSerie_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub TxtSerie_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TxtSerie.KeyPress
         Try
             If Asc(e.KeyChar) = Keys.Enter Then
                 TxtFactura.Focus()
@@ -264,7 +264,7 @@ Partial Public Class FrmFactuCompraPool
         End Try
 
     End Sub
-    Private Sub TxtSerie_Leave(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub TxtSerie_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles TxtSerie.Leave
         Try
             If Primero.Enabled Then
                 If TxtSerie.Text <> "" Then
@@ -309,7 +309,7 @@ Partial Public Class FrmFactuCompraPool
         End Try
     End Sub
 
-    Private Sub TxtFactura_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub TxtFactura_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TxtFactura.KeyPress
         Try
             If Asc(e.KeyChar) = Keys.Enter Then
                 TxtFechaFac.Focus()
@@ -335,7 +335,7 @@ Partial Public Class FrmFactuCompraPool
         End Try
 
     End Sub
-    Private Sub TxtFactura_Leave(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub TxtFactura_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles TxtFactura.Leave
         Try
             If Primero.Enabled Then
                 If TxtFactura.Text <> "" Then
@@ -380,7 +380,7 @@ Partial Public Class FrmFactuCompraPool
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
-    Private Sub TxtFechaFac_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub TxtFechaFac_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TxtFechaFac.KeyPress
         Try
             If Asc(e.KeyChar) = Keys.Enter Then
                 TxtDesde.Focus()
@@ -397,7 +397,7 @@ Partial Public Class FrmFactuCompraPool
         End Try
 
     End Sub
-    Private Sub TxtFechaFac_Leave(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub TxtFechaFac_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles TxtFechaFac.Leave
         Try
             If TxtFechaFac.Text <> "" Then
                 If IsDate(TxtFechaFac.Text) = True Then
@@ -419,7 +419,7 @@ Partial Public Class FrmFactuCompraPool
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
-    Private Sub TxtDesde_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub TxtDesde_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TxtDesde.KeyPress
         Try
             If Asc(e.KeyChar) = Keys.Enter Then
                 TxtHasta.Focus()
@@ -434,7 +434,7 @@ Partial Public Class FrmFactuCompraPool
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
-    Private Sub TxtDesde_Leave(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub TxtDesde_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles TxtDesde.Leave
         Try
             If TxtDesde.Text <> "" Then
                 If IsDate(TxtDesde.Text) = True Then
@@ -458,7 +458,7 @@ Partial Public Class FrmFactuCompraPool
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
-    Private Sub TxtHasta_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub TxtHasta_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TxtHasta.KeyPress
         Try
             If Asc(e.KeyChar) = Keys.Enter Then
                 TxtPerAño.Focus()
@@ -474,7 +474,7 @@ Partial Public Class FrmFactuCompraPool
         End Try
 
     End Sub
-    Private Sub TxtHasta_Leave(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub TxtHasta_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles TxtHasta.Leave
         Try
             If TxtHasta.Text <> "" Then
                 If IsDate(TxtHasta.Text) = True Then
@@ -491,7 +491,7 @@ Partial Public Class FrmFactuCompraPool
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
-    Private Sub TxtPerAño_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub TxtPerAño_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TxtPerAño.KeyPress
         Try
             If Asc(e.KeyChar) = Keys.Enter Then
                 TxtPerMes.Focus()
@@ -505,7 +505,7 @@ Partial Public Class FrmFactuCompraPool
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
-    Private Sub TxtPerMes_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub TxtPerMes_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TxtPerMes.KeyPress
         Try
             If Asc(e.KeyChar) = Keys.Enter Then
                 TxtProceso.Focus()
@@ -519,7 +519,7 @@ Partial Public Class FrmFactuCompraPool
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
-    Private Sub TxtProceso_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub TxtProceso_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TxtProceso.KeyPress
         Try
             If Asc(e.KeyChar) = Keys.Enter Then
                 ' No text selection is set because ComboTipoFac accepts no typed text.
@@ -531,7 +531,7 @@ Partial Public Class FrmFactuCompraPool
         End Try
     End Sub
 
-    Private Sub ComboTipoFac_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub ComboTipoFac_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles ComboTipoFac.KeyPress
         Try
             If Asc(e.KeyChar) = Keys.Enter Then
                 e.Handled = True

@@ -3,7 +3,7 @@ Partial Public Class FrmFactuCompraPool
     Inherits System.Windows.Forms.Form
 
 
-    Private Sub TxtCodPago_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub TxtCodPago_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TxtCodPago.KeyPress
         Try
             ' Enter (13) moves to the next field and selects its text. Marking the key handled
             ' stops it from reaching the textbox.
@@ -23,7 +23,7 @@ Partial Public Class FrmFactuCompraPool
         End Try
     End Sub
 
-    Private Sub TxtCodPago_Leave(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub TxtCodPago_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles TxtCodPago.Leave
         Try
             If TxtCodPago.Text <> "" Then
                 CmdAux = New SqlClient.SqlCommand("Select [FPA-TEXT] FROM Tablafpago where [fpa-emp]=@empresa and [fpa-cod]=@cod", db)
@@ -63,7 +63,7 @@ Partial Public Class FrmFactuCompraPool
     End Sub
 
 
-    Private Sub TxtNomPago_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub TxtNomPago_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TxtNomPago.KeyPress
         Try
             If Asc(e.KeyChar) = 13 Then
                 TxtCuenta1.Focus()
@@ -75,7 +75,7 @@ Partial Public Class FrmFactuCompraPool
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
-    Private Sub TxtCuenta1_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub TxtCuenta1_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TxtCuenta1.KeyPress
         Try
             If Asc(e.KeyChar) = 13 Then
                 TxtCuenta2.Focus()
@@ -90,7 +90,7 @@ Partial Public Class FrmFactuCompraPool
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
-    Private Sub TxtCuenta1_Leave(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub TxtCuenta1_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles TxtCuenta1.Leave
         Try
             If TxtCuenta1.Text <> "" Then
                 ' Entity codes are left-padded to four digits, so "49" becomes "0049". Longer text
@@ -101,7 +101,7 @@ Partial Public Class FrmFactuCompraPool
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
-    Private Sub TxtCuenta2_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub TxtCuenta2_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TxtCuenta2.KeyPress
         Try
             If Asc(e.KeyChar) = 13 Then
                 TxtCuenta3.Focus()
@@ -116,7 +116,7 @@ Partial Public Class FrmFactuCompraPool
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
-    Private Sub TxtCuenta3_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub TxtCuenta3_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TxtCuenta3.KeyPress
         Try
             If Asc(e.KeyChar) = 13 Then
                 TxtCuenta4.Focus()
@@ -131,7 +131,7 @@ Partial Public Class FrmFactuCompraPool
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
-    Private Sub TxtCuenta4_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub TxtCuenta4_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TxtCuenta4.KeyPress
         Try
             If Asc(e.KeyChar) = 13 Then
                 TxtRecibo.Focus()
@@ -146,7 +146,7 @@ Partial Public Class FrmFactuCompraPool
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
-    Private Sub TxtCuenta2_Leave(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub TxtCuenta2_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles TxtCuenta2.Leave
         Try
             If TxtCuenta2.Text <> "" Then
                 ' Office codes are left-padded to four digits, so "7" becomes "0007".
@@ -156,7 +156,7 @@ Partial Public Class FrmFactuCompraPool
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
-    Private Sub TxtCuenta3_Leave(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub TxtCuenta3_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles TxtCuenta3.Leave
         Try
             If TxtCuenta3.Text <> "" Then
                 ' The check digit field is left-padded to two digits, so "5" becomes "05".
@@ -172,7 +172,7 @@ Partial Public Class FrmFactuCompraPool
     ''' digit field TxtCuenta3 is then overwritten from entity, office and account, so any value
     ''' typed there is replaced.
     ''' </summary>
-    Private Sub TxtCuenta4_Leave(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub TxtCuenta4_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles TxtCuenta4.Leave
         Try
             If TxtCuenta4.Text <> "" Then
                 TxtCuenta4.Text = TxtCuenta4.Text.PadLeft(10, "0"c)
@@ -192,7 +192,7 @@ Partial Public Class FrmFactuCompraPool
         End Try
     End Sub
 
-    Private Sub TxtRecibo_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub TxtRecibo_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TxtRecibo.KeyPress
         Try
             If Asc(e.KeyChar) = 13 Then
                 TxtVto.Focus()
@@ -208,7 +208,7 @@ Partial Public Class FrmFactuCompraPool
         End Try
     End Sub
 
-    Private Sub TxtRecibo_Leave(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub TxtRecibo_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles TxtRecibo.Leave
         Try
             ' The receipt lookup runs only while Primero is disabled.
             If Primero.Enabled = False Then
@@ -264,7 +264,7 @@ Partial Public Class FrmFactuCompraPool
         End Try
     End Sub
 
-    Private Sub TxtVto_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub TxtVto_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TxtVto.KeyPress
         Try
             If Asc(e.KeyChar) = 13 Then
                 ' Enter jumps to the Guardar button only when saving is enabled. Otherwise the key
@@ -285,7 +285,7 @@ Partial Public Class FrmFactuCompraPool
         End Try
     End Sub
 
-    Private Sub TxtVto_Leave(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub TxtVto_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles TxtVto.Leave
         Try
             If TxtVto.Text <> "" Then
                 ' IsDate accepts any format the current culture parses. The text is then rewritten
@@ -308,7 +308,7 @@ Partial Public Class FrmFactuCompraPool
     ''' One handler serves all four pickers and picks the target by control name. Renaming a picker
     ''' silently stops its textbox from updating.
     ''' </summary>
-    Private Sub DTPFechaFac_CloseUp(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub DTPFechaFac_CloseUp(ByVal sender As Object, ByVal e As System.EventArgs) Handles DTPFechaFac.CloseUp
         Try
             If CType(sender, DateTimePicker).Name.ToUpper = "DTPFECHAFAC" Then
                 TxtFechaFac.Text = Format(CDate(DTPFechaFac.Text), "dd/MM/yyyy")
@@ -332,7 +332,7 @@ Partial Public Class FrmFactuCompraPool
         End Try
     End Sub
 
-    Private Sub BtnCodProv_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub BtnCodProv_Click(sender As System.Object, e As System.EventArgs) Handles BtnCodProv.Click
         Try
             ' The grid is shared by both supplier searches, and its position tells them apart:
             ' X=95 means this button opened it and X=96 means the name button did. A second click

@@ -7,7 +7,7 @@ Partial Public Class FrmFactuCompraPool
     ''' Opens the shared lookup grid with suppliers by name, or closes it if this list is already
     ''' showing.
     ''' </summary>
-    Private Sub BtnNomProv2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BtnNomProv2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnNomProv2.Click
         Try
 
             ' Clicking the button again while this same lookup is showing closes it instead of
@@ -82,7 +82,7 @@ Partial Public Class FrmFactuCompraPool
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
-    Private Sub GridBuscar_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub GridBuscar_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles GridBuscar.DoubleClick
         Try
             ' The grid's Y position records which lookup opened it, so each button must place it
             ' at a Y value no other lookup uses. Y 111 is suppliers, 170 payment methods, 194
@@ -138,7 +138,7 @@ Partial Public Class FrmFactuCompraPool
     ''' Payment-method lookup ordered by code. It lists every method of the company and ignores the
     ''' typed name.
     ''' </summary>
-    Private Sub BtnCodPago_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BtnCodPago_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnCodPago.Click
         Try
             If GridBuscar.Visible And GridBuscar.Location.X = 468 And GridBuscar.Location.Y = 170 Then
                 GridBuscar.Visible = False
@@ -173,7 +173,7 @@ Partial Public Class FrmFactuCompraPool
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
-    Private Sub BtnNomPago1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BtnNomPago1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnNomPago1.Click
         Try
             ' The three payment buttons share Y 170 so one selection branch serves them all. Their
             ' X values differ only so each button can toggle its own list.
@@ -217,7 +217,7 @@ Partial Public Class FrmFactuCompraPool
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
-    Private Sub BtnNomPago2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BtnNomPago2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnNomPago2.Click
         Try
             If GridBuscar.Visible And GridBuscar.Location.X = 471 And GridBuscar.Location.Y = 170 Then
                 GridBuscar.Visible = False
@@ -262,7 +262,7 @@ Partial Public Class FrmFactuCompraPool
     ''' Blanks zero cells and formats numeric columns 2 to 4 for display only; the bound values are
     ''' not changed.
     ''' </summary>
-    Private Sub GridConceptos_FormatText(ByVal sender As Object, ByVal e As C1.Win.C1TrueDBGrid.FormatTextEventArgs)
+    Private Sub GridConceptos_FormatText(ByVal sender As Object, ByVal e As C1.Win.C1TrueDBGrid.FormatTextEventArgs) Handles GridConceptos.FormatText
         Try
             ' Column 4 shows two decimals, column 2 four and column 3 six, with separators from
             ' the current culture. For example, 1234.5 in column 4 shows as 1,234.50 under an
@@ -297,7 +297,7 @@ Partial Public Class FrmFactuCompraPool
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
-    Private Sub GridBuscar_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub GridBuscar_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles GridBuscar.KeyPress
         Try
             ' Enter picks the highlighted row exactly as a double-click does. Marking the key
             ' handled keeps the grid from also processing it.
@@ -309,7 +309,7 @@ Partial Public Class FrmFactuCompraPool
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
-    Private Sub BtnSerie_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BtnSerie_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnSerie.Click
         Try
 
             If GridBuscar.Visible And GridBuscar.Location.X = 147 And GridBuscar.Location.Y = 194 Then
@@ -354,7 +354,7 @@ Partial Public Class FrmFactuCompraPool
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
-    Private Sub BtnNumFac_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BtnNumFac_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnNumFac.Click
         Try
             If GridBuscar.Visible And GridBuscar.Location.X = 147 And GridBuscar.Location.Y = 219 Then
                 GridBuscar.Visible = False
@@ -395,7 +395,7 @@ Partial Public Class FrmFactuCompraPool
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
-    Private Sub BtnRecibo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BtnRecibo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnRecibo.Click
         Try
             If GridBuscar.Visible And GridBuscar.Location.X = 468 And GridBuscar.Location.Y = 218 Then
                 GridBuscar.Visible = False
@@ -444,7 +444,7 @@ Partial Public Class FrmFactuCompraPool
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
-    Private Sub Nuevo_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Nuevo_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Nuevo.Click
         Try
 
             Alta = True

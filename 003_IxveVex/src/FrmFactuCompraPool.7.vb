@@ -87,7 +87,7 @@ Partial Public Class FrmFactuCompraPool
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
-    Private Sub Modificar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Modificar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Modificar.Click
         Try
             ' Editing needs a current invoice; with an empty list the click does nothing.
             If dtMover.Rows.Count = 0 Then Exit Sub
@@ -102,7 +102,7 @@ Partial Public Class FrmFactuCompraPool
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
-    Private Sub Eliminar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Eliminar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Eliminar.Click
         Try
             If dtMover.Rows.Count = 0 Then Exit Sub
             If MessageBox.Show("¿Desea eliminar el Registro seleccionado?", "Welnerio", MessageBoxButtons.YesNo) = DialogResult.Yes Then
@@ -147,7 +147,7 @@ Partial Public Class FrmFactuCompraPool
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
-    Private Sub Cancelar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Cancelar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Cancelar.Click
         Try
             ' Cancelling redisplays the stored values of the current invoice and discards edits.
             ' With no invoices, the form is simply cleared.

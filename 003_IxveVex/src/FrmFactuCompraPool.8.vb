@@ -8,7 +8,7 @@ Partial Public Class FrmFactuCompraPool
     ''' new invoice it resets the form for the next entry; on an edit it reloads and locks it. Any
     ''' exception, including a parse error in a field, is shown in a message box.
     ''' </summary>
-    Private Sub Guardar_Click(sender As Object, e As EventArgs)
+    Private Sub Guardar_Click(sender As Object, e As EventArgs) Handles Guardar.Click
         Try
 
             If TxtCodProv.Text = "" Then
@@ -456,7 +456,7 @@ Partial Public Class FrmFactuCompraPool
     ''' Primero is disabled. In edit mode it asks before discarding existing concepts; answering No
     ''' keeps them and the combo keeps its new value.
     ''' </summary>
-    Private Sub ComboTipo_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub ComboTipo_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboTipo.SelectedIndexChanged
         Try
             If Primero.Enabled = False Then
                 Dim bVerificar As Boolean
@@ -525,6 +525,6 @@ Partial Public Class FrmFactuCompraPool
         End Try
     End Sub
 
-    Private Sub GridConceptos_KeyDown(sender As Object, e As KeyEventArgs)
+    Private Sub GridConceptos_KeyDown(sender As Object, e As KeyEventArgs) Handles GridConceptos.KeyDown
     End Sub
 End Class

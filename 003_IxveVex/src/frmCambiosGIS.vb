@@ -27,7 +27,7 @@ Public Class frmCambiosGIS
             ' encoding turns characters such as ñ or accented vowels in names and streets into
             ' '?'.
             Using writer As New StreamWriter(fichero, False, Encoding.ASCII)
-                Rfc4180Writer.WriteDataTable(dtAbonados, writer, True)
+                Rfc4180WriterCV.WriteDataTable(dtAbonados, writer, True)
             End Using
 
         Catch ex As Exception

@@ -4,7 +4,6 @@ Imports CrystalDecisions.ReportSource
 Imports CrystalDecisions.Shared
 Imports System.Drawing.Printing
 Imports System.Data
-Imports System.Data.SqlClient.SqlDataReader
 Imports System.Media
 
 

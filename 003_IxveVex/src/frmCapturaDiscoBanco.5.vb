@@ -423,7 +423,7 @@ Err_ActualizarPrevistas:
 
         Do While Festivo = True
 
-            Rs = New SqlDataAdapter("Select * from Calendario where cale_emp=" & CodigoEmpresa & " and Cale_con=" & Calendario & " and cale_año=" & Year(RsGrabar(Campo)) & " and Cale_mes=" & Month(RsGrabar(Campo)) & " and Cale_dia=" & Day(RsGrabar(Campo)) & "", db)
+            Rs = New SqlDataAdapter("Select * from Calendario where cale_emp=" & CodigoEmpresa & " and Cale_con=" & Calendario & " and cale_año=" & Year(RsGrabar(Campo)) & " and Cale_mes=" & Month(RsGrabar(Campo)) & " and Cale_dia=" & DateAndTime.Day(RsGrabar(Campo)) & "", db)
             rs2 = New DataTable
             Rs.Fill(rs2)
 

@@ -10,7 +10,6 @@ Imports System.Net.Security
 Imports System.Security.Cryptography
 Imports Newtonsoft.Json
 Imports Newtonsoft.Json.JsonConvert
-Imports Newtonsoft.Json.Formatting
 Imports System.IO
 Imports System.IO.Compression
 Imports ClosedXML

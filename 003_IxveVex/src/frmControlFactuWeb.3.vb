@@ -74,7 +74,7 @@ err_:
         MessageBox.Show(Err.Description, "Welnerio")
     End Function
 
-    Private Sub frmControlFactuWeb_Load(sender As Object, e As EventArgs)
+    Private Sub frmControlFactuWeb_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         On Error GoTo err
         ' Reset on every load. It only becomes True for CoD "C" with a nonzero parameter.
         NombreNIF = False

@@ -226,7 +226,7 @@ Public Class frmExportacionRENNETIA
             ' Encoding.ASCII writes every non-ASCII character, such as accented letters or ñ in
             ' names and streets, as '?'. The file is overwritten if it already exists.
             Using sw As New StreamWriter(archivo, False, System.Text.Encoding.ASCII)
-                RfcWriter.WriteDataTable(d, sw, True)
+                Rfc4180WriterCV.WriteDataTable(d, sw, True)
             End Using
             MessageBox.Show("Proceso completado", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
         Catch ex As Exception
@@ -544,7 +544,7 @@ Public Class frmExportacionRENNETIA
             Dim version As String = getVersion("2Cont_ret_unif_" & Now.ToString("yyyyMMdd")).PadLeft(2, "0")
             Dim archivo As String = AppPath(True) & "2Cont_ret_unif_" & Now.ToString("yyyyMMdd") & version & ".csv"
             Using sw As New StreamWriter(archivo, False, System.Text.Encoding.ASCII)
-                RfcWriter.WriteDataTable(d, sw, True)
+                Rfc4180WriterCV.WriteDataTable(d, sw, True)
             End Using
             MessageBox.Show("Proceso completado", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
         Catch ex As Exception
@@ -663,7 +663,7 @@ Public Class frmExportacionRENNETIA
             Dim version As String = getVersion("5PAR_LIQUI_" & Now.ToString("yyyyMMdd")).PadLeft(2, "0")
             Dim archivo As String = AppPath(True) & "5PAR_LIQUI_" & Now.ToString("yyyyMMdd") & version & ".csv"
             Using sw As New StreamWriter(archivo, False, System.Text.Encoding.ASCII)
-                RfcWriter.WriteDataTable(d, sw, True)
+                Rfc4180WriterCV.WriteDataTable(d, sw, True)
             End Using
             MessageBox.Show("Proceso completado", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
         Catch ex As Exception
@@ -753,7 +753,7 @@ Public Class frmExportacionRENNETIA
             Dim version As String = getVersion("6PAR_PRECIOS_" & Now.ToString("yyyyMMdd")).PadLeft(2, "0")
             Dim archivo As String = AppPath(True) & "6PAR_PRECIOS_" & Now.ToString("yyyyMMdd") & version & ".csv"
             Using sw As New StreamWriter(archivo, False, System.Text.Encoding.ASCII)
-                RfcWriter.WriteDataTable(d, sw, True)
+                Rfc4180WriterCV.WriteDataTable(d, sw, True)
             End Using
             MessageBox.Show("Proceso completado", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
         Catch ex As Exception

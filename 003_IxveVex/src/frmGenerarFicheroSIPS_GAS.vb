@@ -448,7 +448,7 @@ L0:
                 ' With Encoding.UTF8, StreamWriter writes a byte-order mark at the start of the
                 ' file.
                 Using writer As New StreamWriter(ficheroDatos, False, System.Text.Encoding.UTF8)
-                    Rfc4180Writer.WriteDataTable(tabla, writer, True)
+                    Rfc4180WriterCV.WriteDataTable(tabla, writer, True)
                 End Using
                 lblInfoDatos.Text = "Completado"
                 cargandoDatos.Visible = False
@@ -613,7 +613,7 @@ L0:
                 End If
 
                 Using writer As New StreamWriter(ficheroConsumos, False, System.Text.Encoding.UTF8)
-                    Rfc4180Writer.WriteDataTable(tablaConsumos, writer, True)
+                    Rfc4180WriterCV.WriteDataTable(tablaConsumos, writer, True)
                 End Using
                 lblInfoConsumos.Text = "Completado"
                 cargandoConsumos.Visible = False
@@ -730,7 +730,7 @@ L0:
                 End If
 
                 Using writer As New StreamWriter(ficheroLOPD, False, System.Text.Encoding.UTF8)
-                    Rfc4180Writer.WriteDataTable(tablaLOPD, writer, True)
+                    Rfc4180WriterCV.WriteDataTable(tablaLOPD, writer, True)
                 End Using
                 lblInfoLOPD.Text = "Completado"
                 cargandoLOPD.Visible = False

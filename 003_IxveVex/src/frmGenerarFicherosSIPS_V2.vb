@@ -915,7 +915,7 @@ L0:     MsgBox(Err.Description)
                 ' Encoding.UTF8 makes the writer put a byte-order mark at the start of the file.
                 ' The Using block closes the file even if writing throws.
                 Using ms As New IO.StreamWriter(ficheroDatos, False, Encoding.UTF8)
-                    Rfc4180WriterV2.WriteDataTable(tabla, ms, True)
+                    Rfc4180WriterCV.WriteDataTable(tabla, ms, True)
                 End Using
                 lblInfoDatos.Text = "Completado"
                 cargandoDatos.Visible = False
@@ -1237,7 +1237,7 @@ L0:     MsgBox(Err.Description)
                 End If
 
                 Using ms As New IO.StreamWriter(ficheroConsumos, False, Encoding.UTF8)
-                    Rfc4180WriterV2.WriteDataTable(tablaConsumos, ms, True)
+                    Rfc4180WriterCV.WriteDataTable(tablaConsumos, ms, True)
                 End Using
                 lblInfoConsumos.Text = "Completado"
                 cargandoConsumos.Visible = False

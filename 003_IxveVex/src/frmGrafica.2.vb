@@ -102,7 +102,7 @@ Partial Public Class frmGrafica
             tabControl.SelectedTab = tabGeneral
             ' Assigning a new instance to a WithEvents field moves the Handles-bound handlers onto
             ' it. Because of that, a new worker can be created for every run.
-            BGCargaAbonados = New ComponentModel.BackgroundWorker
+            BGCargaAbonados = New System.ComponentModel.BackgroundWorker
             BGCargaAbonados.RunWorkerAsync()
             ' This is cleared as soon as the worker starts, not when loading finishes.
             iniciando = False
@@ -417,7 +417,7 @@ err_:
         ' Reset clears the chart before the worker starts. The styling below runs on the UI thread
         ' while the worker is already running.
         graficoAct.Reset()
-        BGActivaReactiva = New ComponentModel.BackgroundWorker
+        BGActivaReactiva = New System.ComponentModel.BackgroundWorker
         BGActivaReactiva.RunWorkerAsync()
 
         graficoAct.ChartArea.PlotArea.Visible = True
@@ -437,7 +437,7 @@ error_act:
         On Error GoTo error_comp
         graficoComp.Reset()
 
-        BGComparador = New ComponentModel.BackgroundWorker
+        BGComparador = New System.ComponentModel.BackgroundWorker
         BGComparador.RunWorkerAsync()
 
         graficoComp.ChartArea.AxisX.GridMajor.Visible = True
@@ -459,7 +459,7 @@ error_comp:
         grafVal.Reset()
         grafFact.Reset()
 
-        BGSeparadas = New ComponentModel.BackgroundWorker
+        BGSeparadas = New System.ComponentModel.BackgroundWorker
         BGSeparadas.RunWorkerAsync()
 
         grafVal.ChartArea.AxisX.GridMajor.Visible = True

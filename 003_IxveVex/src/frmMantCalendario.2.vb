@@ -15,7 +15,7 @@ Partial Public Class frmMantCalendario
     Dim dt As DataTable
     Dim cmd As SqlCommand
     Dim da As SqlDataAdapter
-    Private Sub btnCargar_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub btnCargar_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnCargar.Click
         ' CARGAR CALENDARIO
         On Error GoTo button1_Click_Error
         Dim iDia As Integer
@@ -214,7 +214,7 @@ bton_Click_Error:
         Resume Next
 
     End Sub
-    Private Sub Primero_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Primero_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Primero.Click
         Try
             iMover = 0
             If dtMover.Rows.Count <> 0 Then
@@ -233,7 +233,7 @@ bton_Click_Error:
         End Try
     End Sub
 
-    Private Sub Ultimo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Ultimo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Ultimo.Click
         Try
             ' With no rows iMover becomes -1. The Count check below stops it from being used as an
             ' index.
@@ -252,7 +252,7 @@ bton_Click_Error:
         End Try
     End Sub
 
-    Private Sub Anterior_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Anterior_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Anterior.Click
         Try
             ' iMover is kept between 0 and the last row. Stepping past either end reloads the same
             ' type.
@@ -271,7 +271,7 @@ bton_Click_Error:
         End Try
     End Sub
 
-    Private Sub Siguiente_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Siguiente_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Siguiente.Click
         Try
             If iMover < dtMover.Rows.Count - 1 Then iMover += 1
             If dtMover.Rows.Count <> 0 Then
@@ -290,7 +290,7 @@ bton_Click_Error:
 
 
 
-    Private Sub pnl1_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+    Private Sub pnl1_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles pnl1.Paint
 
     End Sub
 

@@ -39,7 +39,7 @@ Partial Public Class frmMantCalendario
     ''' description contains, 166 for description from. Clicking the same button again finds its own
     ''' X and hides the grid.
     ''' </summary>
-    Private Sub BtnCodTipo_Click(sender As Object, e As EventArgs)
+    Private Sub BtnCodTipo_Click(sender As Object, e As EventArgs) Handles BtnCodTipo.Click
         Try
             '* Comprobar si el control está visible
             If gridBuscar.Visible = True And gridBuscar.Location.Y = 125 And gridBuscar.Location.X = 164 Then
@@ -73,7 +73,7 @@ Partial Public Class frmMantCalendario
         End Try
     End Sub
 
-    Private Sub BtnNomTipo1_Click(sender As Object, e As EventArgs)
+    Private Sub BtnNomTipo1_Click(sender As Object, e As EventArgs) Handles BtnNomTipo1.Click
         Try
             '* Comprobar si el control está visible
             If gridBuscar.Visible = True And gridBuscar.Location.Y = 125 And gridBuscar.Location.X = 165 Then
@@ -109,7 +109,7 @@ Partial Public Class frmMantCalendario
         End Try
     End Sub
 
-    Private Sub BtnNomTipo2_Click(sender As Object, e As EventArgs)
+    Private Sub BtnNomTipo2_Click(sender As Object, e As EventArgs) Handles BtnNomTipo2.Click
         Try
             '* Comprobar si el control está visible
             If gridBuscar.Visible = True And gridBuscar.Location.Y = 125 And gridBuscar.Location.X = 166 Then
@@ -145,7 +145,7 @@ Partial Public Class frmMantCalendario
         End Try
     End Sub
 
-    Private Sub gridBuscar_DoubleClick(sender As Object, e As EventArgs)
+    Private Sub gridBuscar_DoubleClick(sender As Object, e As EventArgs) Handles gridBuscar.DoubleClick
         Try
             ' Y = 125 is the position every lookup button uses; only then are the code and
             ' description copied from the current row.
@@ -161,7 +161,7 @@ Partial Public Class frmMantCalendario
         End Try
     End Sub
 
-    Private Sub frmMantCalendario_Load(sender As Object, e As EventArgs)
+    Private Sub frmMantCalendario_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' Resume Next makes Load continue with the next statement after any error, so later steps
         ' still run when an earlier one fails.
         On Error GoTo Error_Renamed
@@ -204,7 +204,7 @@ Error_Renamed:
         Resume Next
 
     End Sub
-    Private Sub Salir_Click(sender As Object, e As EventArgs)
+    Private Sub Salir_Click(sender As Object, e As EventArgs) Handles Salir.Click
         Try
             Me.Close()
         Catch ex As Exception

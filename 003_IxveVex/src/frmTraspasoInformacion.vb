@@ -80,7 +80,7 @@ L0:
                     linea.Append(Consulta.Columns(i).ColumnName & ";")
                 Next
                 ' Lines end with CR LF.
-                linea.Append(Chr$(13) & Chr$(10))
+                linea.Append(Chr(13) & Chr(10))
 
                 For i As Integer = 0 To Consulta.Rows.Count - 1
                     For j As Integer = 0 To Consulta.Columns.Count - 1
@@ -89,7 +89,7 @@ L0:
                         ' Dates and decimals are written in the current culture's format.
                         linea.Append(Consulta.Rows(i).Item(j).ToString.Replace(";", ",") & ";")
                     Next
-                    linea.Append(Chr$(13) & Chr$(10))
+                    linea.Append(Chr(13) & Chr(10))
                 Next
 
                 ' The whole file is built in one StringBuilder and written in a single call.
@@ -141,13 +141,13 @@ L0:
                 For i As Integer = 0 To Consulta.Columns.Count - 1
                     linea.Append(Consulta.Columns(i).ColumnName & ";")
                 Next
-                linea.Append(Chr$(13) & Chr$(10))
+                linea.Append(Chr(13) & Chr(10))
 
                 For i As Integer = 0 To Consulta.Rows.Count - 1
                     For j As Integer = 0 To Consulta.Columns.Count - 1
                         linea.Append(Consulta.Rows(i).Item(j).ToString.Replace(";", ",") & ";")
                     Next
-                    linea.Append(Chr$(13) & Chr$(10))
+                    linea.Append(Chr(13) & Chr(10))
                 Next
 
                 escritor.Write(linea.ToString)
@@ -220,13 +220,13 @@ L0:
                 For i As Integer = 0 To Consulta.Columns.Count - 1
                     linea.Append(Consulta.Columns(i).ColumnName & ";")
                 Next
-                linea.Append(Chr$(13) & Chr$(10))
+                linea.Append(Chr(13) & Chr(10))
 
                 For i As Integer = 0 To Consulta.Rows.Count - 1
                     For j As Integer = 0 To Consulta.Columns.Count - 1
                         linea.Append(Consulta.Rows(i).Item(j).ToString.Replace(";", ",") & ";")
                     Next
-                    linea.Append(Chr$(13) & Chr$(10))
+                    linea.Append(Chr(13) & Chr(10))
                 Next
 
                 escritor.Write(linea.ToString)

@@ -151,7 +151,7 @@ Partial Public Class SIPS
         End Try
     End Function
 
-    Private Sub cmbDist_KeyPress(sender As Object, e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub cmbDist_KeyPress(sender As Object, e As System.Windows.Forms.KeyPressEventArgs) Handles cmbRevDis.KeyPress
 
         ' Character 13 is Enter. Every other keystroke is discarded, so the combo cannot be typed
         ' into.

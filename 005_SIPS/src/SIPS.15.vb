@@ -43,7 +43,7 @@ Partial Public Class SIPS
         End Try
     End Sub
 
-    Private Sub cmbTar_KeyPress(sender As System.Object, e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub cmbTar_KeyPress(sender As System.Object, e As System.Windows.Forms.KeyPressEventArgs) Handles cmbRevTarifa.KeyPress
         ' Every key except Enter (13) is swallowed, so the combo text cannot be typed.
         If Asc(e.KeyChar) <> 13 Then
             e.Handled = True
@@ -81,6 +81,7 @@ Partial Public Class SIPS
     Private Sub cargarRevision()
         Try
             CargarRevisionBG.ReportProgress(0, "...Obteniendo información desde Energía...")
+            cargarDuplicados()
 
             Dim consulta As String = ""
             Dim parametros As New List(Of SqlParameter)

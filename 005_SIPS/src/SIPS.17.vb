@@ -45,7 +45,7 @@ Partial Public Class SIPS
         End If
     End Sub
 
-    Private Sub txtBuscar_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub txtBuscar_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtFiltroCUPS.KeyPress, txtFiltroCiudad.KeyPress, txtFiltroCP.KeyPress
         Try
             ' Character code 13 is Enter, which runs the search as if the button were clicked.
             If Asc(e.KeyChar) = 13 Then
@@ -56,7 +56,7 @@ Partial Public Class SIPS
         End Try
     End Sub
 
-    Private Sub txtBuscarV1_KeyPress(sender As Object, e As KeyPressEventArgs)
+    Private Sub txtBuscarV1_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtFiltroCUPSV1.KeyPress, txtFiltroCiudadV1.KeyPress, txtFiltroCPV1.KeyPress, txtFiltroNombreV1.KeyPress
         Try
             If Asc(e.KeyChar) = 13 Then
                 BuscarV1.PerformClick()

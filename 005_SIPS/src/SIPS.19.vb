@@ -48,7 +48,7 @@ Partial Public Class SIPS
                     lblPaginaV1.Text = "Página 0 de 0"
                     MessageBox.Show("No se han encontrado coincidencias", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
                     ' Unbinding stops the previous results from staying on screen.
-                    gridDatos.SetDataBinding(Nothing, "", True)
+                    gridDatosV1.SetDataBinding(Nothing, "", True)
                     bloquearTabTraspasoV1(False)
                     Exit Sub
                 End If

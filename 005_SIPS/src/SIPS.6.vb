@@ -71,6 +71,8 @@ Partial Public Class SIPS
 
             cargarComboProvincia()
 
+            cargarComboDistribuidoraRev()
+
 
             ' Cleared only after both combos are filled.
             arrancando = False

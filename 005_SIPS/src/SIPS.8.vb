@@ -215,7 +215,7 @@ Partial Public Class SIPS
 
             Try
 
-                Traspasar(asb)
+                TraspasarV1(asb)
 
             Catch ex As Exception
             End Try
@@ -452,7 +452,7 @@ Partial Public Class SIPS
         End Try
     End Sub
 
-    Private Sub ImportarExcelBGV1_ProgressChanged(sender As Object, e As System.ComponentModel.ProgressChangedEventArgs) Handles ImportarExcelBG.ProgressChanged
+    Private Sub ImportarExcelBGV1_ProgressChanged(sender As Object, e As System.ComponentModel.ProgressChangedEventArgs) Handles ImportarExcelBGV1.ProgressChanged
         pnlProgresoImportacionV1.Visible = True
     End Sub
 

@@ -1,4 +1,3 @@
-Imports c1 = C1.Win.C1TrueDBGrid
 Imports CL = Microsoft.VisualBasic.Collection
 Imports C1.C1Excel
 Imports System.Data.OleDb

@@ -1,6 +1,6 @@
 Imports System.Xml.Serialization
 
-Namespace IxveVex
+Namespace Global.IxveVex
 ''' <summary>
 ''' Root of the supplier-switch report. The constructor fills the header and the list, so a new
 ''' instance can be populated and serialized without null checks.

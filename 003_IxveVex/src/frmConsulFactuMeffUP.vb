@@ -1,0 +1,5 @@
+' Only this form's name survives: Sub Main opens it (see README), but the first commit holds no
+' source for it, so it opens empty with the title its name gives.
+Public Class frmConsulFactuMeffUP
+
+End Class

@@ -1,0 +1,185 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class frmExportaExcelLiquidacion
+    Inherits System.Windows.Forms.Form
+
+    'Form reemplaza a Dispose para limpiar la lista de componentes.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Requerido por el Diseñador de Windows Forms
+    Private components As System.ComponentModel.IContainer
+
+    'NOTA: el Diseñador de Windows Forms necesita el siguiente procedimiento
+    'Se puede modificar usando el Diseñador de Windows Forms.  
+    'No lo modifique con el editor de código.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.ToolBar = New System.Windows.Forms.ToolStrip()
+        Me.Exportar = New System.Windows.Forms.ToolStripButton()
+        Me.Salir = New System.Windows.Forms.ToolStripButton()
+        Me.Label9 = New System.Windows.Forms.Label()
+        Me.lblCliente = New System.Windows.Forms.Label()
+        Me.lblAño = New System.Windows.Forms.Label()
+        Me.lblMes = New System.Windows.Forms.Label()
+        Me.lblFactura = New System.Windows.Forms.Label()
+        Me.lblCierre = New System.Windows.Forms.Label()
+        Me.txtCliente = New System.Windows.Forms.TextBox()
+        Me.txtAño = New System.Windows.Forms.TextBox()
+        Me.txtMes = New System.Windows.Forms.TextBox()
+        Me.txtFactura = New System.Windows.Forms.TextBox()
+        Me.txtCierre = New System.Windows.Forms.TextBox()
+        Me.ToolBar.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'ToolBar
+        '
+        Me.ToolBar.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Exportar, Me.Salir})
+        Me.ToolBar.Location = New System.Drawing.Point(0, 0)
+        Me.ToolBar.Name = "ToolBar"
+        Me.ToolBar.Size = New System.Drawing.Size(520, 39)
+        Me.ToolBar.TabIndex = 0
+        '
+        'Exportar
+        '
+        Me.Exportar.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text
+        Me.Exportar.Name = "Exportar"
+        Me.Exportar.Size = New System.Drawing.Size(60, 36)
+        Me.Exportar.Text = "Exportar"
+        '
+        'Salir
+        '
+        Me.Salir.Alignment = System.Windows.Forms.ToolStripItemAlignment.Right
+        Me.Salir.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text
+        Me.Salir.Name = "Salir"
+        Me.Salir.Size = New System.Drawing.Size(60, 36)
+        Me.Salir.Text = "Salir"
+        '
+        'Label9
+        '
+        Me.Label9.AutoSize = True
+        Me.Label9.BackColor = System.Drawing.Color.AliceBlue
+        Me.Label9.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.Label9.Font = New System.Drawing.Font("Microsoft Sans Serif", 15.75!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label9.ForeColor = System.Drawing.Color.MidnightBlue
+        Me.Label9.Location = New System.Drawing.Point(12, 48)
+        Me.Label9.Name = "Label9"
+        Me.Label9.Text = "Exportar Liquidación a Excel"
+        '
+        'lblCliente
+        '
+        Me.lblCliente.AutoSize = True
+        Me.lblCliente.Location = New System.Drawing.Point(12, 90)
+        Me.lblCliente.Name = "lblCliente"
+        Me.lblCliente.Text = "Cliente"
+        '
+        'txtCliente
+        '
+        Me.txtCliente.Location = New System.Drawing.Point(12, 106)
+        Me.txtCliente.Name = "txtCliente"
+        Me.txtCliente.Size = New System.Drawing.Size(80, 20)
+        Me.txtCliente.TabIndex = 1
+        '
+        'lblAño
+        '
+        Me.lblAño.AutoSize = True
+        Me.lblAño.Location = New System.Drawing.Point(100, 90)
+        Me.lblAño.Name = "lblAño"
+        Me.lblAño.Text = "Año"
+        '
+        'txtAño
+        '
+        Me.txtAño.Location = New System.Drawing.Point(100, 106)
+        Me.txtAño.Name = "txtAño"
+        Me.txtAño.Size = New System.Drawing.Size(50, 20)
+        Me.txtAño.TabIndex = 2
+        '
+        'lblMes
+        '
+        Me.lblMes.AutoSize = True
+        Me.lblMes.Location = New System.Drawing.Point(158, 90)
+        Me.lblMes.Name = "lblMes"
+        Me.lblMes.Text = "Periodo"
+        '
+        'txtMes
+        '
+        Me.txtMes.Location = New System.Drawing.Point(158, 106)
+        Me.txtMes.Name = "txtMes"
+        Me.txtMes.Size = New System.Drawing.Size(50, 20)
+        Me.txtMes.TabIndex = 3
+        '
+        'lblFactura
+        '
+        Me.lblFactura.AutoSize = True
+        Me.lblFactura.Location = New System.Drawing.Point(216, 90)
+        Me.lblFactura.Name = "lblFactura"
+        Me.lblFactura.Text = "Factura"
+        '
+        'txtFactura
+        '
+        Me.txtFactura.Location = New System.Drawing.Point(216, 106)
+        Me.txtFactura.Name = "txtFactura"
+        Me.txtFactura.Size = New System.Drawing.Size(90, 20)
+        Me.txtFactura.TabIndex = 4
+        '
+        'lblCierre
+        '
+        Me.lblCierre.AutoSize = True
+        Me.lblCierre.Location = New System.Drawing.Point(314, 90)
+        Me.lblCierre.Name = "lblCierre"
+        Me.lblCierre.Text = "Cierre"
+        '
+        'txtCierre
+        '
+        Me.txtCierre.Location = New System.Drawing.Point(314, 106)
+        Me.txtCierre.Name = "txtCierre"
+        Me.txtCierre.Size = New System.Drawing.Size(90, 20)
+        Me.txtCierre.TabIndex = 5
+        '
+        'frmExportaExcelLiquidacion
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.ClientSize = New System.Drawing.Size(520, 140)
+        Me.Controls.Add(Me.lblCliente)
+        Me.Controls.Add(Me.lblAño)
+        Me.Controls.Add(Me.lblMes)
+        Me.Controls.Add(Me.lblFactura)
+        Me.Controls.Add(Me.lblCierre)
+        Me.Controls.Add(Me.txtCliente)
+        Me.Controls.Add(Me.txtAño)
+        Me.Controls.Add(Me.txtMes)
+        Me.Controls.Add(Me.txtFactura)
+        Me.Controls.Add(Me.txtCierre)
+        Me.Controls.Add(Me.Label9)
+        Me.Controls.Add(Me.ToolBar)
+        Me.Name = "frmExportaExcelLiquidacion"
+        Me.Text = "Exportar Liquidación a Excel"
+        Me.ToolBar.ResumeLayout(False)
+        Me.ToolBar.PerformLayout()
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+    Friend WithEvents ToolBar As System.Windows.Forms.ToolStrip
+    Friend WithEvents Exportar As System.Windows.Forms.ToolStripButton
+    Friend WithEvents Salir As System.Windows.Forms.ToolStripButton
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents lblCliente As System.Windows.Forms.Label
+    Friend WithEvents lblAño As System.Windows.Forms.Label
+    Friend WithEvents lblMes As System.Windows.Forms.Label
+    Friend WithEvents lblFactura As System.Windows.Forms.Label
+    Friend WithEvents lblCierre As System.Windows.Forms.Label
+    Friend WithEvents txtCliente As System.Windows.Forms.TextBox
+    Friend WithEvents txtAño As System.Windows.Forms.TextBox
+    Friend WithEvents txtMes As System.Windows.Forms.TextBox
+    Friend WithEvents txtFactura As System.Windows.Forms.TextBox
+    Friend WithEvents txtCierre As System.Windows.Forms.TextBox
+End Class

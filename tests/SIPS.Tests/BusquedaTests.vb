@@ -1,0 +1,259 @@
+Imports System.IO
+Imports System.Reflection
+Imports SIPS
+Imports FormSIPS = SIPS.SIPS
+
+' Datos (the INI settings) is shared by every SIPS form, so the SIPS tests run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' The SIPS form's own search, page, detail, export and transfer routines, run on a Hypertable stand-in store
+''' written here (three 46001 VALENCIA points, one 28001 MADRID point, 150 points in 46002).
+''' </summary>
+Public Class BusquedaTests
+    Implements IDisposable
+
+    Private Const Cups1 As String = "ES0021000000000001AB"
+    Private Const Cups3 As String = "ES0021000000000003EF"
+    Private Shared ReadOnly almacen As String = CrearAlmacen()
+    Private ReadOnly cultura As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+
+    ''' <summary>SIPS reads and writes dates the Spanish way (strToDate builds "dd-MM-yyyy").</summary>
+    Public Sub New()
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("es-ES")
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Threading.Thread.CurrentThread.CurrentCulture = cultura
+    End Sub
+
+    Private Shared Function CrearAlmacen() As String
+        Dim raiz As String = Path.Combine(Path.GetTempPath(), "sips-busqueda-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Path.Combine(raiz, "SIPS"))
+        Dim datos As New Text.StringBuilder
+        Dim punto = Sub(cups As String, cp As String, ciudad As String, provincia As String)
+                        For Each c In {"codigoPostalPS" & vbTab & cp, "municipioPS" & vbTab & ciudad, "codigoProvinciaPS" & vbTab & provincia,
+                                       "cpCiudad" & vbTab & cp & ciudad, "codigoTarifaATREnVigor" & vbTab & "2.0TD", "potenciasContratadasEnWP1" & vbTab & "3450"}
+                            datos.Append(cups & vbTab & c & vbLf)
+                        Next
+                    End Sub
+        punto(Cups1, "46001", "VALENCIA", "Valencia")
+        punto("ES0021000000000002CD", "46001", "VALENCIA", "Valencia")
+        punto(Cups3, "28001", "MADRID", "Madrid")
+        For n As Integer = 1 To 150
+            punto("ES0031" & n.ToString("000000000000") & "XY", "46002", "VALENCIA", "Valencia")
+        Next
+        File.WriteAllText(Path.Combine(raiz, "SIPS", "Datos.tsv"), datos.ToString)
+        File.WriteAllText(Path.Combine(raiz, "SIPS", "LOPD.tsv"), Cups1 & vbTab & "nombreTitular" & vbTab & "GARCIA PEREZ JUAN" & vbLf & Cups1 & vbTab & "nifTitular" & vbTab & "12345678Z" & vbLf)
+        Dim fin As String = Date.Today.AddDays(-10).ToString("yyyyMMdd")
+        File.WriteAllText(Path.Combine(raiz, "SIPS", "Consumos.tsv"), Cups1 & vbTab & "fechaInicio:" & fin & vbTab & Date.Today.AddDays(-40).ToString("yyyyMMdd") & vbLf &
+                          Cups1 & vbTab & "activa1:" & fin & vbTab & "123000" & vbLf)
+        Return raiz
+    End Function
+
+    ''' <summary>A SIPS form whose INI settings point at the store (or at another folder).</summary>
+    Private Shared Function Formulario(Optional carpeta As String = Nothing) As FormSIPS
+        Datos.server = If(carpeta, almacen)
+        Datos.nombreBD = "SIPS"
+        Return New FormSIPS()
+    End Function
+
+    Private Shared Function Llamar(f As FormSIPS, rutina As String, ParamArray argumentos() As Object) As Object
+        Return GetType(FormSIPS).GetMethod(rutina, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(f, argumentos)
+    End Function
+
+    Private Shared Function Campo(f As FormSIPS, nombre As String) As Object
+        Return GetType(FormSIPS).GetField(nombre, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(f)
+    End Function
+
+    ''' <summary>Runs a routine while a timer notes and closes each message box it shows.</summary>
+    Private Shared Function Mensajes(accion As Action) As List(Of String)
+        Dim textos As New List(Of String)
+        Using cierre As New Timer With {.Interval = 100}
+            AddHandler cierre.Tick, Sub()
+                                        For Each m As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.GetType().Name = "MessageBoxForm").ToList()
+                                            textos.Add(CStr(m.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(m)))
+                                            m.Close()
+                                        Next
+                                    End Sub
+            cierre.Start()
+            accion()
+        End Using
+        Return textos
+    End Function
+
+    <Fact>
+    Public Sub BuscaPorCodigoPostalYCiudadYMuestraLaPaginaConSusDatos()
+        Using f = Formulario()
+            f.txtFiltroCP.Text = "46001"
+            f.txtFiltroCiudad.Text = "Valencia"
+            Assert.Empty(Mensajes(Sub() Llamar(f, "cargarDatos")))
+            Assert.Equal(2, Campo(f, "conTotal"))
+            Llamar(f, "cargarPagina", f.toddo, 0, False)
+            Dim abonados = f.toddo.Paginas(0).Abonados
+            Assert.Equal({Cups1, "ES0021000000000002CD"}, abonados.Select(Function(a) a.CUPS).ToArray())
+            Assert.Equal("VALENCIA", abonados(0).municipioPS)
+            Assert.Equal(3450.0, abonados(0).potenciasContratadasEnWP1)
+            Assert.Same(abonados, f.gridDatos.DataSource)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub BuscaPorCupsEnteroOParcial()
+        Using f = Formulario()
+            f.txtFiltroCUPS.Text = Cups3
+            Llamar(f, "cargarDatos")
+            Assert.Equal({Cups3}, f.toddo.Paginas(0).Abonados.Select(Function(a) a.CUPS).ToArray())
+            f.txtFiltroCUPS.Text = "03ef"
+            Llamar(f, "cargarDatos")
+            Assert.Equal({Cups3}, f.toddo.Paginas(0).Abonados.Select(Function(a) a.CUPS).ToArray())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PaginaDeCienEnCienYAvanzaHastaLaUltima()
+        Using f = Formulario()
+            f.txtFiltroCP.Text = "46002"
+            Llamar(f, "cargarDatos")
+            Assert.Equal({100, 50}, f.toddo.Paginas.Select(Function(p) p.Abonados.Count).ToArray())
+            f.paginaMostrada = 0
+            Llamar(f, "btnSiguiente_Click", Nothing, EventArgs.Empty)
+            Llamar(f, "btnSiguiente_Click", Nothing, EventArgs.Empty)
+            Assert.Equal(1, f.paginaMostrada)
+            Assert.Equal("Página 2 de 2", f.lblPagina.Text)
+            Assert.Same(f.toddo.Paginas(1).Abonados, f.gridDatos.DataSource)
+            Assert.Equal("46002", f.toddo.Paginas(1).Abonados(49).codigoPostalPS)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LosTextosGuiaDeLosFiltrosVaciosNoFiltranYVuelvenAlSalir()
+        Using f = Formulario()
+            Llamar(f, "cargarDatos")
+            Assert.Empty(f.toddo.Paginas(0).Abonados)
+            Llamar(f, "txtFiltro_GotFocus", f.txtFiltroCP, EventArgs.Empty)
+            Assert.Equal("", f.txtFiltroCP.Text)
+            Llamar(f, "txtFiltro_LostFocus", f.txtFiltroCP, EventArgs.Empty)
+            Assert.Equal("CP...", f.txtFiltroCP.Text)
+            Assert.Equal(Color.Gray, f.txtFiltroCP.ForeColor)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LaConfiguracionLimitaLosResultados()
+        Using f = Formulario()
+            f.txtNResultados.Text = "7"
+            Llamar(f, "btnGuardarConfigurar_Click", Nothing, EventArgs.Empty)
+            f.txtFiltroCP.Text = "46002"
+            Llamar(f, "cargarDatos")
+            Assert.Equal(7, Campo(f, "conTotal"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ElDobleClicMuestraElDetalleYLosConsumos()
+        Using f = Formulario()
+            f.txtFiltroCUPS.Text = Cups1
+            Llamar(f, "cargarDatos")
+            Llamar(f, "cargarPagina", f.toddo, 0, False)
+            f.gridDatos.Bookmark = 0
+            Assert.Empty(Mensajes(Sub() Llamar(f, "gridDatos_DoubleClick", Nothing, Nothing)))
+            Assert.Equal(Cups1, f.txtCUPSDet.Text)
+            Assert.Equal("VALENCIA", f.txtPoblacionSum.Text)
+            Dim lecturas = CType(f.gridConsumos1.DataSource, List(Of FormSIPS.Lectura))
+            Assert.Equal(123.0, lecturas.Single().activa1)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LaBusquedaLopdPorNombreTraeLosDatosDelTitular()
+        Using f = Formulario()
+            f.txtFiltroNombreV1.Text = "garcia"
+            Llamar(f, "cargarDatosV1")
+            Llamar(f, "cargarPaginaV1", f.toddoV1, 0, False)
+            f.gridDatosV1.Bookmark = 0
+            Llamar(f, "gridDatosV1_DoubleClick", Nothing, Nothing)
+            Assert.Equal(Cups1, f.txtCUPSDetV1.Text)
+            Assert.Equal("GARCIA PEREZ JUAN", f.txtNombre.Text)
+            Assert.Equal("12345678Z", f.txtDNI.Text)
+            Assert.Equal("46001", f.toddoV1.Paginas(0).Abonados(0).codigoPostalPS)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ElTraspasoLopdTomaElPuntoDeLaBusquedaLopd()
+        Using f = Formulario()
+            f.txtFiltroCUPS.Text = Cups3
+            Llamar(f, "cargarDatos")
+            f.txtFiltroNombreV1.Text = "garcia"
+            Llamar(f, "cargarDatosV1")
+            Dim busqueda = f.toddo
+            ' The point is found among the LOPD results; writing it to SIGE then fails here (no SQL Server).
+            Dim textos = Mensajes(Sub() Llamar(f, "TraspasarCupV1", Cups1))
+            Assert.DoesNotContain("No se ha encontrado el CUPS", Assert.Single(textos))
+            Assert.Same(busqueda, f.toddo)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ExportaLaInformacionGeneralAExcel()
+        Using f = Formulario()
+            f.txtFiltroCP.Text = "46001"
+            f.txtFiltroCiudad.Text = "VALENCIA"
+            Llamar(f, "cargarDatos")
+            Dim carpeta As String = Datos.AppPath(True) & "ExportacionesSIPS"
+            Dim antes As String() = If(Directory.Exists(carpeta), Directory.GetFiles(carpeta), New String() {})
+            ' The export ends by opening the file, which this machine cannot do, and says so in a message box.
+            Mensajes(Sub() Llamar(f, "ExportarInfoExcel"))
+            Dim fichero As String = Directory.GetFiles(carpeta, "*.xlsx").Except(antes).Single()
+            Using libro As New ClosedXML.Excel.XLWorkbook(fichero)
+                Dim usadas = libro.Worksheet(1).CellsUsed().Select(Function(c) c.GetString()).ToList()
+                Assert.Contains(Cups1, usadas)
+                Assert.Contains("123", usadas)
+            End Using
+            File.Delete(fichero)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LaRevisionSeExportaEnHtmlYPdfMarcandoLasDiferencias()
+        Using f = Formulario()
+            Dim sips As New AbonadoRev With {.CUPS = Cups1, .Origen = "SIPS"}
+            f.todoRev = New TodoRev With {.Paginas = New List(Of PaginaRev) From {New PaginaRev With {.nPagina = 1, .Abonados = New List(Of AbonadoRev) From {sips}}}}
+            Llamar(f, "cargarPaginaRev", f.todoRev, 0, True)
+            f.todoRev.Paginas(0).Abonados.Add(New AbonadoRev With {.CUPS = Cups1, .Origen = "Energía", .municipioPS = "VALENCIA", .codigoTarifaATREnVigor = "3.0TD", .distintoTarifa = True})
+            Dim html As String = Path.Combine(almacen, "revision.html"), pdf As String = Path.Combine(almacen, "revision.pdf")
+            Llamar(f, "exportarRevision", html)
+            Llamar(f, "exportarRevision", pdf)
+            Assert.Contains("<td>2.0TD</td>", File.ReadAllText(html))
+            Assert.Contains("<td style=""background:tomato"">3.0TD</td>", File.ReadAllText(html))
+            Dim texto As String = File.ReadAllText(pdf, Text.Encoding.GetEncoding("iso-8859-1"))
+            Assert.StartsWith("%PDF-1.4", texto)
+            Assert.Contains(Cups1 & "   SIPS ", texto)
+            Assert.Contains(Cups1 & "   Energía ", texto)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SinSipsAlcanzableLaBusquedaLoDice()
+        Using f = Formulario(Path.Combine(almacen, "no-existe"))
+            f.txtFiltroCP.Text = "46001"
+            Dim textos = Mensajes(Sub() Llamar(f, "cargarDatos"))
+            Assert.Contains("no-existe", Assert.Single(textos))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SinSigeElTraspasoDeConsumosQuedaAnotadoComoError()
+        Using f = Formulario()
+            f.dtLog = New DataTable
+            f.dtLog.Columns.Add("RESULTADO")
+            f.dtLog.Rows.Add()
+            f.iLogTraspaso = 0
+            Llamar(f, "TraspasarConsumosAltas", Cups1, 7, "20", True)
+            Assert.StartsWith("Error", CStr(f.dtLog.Rows(0)("RESULTADO")))
+            Assert.False(CBool(Campo(f, "traspasadoEste")))
+        End Using
+    End Sub
+
+End Class
