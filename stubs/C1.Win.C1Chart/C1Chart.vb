@@ -256,6 +256,15 @@ Namespace C1.Win.C1Chart
                             g.DrawString(vl.Text.TrimStart(ChrW(13), ChrW(10)), Font, b, x - g.MeasureString(vl.Text.Trim(), Font).Width / 2, plot.Bottom + 2)
                         End Using
                     Next
+                ElseIf series.Count > 0 AndAlso table IsNot Nothing AndAlso table.Columns.Contains(series(0).X.DataField) AndAlso
+                       (table.Columns(series(0).X.DataField).DataType Is GetType(String) OrElse table.Columns(series(0).X.DataField).DataType Is GetType(Date)) Then
+                    ' Text or date X values: each row's value under its position, thinned out so they don't overlap.
+                    Dim stepRows As Integer = Math.Max(1, CInt(Math.Ceiling(table.Rows.Count / Math.Max(1, plot.Width / 70))))
+                    For i As Integer = 0 To table.Rows.Count - 1 Step stepRows
+                        If i < xMin OrElse i > xMax Then Continue For
+                        Dim text As String = Convert.ToString(table.Rows(i)(series(0).X.DataField))
+                        g.DrawString(text, Font, textBrush, toX(i) - g.MeasureString(text, Font).Width / 2, plot.Bottom + 2)
+                    Next
                 Else
                     For i As Integer = 0 To 5
                         Dim v As Double = xMin + (xMax - xMin) * i / 5

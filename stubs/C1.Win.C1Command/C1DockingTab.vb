@@ -34,6 +34,16 @@ Namespace C1.Win.C1Command
         Public Property VisualStyle As VisualStyle
         Public Property VisualStyleBase As VisualStyle
 
+        ''' <summary>An index past the pages (a designer may keep the one of a removed page) leaves the selection as it is.</summary>
+        Public Shadows Property SelectedIndex As Integer
+            Get
+                Return MyBase.SelectedIndex
+            End Get
+            Set(value As Integer)
+                If value < TabPages.Count Then MyBase.SelectedIndex = value
+            End Set
+        End Property
+
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit
         End Sub
 

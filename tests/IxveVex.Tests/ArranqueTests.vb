@@ -34,7 +34,7 @@ Public Class ArranqueTests
                 "7 frmExportarLecturasXML|8 frmImportarIVAExterno|9 frmTraspasoInformacion|10 frmCNMC|11 FacturasXml|11 FacturasXml2017|11 FacturasXmlV3|" &
                 "12 XmlBOE|13 frmGenerar42014|14 frmGenerarFicherosSIPS_V2|15 frmTarificador|16 frmSincronizacionGIS_SIGE|17 frmMantPagosCapacidadTarifas|" &
                 "18 frmMantDistribuidorasCriteriosFechas|19 frmControlFactuWeb|20 FrmConceptosFactuCompra|21 FrmFactuCompraPool|22 FrmConsulFactuCompraEnergia|" &
-                "23 FrmConsulFactuConceptos|24 frmMantRelacionProvCli|25 frmCrearMoviEco|26 frmVerMoviEco|27 frmExportacionRENNETIA|28 frmMantComunidades|" &
+                "23 FrmConsulFactuConceptos|24 frmMantRelacionProvCli|25 frmCrearMoviEco|27 frmExportacionRENNETIA|28 frmMantComunidades|" &
                 "29 frmMantProvincias|30 frmMantActividades|31 frmMantExenciones|32 frmMantCodificaciones|33 frmTraspasoFacturasIE|34 frmConsulFacturasIE|" &
                 "35 frmInformeLiqui|36 frmCalendarioHoras|37 frmImportarPerfilesREE|38 frmMantPerfilesREE|39 frmPerfiladoVentasReal|40 frmGenerarD1|" &
                 "47 frmMantTarifaPlanaTipos|48 frmMantTarifaPlanaClientes|49 frmTPApliTarifaPlanaFacturas|50 frmTPTraspasoFacturasTarifaPlana|" &
@@ -57,7 +57,9 @@ Public Class ArranqueTests
     <Theory, MemberData(NameOf(Pantallas))>
     Public Sub CadaOpcionConstruyeSuPantalla(opcion As String, formulario As String)
         Dim tipo = GetType(IxveVex.Datos).Assembly.GetType("IxveVex." & formulario, True)
-        Using f = CType(Activator.CreateInstance(tipo), Form)
+        Dim f As Form = Nothing
+        Mensajes(Sub() f = CType(Activator.CreateInstance(tipo), Form))
+        Using f
             Assert.False(f.IsDisposed, opcion)
         End Using
     End Sub

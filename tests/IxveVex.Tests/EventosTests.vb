@@ -1,5 +1,4 @@
 Imports System.Reflection
-Imports System.Threading
 
 ''' <summary>Events joined to their handlers (issue 13), raised on the constructed forms as the controls raise them.</summary>
 Public Class EventosTests
@@ -8,29 +7,6 @@ Public Class EventosTests
     Private Shared Sub Lanzar(control As Object, evento As String, args As EventArgs)
         control.GetType().GetMethod("On" & evento, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {args.GetType()}, Nothing).Invoke(control, {args})
     End Sub
-
-    ''' <summary>Runs accion and returns the texts of the message boxes it showed, closing each one.</summary>
-    Private Shared Function Mensajes(accion As Action) As List(Of String)
-        Dim textos As New List(Of String)
-        Dim fin As New ManualResetEvent(False)
-        Dim vigilante As New Thread(
-            Sub()
-                Do
-                    For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-                        Dim texto = Lanzador.Describir(f)
-                        If texto.StartsWith("MSG ") AndAlso Not textos.Contains(texto) Then
-                            textos.Add(texto)
-                            f.BeginInvoke(New MethodInvoker(AddressOf f.Close))
-                        End If
-                    Next
-                Loop Until fin.WaitOne(100)
-            End Sub) With {.IsBackground = True}
-        vigilante.Start()
-        accion()
-        fin.Set()
-        vigilante.Join()
-        Return textos
-    End Function
 
     <Fact>
     Public Sub GenerarD1_FechaDesdeSoloAdmiteCifrasYBarra()
@@ -48,6 +24,7 @@ Public Class EventosTests
     <Fact>
     Public Sub Grafica_AcercarYVerCompletoCambianLaEscala()
         Using f As New IxveVex.frmGrafica
+            f.tabControl.SelectedTab = f.tabGeneral
             Dim barra = f.graficoAct.ChartArea.AxisX.ScrollBar
             Lanzar(f.btnAcercar, "Click", EventArgs.Empty)
             Assert.Equal(0.5, barra.Scale)
@@ -60,7 +37,10 @@ Public Class EventosTests
 
     <Fact>
     Public Sub ControlFactuWeb_EnviarSinFilasPideSeleccionarlas()
-        Using f As New IxveVex.frmControlFactuWeb
+        ' Without a database the form's set-up already shows its error, so it is built among message boxes too.
+        Dim f As IxveVex.frmControlFactuWeb = Nothing
+        Mensajes(Sub() f = New IxveVex.frmControlFactuWeb)
+        Using f
             Dim textos = Mensajes(Sub() Lanzar(f.Enviar, "Click", EventArgs.Empty))
             Assert.Equal({"MSG Debe seleccionar algún Registro"}, textos)
         End Using

@@ -1,4 +1,8 @@
 Imports System.Reflection
+Imports System.Threading
+
+' The forms share Datos' globals and Mono's drawing is not safe across threads: tests run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
 ''' Test helper: started as "IxveVex.Tests.exe company----user----option----C|D|G----data", it runs
@@ -9,7 +13,7 @@ Public Module Lanzador
 
     <STAThread>
     Public Sub Main()
-        Dim vigilante As New Timer With {.Interval = 200}
+        Dim vigilante As New System.Windows.Forms.Timer With {.Interval = 200}
         AddHandler vigilante.Tick, AddressOf Vigilar
         vigilante.Start()
         IxveVex.Datos.Main()
@@ -31,6 +35,30 @@ Public Module Lanzador
         Dim texto = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
         If texto IsNot Nothing Then Return "MSG " & CStr(texto.GetValue(f))
         Return "FORM " & f.GetType().Name & " " & f.Text
+    End Function
+
+    ''' <summary>Runs accion and returns the texts of the message boxes it showed, closing each one.</summary>
+    Public Function Mensajes(accion As Action) As List(Of String)
+        Dim textos As New List(Of String)
+        Dim cerrados As New HashSet(Of Form)
+        Dim fin As New ManualResetEvent(False)
+        Dim vigilante As New Thread(
+            Sub()
+                Do
+                    For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+                        Dim texto = Describir(f)
+                        If texto.StartsWith("MSG ") AndAlso cerrados.Add(f) Then
+                            textos.Add(texto)
+                            f.BeginInvoke(New MethodInvoker(AddressOf f.Close))
+                        End If
+                    Next
+                Loop Until fin.WaitOne(100)
+            End Sub) With {.IsBackground = True}
+        vigilante.Start()
+        accion()
+        fin.Set()
+        vigilante.Join()
+        Return textos
     End Function
 
 End Module

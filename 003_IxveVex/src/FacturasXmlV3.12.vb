@@ -1,0 +1,34 @@
+Imports System.Xml.Serialization
+
+Partial Public Class FacturasXmlV3
+    Inherits System.Windows.Forms.Form
+
+    ''' <summary>
+    ''' Processes the files listed in the grid (see ProcesoFicherosF1): readings to LECTURAS, the
+    ''' invoice marked Procesado, the file filed. A file is processed only while it still reads
+    ''' as IxveVex.FacturacionV3.MensajeFacturacion.
+    ''' </summary>
+    Public Sub ProcesaFicheroXML()
+        Try
+            If gridDatos.DataSource.Rows.count <> 0 Then
+                ProcesarFicherosF1(gridDatos.DataSource, AddressOf LeerLecturaElectricidad, AddressOf EsFicheroDeEstaVersion,
+                                   Function(r) New Integer() {NoGrabarLectura(CodigoEmpresa, r("Nombre Fichero").ToString, r("CUPS").ToString), NoCompararFecha(CodigoEmpresa, r("Nombre Fichero").ToString, r("CUPS").ToString), NoCompararLectura(CodigoEmpresa, r("Nombre Fichero").ToString, r("CUPS").ToString)}, False)
+                Me.CargaGrid()
+                MessageBox.Show("Proceso Completado", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1)
+            Else
+                MessageBox.Show("No hay ficheros para procesar en el grid", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
+            End If
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, "Welnerio")
+        End Try
+    End Sub
+
+    Private Function EsFicheroDeEstaVersion(ByVal xml As String) As Boolean
+        Try
+            Return New XmlHelper().Deserialize(New XmlSerializer(GetType(Global.IxveVex.FacturacionV3.MensajeFacturacion)), xml) IsNot Nothing
+        Catch ex As Exception
+            Return False
+        End Try
+    End Function
+
+End Class
