@@ -39,6 +39,7 @@ sealed class Plataforma : IDisposable
                 var (estado, texto) = Responder(peticion);
                 byte[] datos = Encoding.UTF8.GetBytes(texto);
                 ctx.Response.StatusCode = estado;
+                ctx.Response.KeepAlive = false;
                 ctx.Response.ContentType = "application/json";
                 ctx.Response.OutputStream.Write(datos, 0, datos.Length);
                 ctx.Response.Close();
