@@ -274,7 +274,7 @@ Partial Class SIPS
         Me.cmbFiltroDistribuidora.ForeColor = System.Drawing.Color.Gray
         Me.cmbFiltroDistribuidora.FormattingEnabled = True
         Me.cmbFiltroDistribuidora.IntegralHeight = False
-        Me.cmbFiltroDistribuidora.Items.AddRange(New Object() {"Distribuidora...", "E-DISTRIBUCION REDES DIGITALES, S.L.U.", "I-DE REDES ELECTRICAS INTELIGENTES, S.A.U.", "UFD DISTRIBUCION ELECTRICIDAD, S.A.", "E-REDES DISTRIBUCION ELECTRICA, S.L.U.", "VIESGO DISTRIBUCION ELECTRICA, S.L."})
+        Me.cmbFiltroDistribuidora.Items.AddRange(New Object() {"Distribuidora..."})
         Me.cmbFiltroDistribuidora.Location = New System.Drawing.Point(171, 5)
         Me.cmbFiltroDistribuidora.Name = "cmbFiltroDistribuidora"
         Me.cmbFiltroDistribuidora.Size = New System.Drawing.Size(254, 22)

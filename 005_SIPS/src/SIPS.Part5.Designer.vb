@@ -4,7 +4,7 @@ Partial Class SIPS
     'Final de InitializeComponent: resto de los filtros de Búsqueda LOPD, diálogos, barra, menú, procesos en segundo plano y el formulario.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponentPart5()
-        Me.cmbFiltroDistribuidoraV1.Items.AddRange(New Object() {"Distribuidora...", "E-DISTRIBUCION REDES DIGITALES, S.L.U.", "I-DE REDES ELECTRICAS INTELIGENTES, S.A.U.", "UFD DISTRIBUCION ELECTRICIDAD, S.A.", "E-REDES DISTRIBUCION ELECTRICA, S.L.U.", "VIESGO DISTRIBUCION ELECTRICA, S.L."})
+        Me.cmbFiltroDistribuidoraV1.Items.AddRange(New Object() {"Distribuidora..."})
         Me.cmbFiltroDistribuidoraV1.Location = New System.Drawing.Point(171, 5)
         Me.cmbFiltroDistribuidoraV1.Name = "cmbFiltroDistribuidoraV1"
         Me.cmbFiltroDistribuidoraV1.Size = New System.Drawing.Size(185, 22)
