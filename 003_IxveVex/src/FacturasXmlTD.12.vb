@@ -4,15 +4,16 @@ Partial Public Class FacturasXmlTD
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' Processes the files listed in the grid (see ProcesoFicherosF1): readings to LECTURAS, the
-    ''' invoice marked Procesado, the file filed. A file is processed only while it still reads
+    ''' Processes the files listed in the grid with the gas screen's steps (see ProcesoFicherosF1),
+    ''' using this screen's settings, tariff lookup and first-reading store. A file is processed
+    ''' only while it still reads
     ''' as IxveVex.FacturacionTD.MensajeFacturacion.
     ''' </summary>
     Public Sub ProcesaFicheroXML()
         Try
             If gridDatos.DataSource.Rows.count <> 0 Then
-                ProcesarFicherosF1(gridDatos.DataSource, AddressOf LeerLecturaElectricidad, AddressOf EsFicheroDeEstaVersion,
-                                   Function(r) New Integer() {NoGrabarLectura(CodigoEmpresa, r("Nombre Fichero").ToString, r("CUPS").ToString), NoCompararFecha(CodigoEmpresa, r("Nombre Fichero").ToString, r("CUPS").ToString), NoCompararLectura(CodigoEmpresa, r("Nombre Fichero").ToString, r("CUPS").ToString)}, False)
+                ProcesarFicherosF1(gridDatos.DataSource, AddressOf LeerLecturaElectricidad, AddressOf EsFicheroDeEstaVersion, AddressOf AjustesFila,
+                                   Function(c) getTarifaXML(c.ToString, False), Sub(t, r) GrabarLecturasIniciales(t, r("Nombre Fichero").ToString, r("CUPS").ToString), False)
                 Me.CargaGrid()
                 MessageBox.Show("Proceso Completado", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1)
             Else
@@ -29,6 +30,19 @@ Partial Public Class FacturasXmlTD
         Catch ex As Exception
             Return False
         End Try
+    End Function
+
+    ''' <summary>This screen's settings for one grid row, as ProcesarFicherosF1 reads them.</summary>
+    Private Function AjustesFila(ByVal r As DataRow) As AjustesF1
+        Dim a As New AjustesF1
+        Dim nombre As String = r("Nombre Fichero").ToString
+        Dim cups As String = r("CUPS").ToString
+        a.NoGrabarLectura = NoGrabarLectura(CodigoEmpresa, nombre, cups)
+        a.NoCompararFecha = NoCompararFecha(CodigoEmpresa, nombre, cups)
+        a.NoCompararLectura = NoCompararLectura(CodigoEmpresa, nombre, cups)
+        a.CrearContador = CrearContador(CodigoEmpresa)
+        a.AltasDirectas = AltasDirectas(CodigoEmpresa, nombre, cups)
+        Return a
     End Function
 
 End Class

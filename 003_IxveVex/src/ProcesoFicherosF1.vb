@@ -5,21 +5,53 @@ Imports System.Xml
 
 ''' <summary>
 ''' The processing step of the invoice XML screens (FacturasXml, FacturasXml2017, FacturasXmlTD,
-''' FacturasXmlV3 and FacturasXml_2017_GAS), after FacturasXml_GAS.ProcesaFicheroXML: rows in state
-''' Rechazado are filed under Rechazados; open rows whose incident is not 1, 2 or 3 get their meter
-''' reading written to LECTURAS (unless NoGrabarLectura is set or the incident is 10), with the same
-''' checks against the customer's last reading (incident 5, waived by NoCompararFecha and
-''' NoCompararLectura) and incident 4 when the customer has no reading yet; the incident is stored,
-''' the invoice is marked Procesado and the file is filed under Aceptados. Each screen first checks
-''' that the file still reads as its own version's message.
+''' FacturasXmlV3 and FacturasXml_2017_GAS), after FacturasXml_GAS.ProcesaFicheroXML. Rows in
+''' state Rechazado are filed under Rechazados. Open rows whose incident is not 1, 2 or 3 are
+''' processed: an invoice without meters (an electricity OtrasFacturas, a gas factura without
+''' listamedidores) is stored in FacturasVariosXML with one FacturasVariosLineasXML row per
+''' concept and filed under FacturasVariosXML\Aceptados. An invoice with meters gets, in the gas
+''' routine's order: the Contadores row (CrearContador), the canon of the gas concepts
+''' (CanonFinca and Abonados.canon, gas screen only), the checks against the customer's last
+''' reading (incidents 4, 5, 12), the checks 7 (no IVA), 8 (meter serial), 11 (short two-month
+''' period) and 13 (tariff), the incident stored in FacturasXML, the reading written to LECTURAS
+''' for normal (N) invoices, the ControlClientesDFacturas row, the Procesado mark and the file
+''' filed under Aceptados. Each screen first checks that the file still reads as its own
+''' version's message.
 ''' </summary>
 Public Module ProcesoFicherosF1
 
-    ''' <summary>One invoice's key and its meter reading, by period P1 to P6 (index 1 to 6).</summary>
+    ''' <summary>One concept line of an invoice.</summary>
+    Public Class ConceptoF1
+        Public Codigo As String = ""
+        Public Descripcion As String = ""
+        Public Unidades As Double
+        Public Importe As Double
+        Public Porcentaje As Double
+    End Class
+
+    ''' <summary>One invoice's key, its totals and its meter reading, by period P1 to P6 (index 1 to 6).</summary>
     Public Class LecturaFicheroF1
         Public NumFactura As String = ""
         Public CodEmisora As String = ""
+        Public CodDestino As String = ""
+        Public TipoFichero As String = ""
         Public PseudoFactura As String = ""
+        Public Cups As String = ""
+        Public FechaFactura As Date
+        Public ClaseFact As String = "N"
+        Public TipoFactura As String = ""
+        Public Tarifa As String = ""
+        Public Remesa As String = ""
+        Public ImporteTotal, BaseImponible, CuotaIva As Double
+        Public Iva As Integer
+        Public SinMedidas As Boolean
+        Public TipoAparato As String = ""
+        Public TipoLectura As String = ""
+        Public NumSerieAparato As String = ""
+        Public NumSerieContador As String = ""
+        Public Conceptos As New List(Of ConceptoF1)
+        Public ImporteCanon As Double
+        Public FechaDesdeCanon, FechaHastaCanon As Date
         Public FechaDesde As Date
         Public FechaHasta As Date
         Public ConLecturas As Boolean
@@ -29,24 +61,70 @@ Public Module ProcesoFicherosF1
         Public Maximetro(6) As Double
     End Class
 
+    ''' <summary>The company and screen settings the gas routine reads, for one grid row.</summary>
+    Public Class AjustesF1
+        Public NoGrabarLectura, NoCompararFecha, NoCompararLectura, CrearContador, AltasDirectas As Integer
+    End Class
+
     ''' <summary>
-    ''' Reads an electricity F1 message: the invoice whose NumeroFactura is numFactura (the first
-    ''' FacturaATR when empty or not found), the sender from the header, and every Integrador of its
-    ''' Medidas: AE active, R1 reactive, AS exported energy, PM maximeter. The period is the last
-    ''' digit of CodigoPeriodo (a single-period code ending in 0 is P1).
+    ''' Reads an electricity F1 message: the FacturaATR or OtrasFacturas whose NumeroFactura is
+    ''' numFactura (the first one when empty or not found), the sender, receiver and process from
+    ''' the header, the invoice's CUPS, date, type, tariff, remittance, total and IVA, its meters
+    ''' (the first Aparato's Tipo and NumeroSerie; the serial of the one read last) and every
+    ''' Integrador of its Medidas: AE active, R1 reactive, AS exported energy, PM maximeter. The
+    ''' period is the last digit of CodigoPeriodo (a single-period code ending in 0 is P1). An
+    ''' OtrasFacturas has no meters; its Concepto elements become the concept lines.
     ''' </summary>
-    Public Function LeerLecturaElectricidad(ByVal xml As String, ByVal numFactura As String) As LecturaFicheroF1
+    Public Function LeerLecturaElectricidad(ByVal xml As String, ByVal numFactura As String, ByVal pseudoFactura As String) As LecturaFicheroF1
         Dim doc As New XmlDocument
         doc.XmlResolver = Nothing
         doc.LoadXml(xml)
         Dim l As New LecturaFicheroF1
         l.CodEmisora = TextoF1(doc.DocumentElement, ".//*[local-name()='CodigoREEEmpresaEmisora']")
-        Dim facturas As XmlNodeList = doc.SelectNodes("//*[local-name()='FacturaATR']")
+        l.CodDestino = TextoF1(doc.DocumentElement, ".//*[local-name()='CodigoREEEmpresaDestino']")
+        l.TipoFichero = TextoF1(doc.DocumentElement, ".//*[local-name()='CodigoDelProceso']")
+        Dim facturas As XmlNodeList = doc.SelectNodes("//*[local-name()='FacturaATR' or local-name()='OtrasFacturas']")
         Dim factura As XmlNode = If(facturas.Count > 0, facturas(0), doc.DocumentElement)
         For Each f As XmlNode In facturas
-            If numFactura <> "" AndAlso TextoF1(f, ".//*[local-name()='NumeroFactura']") = numFactura Then factura = f
+            If numFactura <> "" AndAlso TextoF1(f, ".//*[local-name()='NumeroFactura']") = numFactura Then factura = f : Exit For
         Next
         l.NumFactura = TextoF1(factura, ".//*[local-name()='NumeroFactura']")
+        l.Cups = TextoF1(factura, ".//*[local-name()='CUPS']")
+        l.FechaFactura = FechaF1(TextoF1(factura, ".//*[local-name()='FechaFactura']"))
+        l.ClaseFact = TextoF1(factura, ".//*[local-name()='DatosGeneralesFactura']/*[local-name()='TipoFactura']")
+        l.TipoFactura = l.ClaseFact
+        l.Tarifa = TextoF1(factura, ".//*[local-name()='TarifaATRFact']")
+        l.Remesa = TextoF1(factura, ".//*[local-name()='IdRemesa']")
+        l.ImporteTotal = NumeroF1(TextoF1(factura, ".//*[local-name()='ImporteTotalFactura']"))
+        Dim iva As XmlNode = factura.SelectSingleNode(".//*[local-name()='IVA']")
+        If iva IsNot Nothing Then
+            l.BaseImponible = NumeroF1(TextoF1(iva, "*[local-name()='BaseImponible']"))
+            l.Iva = CInt(NumeroF1(TextoF1(iva, "*[local-name()='PorcentajeAplicado']")))
+            l.CuotaIva = NumeroF1(TextoF1(iva, "*[local-name()='Importe']"))
+        End If
+        l.SinMedidas = factura.LocalName = "OtrasFacturas"
+        For Each concepto As XmlNode In factura.SelectNodes(".//*[local-name()='Concepto']")
+            Dim c As New ConceptoF1
+            c.Codigo = TextoF1(concepto, "*[local-name()='TipoConcepto']")
+            c.Descripcion = c.Codigo
+            c.Unidades = NumeroF1(TextoF1(concepto, "*[local-name()='UnidadesConcepto']"))
+            c.Importe = NumeroF1(TextoF1(concepto, "*[local-name()='ImporteTotalConcepto']"))
+            l.Conceptos.Add(c)
+        Next
+        Dim ultimaLectura As Date = Date.MinValue
+        For Each aparato As XmlNode In factura.SelectNodes(".//*[local-name()='Aparato']")
+            If l.TipoAparato = "" AndAlso l.NumSerieAparato = "" Then
+                l.TipoAparato = TextoF1(aparato, "*[local-name()='Tipo']")
+                l.NumSerieAparato = TextoF1(aparato, "*[local-name()='NumeroSerie']")
+                l.NumSerieContador = l.NumSerieAparato
+            End If
+            For Each fecha As XmlNode In aparato.SelectNodes(".//*[local-name()='LecturaHasta']/*[local-name()='FechaHora']")
+                If FechaF1(fecha.InnerText.Trim()) > ultimaLectura Then
+                    ultimaLectura = FechaF1(fecha.InnerText.Trim())
+                    l.NumSerieContador = TextoF1(aparato, "*[local-name()='NumeroSerie']")
+                End If
+            Next
+        Next
         For Each integrador As XmlNode In factura.SelectNodes(".//*[local-name()='Integrador']")
             Dim codigo As String = TextoF1(integrador, "*[local-name()='CodigoPeriodo']")
             Dim p As Integer = If(codigo = "", 1, Val(codigo.Substring(codigo.Length - 1)))
@@ -78,48 +156,106 @@ Public Module ProcesoFicherosF1
     End Function
 
     ''' <summary>
-    ''' Reads a gas invoice message: cabecera/empresaemisora, the factura whose numfactura is
-    ''' numFactura (else the first) with its NumPseudoFactura, and its first medidor: feclecant,
-    ''' feclecact and the numerador's lectant, lecact and consumo as P1 active energy.
+    ''' Reads a gas invoice message as the gas screen does: cabecera (empresaemisora,
+    ''' empresadestino, codtipomensaje); the factura whose numfactura is numFactura and, when
+    ''' pseudoFactura is given, whose NumPseudoFactura matches too (else the first); its cups,
+    ''' fecfactura, clasefact (N when missing), tipofactura, tipopeaje, idremesa and importetotal;
+    ''' its concepts (base and rate from the first 0007, tax from the first 0008, the whole total
+    ''' as base at 0 % when neither; the canon from 1911, 1912, 1928 and 1936); and its first
+    ''' medidor: aparato, numseriemedidor, feclecant, feclecact and the numerador's lectant,
+    ''' lecact and consumo as P1 active energy. A factura without listamedidores has no meters.
     ''' </summary>
-    Public Function LeerLecturaGas(ByVal xml As String, ByVal numFactura As String) As LecturaFicheroF1
+    Public Function LeerLecturaGas(ByVal xml As String, ByVal numFactura As String, ByVal pseudoFactura As String) As LecturaFicheroF1
         Dim doc As New XmlDocument
         doc.XmlResolver = Nothing
         doc.LoadXml(xml)
         Dim l As New LecturaFicheroF1
-        l.CodEmisora = TextoF1(doc.DocumentElement, ".//*[local-name()='cabecera']/*[local-name()='empresaemisora']")
+        Dim cabecera As XmlNode = doc.SelectSingleNode("//*[local-name()='cabecera']")
+        If cabecera IsNot Nothing Then
+            l.CodEmisora = TextoF1(cabecera, "*[local-name()='empresaemisora']")
+            l.CodDestino = TextoF1(cabecera, "*[local-name()='empresadestino']")
+            l.TipoFichero = TextoF1(cabecera, "*[local-name()='codtipomensaje']")
+        End If
         Dim facturas As XmlNodeList = doc.SelectNodes("//*[local-name()='factura']")
         Dim factura As XmlNode = If(facturas.Count > 0, facturas(0), doc.DocumentElement)
         For Each f As XmlNode In facturas
-            If numFactura <> "" AndAlso TextoF1(f, "*[local-name()='numfactura']") = numFactura Then factura = f
+            If numFactura <> "" AndAlso TextoF1(f, "*[local-name()='numfactura']") = numFactura AndAlso
+               (pseudoFactura = "" OrElse TextoF1(f, "*[local-name()='NumPseudoFactura']") = pseudoFactura) Then factura = f : Exit For
         Next
         l.NumFactura = TextoF1(factura, "*[local-name()='numfactura']")
         l.PseudoFactura = TextoF1(factura, "*[local-name()='NumPseudoFactura']")
-        Dim medidor As XmlNode = factura.SelectSingleNode(".//*[local-name()='medidor']")
-        If medidor IsNot Nothing Then
+        l.Cups = TextoF1(factura, "*[local-name()='cups']")
+        l.FechaFactura = FechaF1(TextoF1(factura, "*[local-name()='fecfactura']"))
+        If factura.SelectSingleNode("*[local-name()='clasefact']") IsNot Nothing Then l.ClaseFact = TextoF1(factura, "*[local-name()='clasefact']")
+        l.TipoFactura = TextoF1(factura, "*[local-name()='tipofactura']")
+        l.Tarifa = TextoF1(factura, "*[local-name()='tipopeaje']")
+        l.Remesa = TextoF1(factura, "*[local-name()='idremesa']")
+        If l.Remesa = "" Then l.Remesa = "0"
+        l.ImporteTotal = NumeroF1(TextoF1(factura, "*[local-name()='importetotal']"))
+        l.SinMedidas = factura.SelectSingleNode(".//*[local-name()='listamedidores']/*[local-name()='medidor']") Is Nothing
+        Dim medidores As XmlNodeList = factura.SelectNodes(".//*[local-name()='medidor']")
+        If medidores.Count > 0 Then
+            Dim medidor As XmlNode = medidores(0)
+            l.TipoAparato = TextoF1(medidor, "*[local-name()='aparato']")
+            l.NumSerieAparato = TextoF1(medidor, "*[local-name()='numseriemedidor']")
+            l.NumSerieContador = l.NumSerieAparato
+            Dim ultima As Date = FechaF1(TextoF1(medidor, "*[local-name()='feclecact']"))
+            For Each m As XmlNode In medidores
+                If FechaF1(TextoF1(m, "*[local-name()='feclecact']")) > ultima Then
+                    ultima = FechaF1(TextoF1(m, "*[local-name()='feclecact']"))
+                    l.NumSerieContador = TextoF1(m, "*[local-name()='numseriemedidor']")
+                End If
+            Next
+            l.FechaDesde = FechaF1(TextoF1(medidor, "*[local-name()='feclecant']"))
+            l.FechaHasta = FechaF1(TextoF1(medidor, "*[local-name()='feclecact']"))
             For Each numerador As XmlNode In medidor.SelectNodes(".//*[local-name()='numerador']")
                 l.ActivaAnterior(1) = NumeroF1(TextoF1(numerador, "*[local-name()='lectant']"))
                 l.ActivaActual(1) = NumeroF1(TextoF1(numerador, "*[local-name()='lecact']"))
                 l.ActivaConsumo(1) = NumeroF1(TextoF1(numerador, "*[local-name()='consumo']"))
+                If Not l.ConLecturas Then l.TipoLectura = TextoF1(numerador, "*[local-name()='tipolec']")
                 l.ConLecturas = True
             Next
-            If l.ConLecturas Then
-                l.FechaDesde = FechaF1(TextoF1(medidor, "*[local-name()='feclecant']"))
-                l.FechaHasta = FechaF1(TextoF1(medidor, "*[local-name()='feclecact']"))
+        End If
+        Dim con0007, con0008 As Boolean
+        For Each concepto As XmlNode In factura.SelectNodes(".//*[local-name()='concepto']")
+            Dim c As New ConceptoF1
+            c.Codigo = TextoF1(concepto, "*[local-name()='codconcepto']")
+            c.Descripcion = TextoF1(concepto, "*[local-name()='desconcepto']")
+            c.Unidades = NumeroF1(TextoF1(concepto, "*[local-name()='unidad']"))
+            c.Importe = NumeroF1(TextoF1(concepto, "*[local-name()='importe']"))
+            c.Porcentaje = NumeroF1(TextoF1(concepto, "*[local-name()='porcentajeimpcto']"))
+            l.Conceptos.Add(c)
+            If c.Codigo = "0007" AndAlso Not con0007 Then
+                l.BaseImponible = c.Importe : l.Iva = CInt(c.Porcentaje) : con0007 = True
+            ElseIf c.Codigo = "0008" AndAlso Not con0008 Then
+                l.CuotaIva = c.Importe : con0008 = True
+            ElseIf c.Codigo = "1911" OrElse c.Codigo = "1912" OrElse c.Codigo = "1928" OrElse c.Codigo = "1936" Then
+                l.ImporteCanon += c.Importe
+                Dim fd As String = TextoF1(concepto, "*[local-name()='FecDesde']")
+                Dim fh As String = TextoF1(concepto, "*[local-name()='FecHasta']")
+                l.FechaDesdeCanon = If(fd <> "", FechaF1(fd), l.FechaDesde)
+                l.FechaHastaCanon = If(fh <> "", FechaF1(fh), l.FechaHasta)
             End If
+        Next
+        If Not l.SinMedidas AndAlso l.BaseImponible = 0 AndAlso l.CuotaIva = 0 Then
+            l.Iva = 0
+            l.BaseImponible = l.ImporteTotal
         End If
         Return l
     End Function
 
     ''' <summary>
-    ''' Processes the grid's rows as described for the module. leer turns a file and the row's
-    ''' invoice number into its reading; esDeLaVersion tells whether the file reads as the screen's
-    ''' own message (a file that does not is reported and left as it is); ajustes gives the row's
-    ''' NoGrabarLectura, NoCompararFecha and NoCompararLectura settings. conPseudoFactura adds the
-    ''' pseudo-invoice to the FacturasXML key, as the gas tables have it.
+    ''' Processes the grid's rows as described for the module. leer turns a file, the row's
+    ''' invoice number and pseudo-invoice into the invoice; esDeLaVersion tells whether the file
+    ''' reads as the screen's own message (a file that does not is reported and left as it is);
+    ''' ajustes gives the row's company and screen settings; tarifa gives a customer's tariff as
+    ''' the XML names it (getTarifaXML); iniciales stores the first reading of a customer
+    ''' (GrabarLecturasIniciales). conPseudoFactura marks the gas screen: the pseudo-invoice is part
+    ''' of the FacturasXML key and the canon of the gas concepts is applied.
     ''' </summary>
-    Public Sub ProcesarFicherosF1(ByVal origen As Object, ByVal leer As Func(Of String, String, LecturaFicheroF1),
-                                  ByVal esDeLaVersion As Func(Of String, Boolean), ByVal ajustes As Func(Of DataRow, Integer()),
+    Public Sub ProcesarFicherosF1(ByVal origen As Object, ByVal leer As Func(Of String, String, String, LecturaFicheroF1),
+                                  ByVal esDeLaVersion As Func(Of String, Boolean), ByVal ajustes As Func(Of DataRow, AjustesF1),
+                                  ByVal tarifa As Func(Of Integer, String), ByVal iniciales As Action(Of DataTable, DataRow),
                                   ByVal conPseudoFactura As Boolean)
         Dim tabla As DataTable = If(TypeOf origen Is DataView, CType(origen, DataView).ToTable(), CType(origen, DataTable))
         Dim dtIncidencias As New DataTable
@@ -131,7 +267,7 @@ Public Module ProcesoFicherosF1
             Dim xml As String = row("Fichero").ToString
             Dim nombre As String = row("Nombre Fichero").ToString
             If row("Estado").ToString = "Rechazado" Then
-                ArchivarF1(xml, "Rechazados", nombre)
+                ArchivarF1(xml, "FacturasXML", "Rechazados", nombre)
                 Continue For
             End If
             Dim codigo As Integer = If(IsDBNull(row("CodigoIncidencia")), 0, CInt(row("CodigoIncidencia")))
@@ -143,67 +279,230 @@ Public Module ProcesoFicherosF1
             If codigo <> 10 Then codigo = 0
             Dim texto As String = row("TextoIncidencia").ToString
             Dim numFactura As String = If(tabla.Columns.Contains("FacturaATR"), row("FacturaATR").ToString, If(tabla.Columns.Contains("NumFactura"), row("NumFactura").ToString, ""))
-            Dim l As LecturaFicheroF1 = leer(xml, numFactura)
+            Dim pseudo As String = If(tabla.Columns.Contains("Pseudofactura"), row("Pseudofactura").ToString, "")
+            Dim l As LecturaFicheroF1 = leer(xml, numFactura, pseudo)
             Dim cliente As Integer = CInt(Val(row("Codigo Cliente").ToString))
 
-            Dim a() As Integer = ajustes(row)
-            If codigo <> 10 AndAlso a(0) <> 1 AndAlso l.ConLecturas Then
-                GrabarLecturaF1(l, cliente, codigo, texto, dtIncidencias, a(1), a(2))
+            ' An invoice without meters is stored as a miscellaneous invoice and filed apart.
+            If l.SinMedidas Then
+                GrabarFacturaVariosF1(l, cliente)
+                MarcarFacturaF1(l, "Estado='Procesado'", Nothing, conPseudoFactura)
+                ArchivarF1(xml, "FacturasVariosXML", "Aceptados", nombre)
+                Continue For
             End If
 
-            Dim clave As String = " where Empresa=@empresa and NumFactura=@numFac and codEmisora=@codEmisora" & If(conPseudoFactura, " and PseudoFactura=@PseudoFactura", "")
-            Dim cmd As New SqlCommand("Update FacturasXML SET CodigoIncidencia=@incidencia, TextoIncidencia=@textoIncidencia, Estado='Procesado'" & clave, db)
-            cmd.Parameters.Add("@incidencia", SqlDbType.Int).Value = codigo
-            cmd.Parameters.Add("@textoIncidencia", SqlDbType.NVarChar).Value = texto
-            cmd.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
-            cmd.Parameters.Add("@numFac", SqlDbType.NVarChar).Value = l.NumFactura
-            cmd.Parameters.Add("@codEmisora", SqlDbType.NVarChar).Value = l.CodEmisora
-            cmd.Parameters.Add("@PseudoFactura", SqlDbType.NVarChar).Value = l.PseudoFactura
-            cmd.ExecuteNonQuery()
-            ArchivarF1(xml, "Aceptados", nombre)
+            Dim abonado As DataRow = AbonadoF1(cliente)
+            If abonado Is Nothing Then
+                MessageBox.Show("No se encontró ningún abonado con ese CUPS", "Welnerio")
+                Exit Sub
+            End If
+            If abonado("PeriodoFacturacion").ToString = "" Then
+                MessageBox.Show("El cliente con código " & cliente & " no tiene asignado un periodo de facturación.", "Welnerio")
+                Continue For
+            End If
+            Dim meses As Integer = If(IsDBNull(abonado("meses")), 0, CInt(abonado("meses")))
+            Dim a As AjustesF1 = ajustes(row)
+
+            If a.CrearContador = 1 Then CrearContadorF1(cliente, l.NumSerieContador)
+            If conPseudoFactura Then ActualizarCanonF1(l, cliente)
+
+            Dim continuar As Boolean = codigo <> 10
+            If Not (a.NoGrabarLectura = 1 AndAlso abonado("SinConsumo").ToString <> "E") Then
+                Dim año, bim As Integer
+                Dim conLectura As Boolean
+                ComprobarLecturaF1(l, cliente, meses, a, codigo, texto, dtIncidencias, continuar, año, bim, conLectura)
+                ComprobarFacturaF1(l, cliente, meses, tarifa, codigo, texto, dtIncidencias)
+                Dim cmd As New SqlCommand("", db)
+                cmd.Parameters.Add("@incidencia", SqlDbType.Int).Value = codigo
+                cmd.Parameters.Add("@textoIncidencia", SqlDbType.NVarChar).Value = texto
+                MarcarFacturaF1(l, "CodigoIncidencia=@incidencia, TextoIncidencia=@textoIncidencia", cmd, conPseudoFactura)
+                If continuar AndAlso l.ClaseFact = "N" AndAlso l.ConLecturas Then GrabarLecturaF1(l, cliente, año, bim, conLectura, iniciales, row)
+            End If
+
+            ControlClientesF1(row, l, cliente, codigo)
+            MarcarFacturaF1(l, "Estado='Procesado'", Nothing, conPseudoFactura)
+            ArchivarF1(xml, "FacturasXML", "Aceptados", nombre)
         Next
     End Sub
 
+    ''' <summary>Runs "Update FacturasXML SET campos" on the invoice's key (cmd may carry the SET values).</summary>
+    Private Sub MarcarFacturaF1(ByVal l As LecturaFicheroF1, ByVal campos As String, ByVal cmd As SqlCommand, ByVal conPseudoFactura As Boolean)
+        If cmd Is Nothing Then cmd = New SqlCommand("", db)
+        cmd.CommandText = "Update FacturasXML SET " & campos & " where Empresa=@empresa and NumFactura=@numFac and codEmisora=@codEmisora" & If(conPseudoFactura, " and PseudoFactura=@PseudoFactura", "")
+        cmd.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
+        cmd.Parameters.Add("@numFac", SqlDbType.NVarChar).Value = l.NumFactura
+        cmd.Parameters.Add("@codEmisora", SqlDbType.NVarChar).Value = l.CodEmisora
+        cmd.Parameters.Add("@PseudoFactura", SqlDbType.NVarChar).Value = l.PseudoFactura
+        cmd.ExecuteNonQuery()
+    End Sub
+
+    ''' <summary>The customer's billing period, its months and SinConsumo; Nothing when there is no such customer.</summary>
+    Private Function AbonadoF1(ByVal cliente As Integer) As DataRow
+        Dim cmd As New SqlCommand("select Abonados.PeriodoFacturacion, Periodos.meses, Abonados.SinConsumo from Abonados left join Periodos on Abonados.empresa=Periodos.empresa and Abonados.PeriodoFacturacion=Periodos.Tipo where Abonados.empresa=@Empresa and Abonados.CodAbonado=@Cliente", db)
+        cmd.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa
+        cmd.Parameters.Add("@Cliente", SqlDbType.Int).Value = cliente
+        Dim dt As New DataTable
+        Dim da As New SqlDataAdapter(cmd)
+        da.Fill(dt)
+        Return If(dt.Rows.Count = 0, Nothing, dt.Rows(0))
+    End Function
+
+    ''' <summary>Creates the customer's Contadores row (active meter, last 15 characters of the serial) when it has none.</summary>
+    Private Sub CrearContadorF1(ByVal cliente As Integer, ByVal aparato As String)
+        Dim cmd As New SqlCommand("Select * from Contadores where empresa=@Empresa and Abonado=@Abonado", db)
+        cmd.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa
+        cmd.Parameters.Add("@Abonado", SqlDbType.Int).Value = cliente
+        Dim da As New SqlDataAdapter(cmd)
+        Dim cb As New SqlCommandBuilder(da)
+        Dim dt As New DataTable
+        da.Fill(dt)
+        If dt.Rows.Count <> 0 Then Exit Sub
+        Dim nuevo As DataRow = dt.NewRow()
+        nuevo("Empresa") = CodigoEmpresa
+        nuevo("Abonado") = cliente
+        nuevo("TipoAparato") = 1
+        nuevo("ClaseAparato") = 1
+        nuevo("Numero") = If(aparato.Length > 15, aparato.Substring(aparato.Length - 15, 15), aparato)
+        dt.Rows.Add(nuevo)
+        da.Update(dt)
+    End Sub
+
     ''' <summary>
-    ''' Writes the reading as the period after the customer's last one (rolling into the next year
-    ''' after 12 for monthly billing, else after 6), unless a check stops it. An existing row for
-    ''' that period is replaced only if the user agrees, as in the gas screen.
+    ''' Gas canon: the canon concepts' amount per day (one more day for companies with ModoFact B
+    ''' and FacturarDias 1, rounded to 6 decimals) is matched to a CanonFinca code, created as
+    ''' max + 1 when missing, and set on the customer; with no canon the customer's canon is cleared.
     ''' </summary>
-    Private Sub GrabarLecturaF1(ByVal l As LecturaFicheroF1, ByVal cliente As Integer, ByRef codigo As Integer, ByRef texto As String,
-                              ByVal dtIncidencias As DataTable, ByVal noCompararFecha As Integer, ByVal noCompararLectura As Integer)
-        Dim cmd As New SqlCommand("select top 1 * from Lecturas where Empresa=@Empresa and CodAbonado=@Cliente order by AñoLectura desc, BimLectura desc", db)
+    Private Sub ActualizarCanonF1(ByVal l As LecturaFicheroF1, ByVal cliente As Integer)
+        Dim cmd As SqlCommand
+        If l.ImporteCanon = 0 Then
+            cmd = New SqlCommand("update abonados set canon=null where empresa=@Empresa and codabonado=@Abonado", db)
+            cmd.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa
+            cmd.Parameters.Add("@Abonado", SqlDbType.Int).Value = cliente
+            cmd.ExecuteNonQuery()
+            Exit Sub
+        End If
+        Dim dias As Long = DateDiff(DateInterval.Day, l.FechaDesdeCanon, l.FechaHastaCanon)
+        cmd = New SqlCommand("Select isnull(ModoFact,'') as ModoFact,isnull(FacturarDias,0) as FacturarDias from Empresa where codigoempresa= @Empresa", db)
+        cmd.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa
+        Dim dtEmpresa As New DataTable
+        Dim daEmpresa As New SqlDataAdapter(cmd)
+        daEmpresa.Fill(dtEmpresa)
+        If Trim(dtEmpresa.Rows(0)("ModoFact")) = "B" AndAlso dtEmpresa.Rows(0)("FacturarDias") = 1 Then dias += 1
+        Dim importeDia As Double = Math.Round(l.ImporteCanon / dias, 6)
+
+        cmd = New SqlCommand("Select Codigo from CanonFinca where Empresa= @Empresa and Importe=@Importe", db)
+        cmd.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa
+        cmd.Parameters.Add("@Importe", SqlDbType.Float).Value = importeDia
+        Dim canon As Object = cmd.ExecuteScalar()
+        If canon Is Nothing OrElse IsDBNull(canon) Then
+            cmd = New SqlCommand("Select max(Codigo) as Codigo from CanonFinca where Empresa= @Empresa ", db)
+            cmd.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa
+            Dim maximo As Object = cmd.ExecuteScalar()
+            canon = If(IsDBNull(maximo), 0, CLng(maximo)) + 1
+            cmd = New SqlCommand("insert into Canonfinca(Empresa,codigo,Descripcion,Importe,Periodo) values(@Empresa,@Canon,@Descripcion,@Importe,@Periodo)", db)
+            cmd.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa
+            cmd.Parameters.Add("@Canon", SqlDbType.Int).Value = canon
+            cmd.Parameters.Add("@Descripcion", SqlDbType.NVarChar).Value = "Alquiler instalacion común"
+            cmd.Parameters.Add("@Importe", SqlDbType.Float).Value = importeDia
+            cmd.Parameters.Add("@Periodo", SqlDbType.NVarChar).Value = "D"
+            cmd.ExecuteNonQuery()
+        End If
+        cmd = New SqlCommand("update abonados set canon=@Canon where empresa=@Empresa and codabonado=@Abonado", db)
+        cmd.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa
+        cmd.Parameters.Add("@Abonado", SqlDbType.Int).Value = cliente
+        cmd.Parameters.Add("@Canon", SqlDbType.Int).Value = canon
+        cmd.ExecuteNonQuery()
+    End Sub
+
+    ''' <summary>
+    ''' Checks the reading against the customer's last one and gives the period to write: the one
+    ''' after it (rolling into the next year after 6 for two-month or after 12 for monthly
+    ''' billing). A start date more than a day away from the last reading is incident 5 (it stops
+    ''' the reading unless NoCompararFecha is 1); exactly a day away moves the start to it when the
+    ''' company's FacturarDias is 0. A previous reading other than the stored P1ActivaActual is
+    ''' incident 5 too (waived by NoCompararLectura). With no reading yet, AltasDirectas gives
+    ''' incident 12 and the period of the end date (conLectura: also stored as first reading);
+    ''' without it, incident 4 stops the reading.
+    ''' </summary>
+    Private Sub ComprobarLecturaF1(ByVal l As LecturaFicheroF1, ByVal cliente As Integer, ByVal meses As Integer, ByVal a As AjustesF1,
+                                   ByRef codigo As Integer, ByRef texto As String, ByVal dtIncidencias As DataTable, ByRef continuar As Boolean,
+                                   ByRef año As Integer, ByRef bim As Integer, ByRef conLectura As Boolean)
+        Dim cmd As New SqlCommand("select top 1 Lecturas.*,Empresa.FacturarDias from Lecturas left join Empresa on Lecturas.empresa=Empresa.codigoempresa where Lecturas.Empresa=@Empresa and CodAbonado=@Cliente order by AñoLectura desc, BimLectura desc", db)
         cmd.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa
         cmd.Parameters.Add("@Cliente", SqlDbType.Int).Value = cliente
         Dim ultima As New DataTable
         Dim da As New SqlDataAdapter(cmd)
         da.Fill(ultima)
         If ultima.Rows.Count = 0 Then
-            AnotarIncidenciaF1(4, codigo, texto, dtIncidencias)
+            If a.AltasDirectas = 1 Then
+                AnotarIncidenciaF1(12, codigo, texto, dtIncidencias)
+                año = l.FechaHasta.Year
+                bim = If(meses = 1, l.FechaHasta.Month, (l.FechaHasta.Month + 1) \ 2)
+                conLectura = True
+            Else
+                AnotarIncidenciaF1(4, codigo, texto, dtIncidencias)
+                continuar = False
+            End If
             Exit Sub
         End If
-        Dim continuar As Boolean = True
         Dim previa As DataRow = ultima.Rows(0)
-        If Not IsDBNull(previa("FechaLectura")) AndAlso Math.Abs(DateDiff(DateInterval.Day, l.FechaDesde, CDate(previa("FechaLectura")))) > 1 Then
-            AnotarIncidenciaF1(5, codigo, texto, dtIncidencias)
-            If noCompararFecha <> 1 Then continuar = False
+        If Not IsDBNull(previa("FechaLectura")) Then
+            Dim dias As Long = Math.Abs(DateDiff(DateInterval.Day, l.FechaDesde, CDate(previa("FechaLectura"))))
+            If dias > 1 Then
+                AnotarIncidenciaF1(5, codigo, texto, dtIncidencias)
+                If a.NoCompararFecha <> 1 Then continuar = False
+            ElseIf dias = 1 AndAlso previa("FacturarDias").ToString = "0" Then
+                l.FechaDesde = CDate(previa("FechaLectura"))
+            End If
         End If
         If l.ActivaAnterior(1) <> If(IsDBNull(previa("P1ActivaActual")), 0, CDbl(previa("P1ActivaActual"))) Then
             If codigo <> 5 Then AnotarIncidenciaF1(5, codigo, texto, dtIncidencias)
-            If noCompararLectura <> 1 Then continuar = False
+            If a.NoCompararLectura <> 1 Then continuar = False
         End If
-        If Not continuar Then Exit Sub
-
-        Dim cmdMeses As New SqlCommand("select Periodos.meses from Abonados inner join Periodos on Abonados.empresa=Periodos.empresa and Abonados.periodoFacturacion=Periodos.tipo where Abonados.empresa=@Empresa and Abonados.CodAbonado=@Cliente", db)
-        cmdMeses.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa
-        cmdMeses.Parameters.Add("@Cliente", SqlDbType.Int).Value = cliente
-        Dim meses As Object = cmdMeses.ExecuteScalar()
-        Dim año As Integer = previa("AñoLectura")
-        Dim bim As Integer = previa("BimLectura") + 1
-        If bim > If(meses IsNot Nothing AndAlso Not IsDBNull(meses) AndAlso CInt(meses) = 1, 12, 6) Then
+        año = previa("AñoLectura")
+        bim = previa("BimLectura") + 1
+        If (meses = 2 AndAlso bim > 6) OrElse (meses = 1 AndAlso bim > 12) Then
             año += 1
             bim = 1
         End If
+    End Sub
 
+    ''' <summary>
+    ''' Incident 7 when the IVA rate is zero; 8 when the first meter is an active or combined one
+    ''' (CA, CC) whose serial differs, leading zeros aside, from the customer's meter in
+    ''' Contadores; 11 for a two-month customer of a company with ClientesBIMLecturaMES 1 when the
+    ''' invoice spans under 45 days; 13 when the customer's tariff is not the invoice's.
+    ''' </summary>
+    Private Sub ComprobarFacturaF1(ByVal l As LecturaFicheroF1, ByVal cliente As Integer, ByVal meses As Integer, ByVal tarifa As Func(Of Integer, String),
+                                   ByRef codigo As Integer, ByRef texto As String, ByVal dtIncidencias As DataTable)
+        If l.Iva = 0 Then AnotarIncidenciaF1(7, codigo, texto, dtIncidencias)
+        If l.TipoAparato = "CA" OrElse l.TipoAparato = "CC" Then
+            Dim cmd As New SqlCommand("Select numero from contadores where empresa=@Empresa and TipoAparato=1 and ClaseAparato=1 and Abonado=@Abonado", db)
+            cmd.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa
+            cmd.Parameters.Add("@Abonado", SqlDbType.Int).Value = cliente
+            Dim numero As Object = cmd.ExecuteScalar()
+            If numero IsNot Nothing AndAlso Not IsDBNull(numero) AndAlso numero.ToString.TrimStart("0"c) <> l.NumSerieAparato.TrimStart("0"c) Then
+                AnotarIncidenciaF1(8, codigo, texto, dtIncidencias)
+            End If
+        End If
+        If meses = 2 Then
+            Dim cmd As New SqlCommand("SELECT ClientesBIMLecturaMES FROM empresa where codigoempresa = @Empresa", db)
+            cmd.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa
+            Dim bimMes As Object = cmd.ExecuteScalar()
+            If bimMes IsNot Nothing AndAlso Not IsDBNull(bimMes) AndAlso bimMes = 1 AndAlso Math.Abs(DateDiff(DateInterval.Day, l.FechaDesde, l.FechaHasta)) < 45 Then
+                AnotarIncidenciaF1(11, codigo, texto, dtIncidencias)
+            End If
+        End If
+        If tarifa(cliente) <> l.Tarifa Then AnotarIncidenciaF1(13, codigo, texto, dtIncidencias)
+    End Sub
+
+    ''' <summary>
+    ''' Writes the reading for the given period. An existing row for that period is replaced only
+    ''' if the user agrees, as in the gas screen. The first reading of a customer is also handed to
+    ''' iniciales before it is stored.
+    ''' </summary>
+    Private Sub GrabarLecturaF1(ByVal l As LecturaFicheroF1, ByVal cliente As Integer, ByVal año As Integer, ByVal bim As Integer,
+                                ByVal conLectura As Boolean, ByVal iniciales As Action(Of DataTable, DataRow), ByVal fila As DataRow)
         Dim sel As New SqlCommand("Select * from Lecturas where Empresa=@Empresa and AñoLectura=@Año and BimLectura=@Bim and CodAbonado=@Cliente", db)
         sel.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa
         sel.Parameters.Add("@Año", SqlDbType.Int).Value = año
@@ -238,8 +537,123 @@ Public Module ProcesoFicherosF1
             nueva("P" & p & "SalidaConsumo") = l.SalidaConsumo(p)
             nueva("P" & p & "Maximetro") = l.Maximetro(p)
         Next
+        If SeñalF1(l) <> "" Then nueva("Señal") = SeñalF1(l)
         dtLectura.Rows.Add(nueva)
+        If conLectura Then iniciales(dtLectura, fila)
         daLectura.Update(dtLectura)
+    End Sub
+
+    ''' <summary>The gas reading type as a signal: tipolec 0 is E (estimated), 2 is C; otherwise none.</summary>
+    Private Function SeñalF1(ByVal l As LecturaFicheroF1) As String
+        Select Case l.TipoLectura
+            Case "0" : Return "E"
+            Case "2" : Return "C"
+        End Select
+        Return ""
+    End Function
+
+    ''' <summary>
+    ''' One ControlClientesDFacturas row per CUPS, import date, file name (up to 200 characters),
+    ''' invoice and pseudo-invoice; an A invoice with a non-negative total is stored negative.
+    ''' </summary>
+    Private Sub ControlClientesF1(ByVal row As DataRow, ByVal l As LecturaFicheroF1, ByVal cliente As Integer, ByVal codigo As Integer)
+        Dim nombre As String = row("Nombre Fichero").ToString
+        If nombre.Length >= 200 Then nombre = nombre.Substring(0, 200)
+        Dim cmd As New SqlCommand("select * from ControlClientesDFacturas where empresa=@empresa and CUPS=@cups and FechaImportacion=@fechaImportacion and NombreFichero=@nombreFichero and NumFactura=@NumFactura and PseudoFactura=@Pseudofactura", db)
+        cmd.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
+        cmd.Parameters.Add("@cups", SqlDbType.NVarChar).Value = row("CUPS").ToString
+        cmd.Parameters.Add("@fechaImportacion", SqlDbType.DateTime).Value = row("Fecha Importacion")
+        cmd.Parameters.Add("@nombreFichero", SqlDbType.NVarChar).Value = nombre
+        cmd.Parameters.Add("@NumFactura", SqlDbType.NVarChar).Value = l.NumFactura
+        cmd.Parameters.Add("@Pseudofactura", SqlDbType.NVarChar).Value = l.PseudoFactura
+        Dim da As New SqlDataAdapter(cmd)
+        Dim cb As New SqlCommandBuilder(da)
+        Dim dt As New DataTable
+        da.Fill(dt)
+        If dt.Rows.Count <> 0 Then Exit Sub
+        Dim signo As Integer = If(l.ClaseFact = "A" AndAlso l.ImporteTotal >= 0, -1, 1)
+        Dim nuevo As DataRow = dt.NewRow
+        nuevo("Empresa") = CodigoEmpresa
+        nuevo("CUPS") = row("CUPS")
+        nuevo("FechaImportacion") = row("Fecha Importacion")
+        nuevo("NombreFichero") = nombre
+        nuevo("cliente") = cliente
+        nuevo("PSeudoFactura") = l.PseudoFactura
+        If l.ConLecturas Then
+            nuevo("FechaLectura") = l.FechaHasta
+            nuevo("FechaLecturaAnt") = l.FechaDesde
+        End If
+        nuevo("FechaFactura") = l.FechaFactura
+        nuevo("NumFactura") = l.NumFactura
+        nuevo("Importe") = signo * l.ImporteTotal
+        nuevo("TipoFactura") = l.TipoFactura
+        nuevo("TipoFichero") = l.TipoFichero
+        nuevo("Distribuidora") = l.CodEmisora
+        nuevo("Comercializadora") = l.CodDestino
+        nuevo("Incidencia") = codigo
+        nuevo("Cerrado") = "N"
+        nuevo("P1AnteriorActiva") = l.ActivaAnterior(1)
+        nuevo("P1ActualActiva") = l.ActivaActual(1)
+        nuevo("P1ConsumoActiva") = signo * l.ActivaConsumo(1)
+        If SeñalF1(l) <> "" Then nuevo("Señal") = SeñalF1(l)
+        dt.Rows.Add(nuevo)
+        da.Update(dt)
+    End Sub
+
+    ''' <summary>
+    ''' An invoice without meters: a FacturasVariosXML header (once per customer, number and
+    ''' date) and one FacturasVariosLineasXML line per concept other than 0007, 0008 and 0000,
+    ''' numbered from 1, with its units rounded, its rate and, for a non-zero rate, its total.
+    ''' </summary>
+    Private Sub GrabarFacturaVariosF1(ByVal l As LecturaFicheroF1, ByVal cliente As Integer)
+        Dim cmd As New SqlCommand("Select * from FacturasVariosXML where empresa=@Empresa and Cliente=@Cliente and NumFactu=@numFactu and Fecha=@fecha", db)
+        cmd.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa
+        cmd.Parameters.Add("@Cliente", SqlDbType.Int).Value = cliente
+        cmd.Parameters.Add("@numFactu", SqlDbType.NVarChar).Value = l.NumFactura
+        cmd.Parameters.Add("@fecha", SqlDbType.DateTime).Value = l.FechaFactura
+        Dim da As New SqlDataAdapter(cmd)
+        Dim cb As New SqlCommandBuilder(da)
+        Dim dt As New DataTable
+        da.Fill(dt)
+        If dt.Rows.Count <> 0 Then Exit Sub
+        Dim cabecera As DataRow = dt.NewRow
+        cabecera("Empresa") = CodigoEmpresa
+        cabecera("Cliente") = cliente
+        cabecera("NumFactu") = l.NumFactura
+        cabecera("Fecha") = l.FechaFactura
+        cabecera("Distribuidora") = l.CodEmisora
+        cabecera("Base") = l.BaseImponible
+        cabecera("Iva") = l.Iva
+        cabecera("Total") = l.ImporteTotal
+        cabecera("Remesa") = l.Remesa
+        cabecera("codigoSolicitud") = ""
+        dt.Rows.Add(cabecera)
+        da.Update(dt)
+
+        Dim daLineas As New SqlDataAdapter(New SqlCommand("Select * from FacturasVariosLineasXML where empresa=0", db))
+        Dim cbLineas As New SqlCommandBuilder(daLineas)
+        Dim dtLineas As New DataTable
+        daLineas.Fill(dtLineas)
+        Dim linea As Integer = 1
+        For Each c As ConceptoF1 In l.Conceptos
+            If c.Codigo = "0007" OrElse c.Codigo = "0008" OrElse c.Codigo = "0000" Then Continue For
+            Dim nueva As DataRow = dtLineas.NewRow
+            nueva("Empresa") = CodigoEmpresa
+            nueva("Cliente") = cliente
+            nueva("NumFactu") = l.NumFactura
+            nueva("Fecha") = l.FechaFactura
+            nueva("Distribuidora") = l.CodEmisora
+            nueva("linea") = linea
+            linea += 1
+            nueva("Concepto") = c.Codigo
+            nueva("Descripcion") = c.Descripcion
+            nueva("Cantidad") = Datos.RoundSys(c.Unidades, 0)
+            nueva("Importe") = c.Importe
+            nueva("iva") = CInt(c.Porcentaje)
+            If CInt(c.Porcentaje) <> 0 Then nueva("total") = c.Importe + Datos.RoundSys(c.Importe * CInt(c.Porcentaje) / 100, 2)
+            dtLineas.Rows.Add(nueva)
+        Next
+        daLineas.Update(dtLineas)
     End Sub
 
     ''' <summary>Keeps the first incident code and appends every incident's text.</summary>
@@ -249,9 +663,9 @@ Public Module ProcesoFicherosF1
         If filas.Length > 0 Then texto &= filas(0)("Texto").ToString & ". "
     End Sub
 
-    ''' <summary>Saves the file under FacturasXML\year-month\year-month-day\carpeta.</summary>
-    Private Sub ArchivarF1(ByVal xml As String, ByVal carpeta As String, ByVal nombre As String)
-        Dim ruta As String = AppPath(True) & "FacturasXML\" & Date.Now.Year & "-" & Date.Now.Month & "\" & Date.Now.Year & "-" & Date.Now.Month & "-" & Date.Now.Day & "\" & carpeta
+    ''' <summary>Saves the file under base\year-month\year-month-day\carpeta (base FacturasXML or FacturasVariosXML).</summary>
+    Private Sub ArchivarF1(ByVal xml As String, ByVal base As String, ByVal carpeta As String, ByVal nombre As String)
+        Dim ruta As String = AppPath(True) & base & "\" & Date.Now.Year & "-" & Date.Now.Month & "\" & Date.Now.Year & "-" & Date.Now.Month & "-" & Date.Now.Day & "\" & carpeta
         If Not Directory.Exists(ruta) Then Directory.CreateDirectory(ruta)
         Dim doc As New XmlDocument
         doc.XmlResolver = Nothing
