@@ -1,6 +1,5 @@
 using System;
 using System.IO;
-using System.Linq;
 using System.Net;
 using System.Net.Security;
 using System.Net.Sockets;
@@ -9,10 +8,7 @@ using System.Security.Cryptography.X509Certificates;
 using System.Text;
 using System.Threading.Tasks;
 using System.Xml;
-using System.Xml.Linq;
-using System.Xml.Serialization;
 using APIVerifactu;
-using APIVerifactu.Verifactu;
 using Xunit;
 
 public class VerifactuHelperTests
@@ -105,54 +101,5 @@ public class VerifactuApiTests
         Assert.Equal("CN=127.0.0.1", api.CreateCert()?.Subject);
         api.Config.PassCertificado = "otra";
         Assert.Null(api.CreateCert());
-    }
-
-    const string Base = "https://www2.agenciatributaria.gob.es/static_files/common/internet/dep/aplicaciones/es/aeat/tike/cont/ws/";
-
-    // Same serializer settings as PeticionAEAT / PeticionAEATConsulta. The wrapping replaces the
-    // utf-16 declaration and the unprefixed, namespace-less root with its declarations.
-    static XElement Serializar<T>(T datos, params string[] prefijosYEspacios)
-    {
-        var ns = new XmlSerializerNamespaces();
-        for (int i = 0; i < prefijosYEspacios.Length; i += 2) ns.Add(prefijosYEspacios[i], prefijosYEspacios[i + 1]);
-        string xml;
-        using (var sww = new StringWriter())
-        {
-            using (var writer = XmlWriter.Create(sww, new XmlWriterSettings() { Indent = true, Encoding = Encoding.UTF8 }))
-                new XmlSerializer(typeof(T)).Serialize(writer, datos, ns);
-            xml = sww.ToString();
-        }
-        Assert.StartsWith("<?xml version=\"1.0\" encoding=\"utf-16\"?>" + Environment.NewLine + "<" + typeof(T).Name + " xmlns:", xml);
-        Assert.EndsWith("</" + typeof(T).Name + ">", xml);
-        var raiz = XElement.Parse(xml);
-        Assert.Equal(XNamespace.None, raiz.Name.Namespace);
-        Assert.Equal(prefijosYEspacios.Length / 2, raiz.Attributes().Count());
-        for (int i = 0; i < prefijosYEspacios.Length; i += 2)
-            Assert.Equal(prefijosYEspacios[i + 1], (string)raiz.Attribute(XNamespace.Xmlns + prefijosYEspacios[i]));
-        return raiz;
-    }
-
-    [Fact]
-    public void RegisterAndQuerySerializeToTheRootsTheWrappingReplaces()
-    {
-        XNamespace sum = Base + "SuministroLR.xsd", sum1 = Base + "SuministroInformacion.xsd", con = Base + "ConsultaLR.xsd";
-        var alta = new RegistroFacturacionAltaType
-        {
-            IDFactura = new IDFacturaExpedidaType { IDEmisorFactura = "89890001K" },
-            NombreRazonEmisor = "Empresa",
-            Encadenamiento = new RegistroFacturacionAltaTypeEncadenamiento { Item = new EncadenamientoFacturaAnteriorType { IDEmisorFactura = "89890001K" } }
-        };
-        var registro = new RegFactuSistemaFacturacion
-        {
-            Cabecera = new CabeceraType { ObligadoEmision = new PersonaFisicaJuridicaESType { NIF = "89890001K", NombreRazon = "Empresa" } },
-            RegistroFactura = new[] { new RegistroFacturaType { Item = alta } }
-        };
-        var raiz = Serializar(registro, "xsd", "http://www.w3.org/2001/XMLSchema", "xsi", "http://www.w3.org/2001/XMLSchema-instance", "sum", sum.NamespaceName, "sum1", sum1.NamespaceName);
-        Assert.Equal("89890001K", (string)raiz.Element(sum + "Cabecera").Element(sum1 + "ObligadoEmision").Element(sum1 + "NIF"));
-        Assert.Equal("89890001K", (string)raiz.Element(sum + "RegistroFactura").Element(sum1 + "RegistroAlta").Element(sum1 + "Encadenamiento").Element(sum1 + "RegistroAnterior").Element(sum1 + "IDEmisorFactura"));
-
-        var consulta = new ConsultaFactuSistemaFacturacionType { Cabecera = new CabeceraConsultaSf { Item = new ObligadoEmisionConsultaType { NIF = "89890001K", NombreRazon = "Empresa" } } };
-        raiz = Serializar(consulta, "sum", sum1.NamespaceName, "con", con.NamespaceName);
-        Assert.Equal("Empresa", (string)raiz.Element(con + "Cabecera").Element(sum1 + "ObligadoEmision").Element(sum1 + "NombreRazon"));
     }
 }

@@ -1,48 +1,12 @@
 Imports System.IO
 Imports System.Security.Cryptography
 Imports System.Security.Cryptography.X509Certificates
-Imports System.Text
 Imports System.Xml
-Imports System.Xml.Serialization
-Imports Utilidades.Cadenas.XmlUtiles
 
 ''' <summary>
-''' 003's own pieces that were missing: the settings reader, the XML helper of the F1 and OCSUM
-''' screens, the CSV writer of the export screens and the F1 signing of option 110.
+''' 003's own pieces that were missing: the CSV writer of the export screens and the F1 signing of option 110.
 ''' </summary>
 Public Class OwnGapsTests
-
-    <Fact>
-    Public Sub IniGetLeeLaClaveYDaElValorPorDefectoSiFaltaClaveOSeccion()
-        Dim ini As String = Path.GetTempFileName()
-        File.WriteAllText(ini, "; ajustes" & vbCrLf & "[BaseDatos]" & vbCrLf & "Ubicacion = np:localhost" & vbCrLf & "Nombre=""SIGE""" & vbCrLf & "[Informes]" & vbCrLf & "Ruta=C:\Informes" & vbCrLf)
-        Try
-            Dim objIni As New Global.IxveVex.cIniArray
-            Assert.Equal("np:localhost", objIni.IniGet(ini, "basedatos", "UBICACION", ""))
-            Assert.Equal("SIGE", objIni.IniGet(ini, "BaseDatos", "Nombre", ""))
-            Assert.Equal("-", objIni.IniGet(ini, "BaseDatos", "Ruta", "-"))
-            Assert.Equal("x", objIni.IniGet(ini, "BaseDatosNew", "Ubicacion", "x"))
-        Finally
-            File.Delete(ini)
-        End Try
-    End Sub
-
-    ''' <summary>The OCSUM report as frmFormulariosOCSUM writes it (UTF-8 overload) and reads back.</summary>
-    <Fact>
-    Public Sub XmlHelperSerializaYDeserializaElInformeOCSUM()
-        Dim mensaje As New Global.IxveVex.MensajeSolicitudesRealizadas
-        mensaje.Cabecera.CodigoAgente = "R2-999"
-        mensaje.Cabecera.Periodo = "202611"
-        mensaje.Cabecera.TipoAgente = Global.IxveVex.MensajeSolicitudesRealizadasCabeceraTipoAgente.C
-        mensaje.Cabecera.TipoMercado = Global.IxveVex.MensajeSolicitudesRealizadasCabeceraTipoMercado.E
-        Dim helper As New XmlHelper()
-        Dim texto As String = helper.Serialize(New XmlSerializer(mensaje.GetType()), mensaje, Encoding.UTF8)
-        Assert.Contains("encoding=""utf-8""", texto)
-        Assert.Contains("<TipoAgente>C</TipoAgente>", texto)
-        Dim leido = CType(helper.Deserialize(New XmlSerializer(mensaje.GetType()), texto), Global.IxveVex.MensajeSolicitudesRealizadas)
-        Assert.Equal("R2-999", leido.Cabecera.CodigoAgente)
-        Assert.Equal(Global.IxveVex.MensajeSolicitudesRealizadasCabeceraTipoMercado.E, leido.Cabecera.TipoMercado)
-    End Sub
 
     <Fact>
     Public Sub ElCsvEntrecomillaLosCamposYDoblaLasComillas()

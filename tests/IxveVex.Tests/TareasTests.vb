@@ -1,0 +1,87 @@
+Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Text
+Imports ICSharpCode.SharpZipLib.BZip2
+
+''' <summary>Sub Main's jobs that run here without a database, started through the launcher as their callers start them.</summary>
+Public Class TareasTests
+
+    Private Shared Function Arrancar(linea As String) As String
+        Dim exe = GetType(Lanzador).Assembly.Location
+        Dim info As New ProcessStartInfo("mono", """" & exe & """ """ & linea & """") With {
+            .UseShellExecute = False, .RedirectStandardOutput = True, .WorkingDirectory = Path.GetDirectoryName(exe)}
+        Using p = Process.Start(info)
+            Dim salida = p.StandardOutput.ReadToEndAsync()
+            If Not p.WaitForExit(120000) Then p.Kill()
+            Return salida.Result
+        End Using
+    End Function
+
+    ''' <summary>Option 1000: logs in to the platform named by [Datadis] URL= and posts the command line's self-consumption fields.</summary>
+    <Fact>
+    Public Sub Opcion1000EnviaElAutoconsumoDeLaLineaAlaPlataforma()
+        Dim libre As New TcpListener(IPAddress.Loopback, 0)
+        libre.Start()
+        Dim url = "http://127.0.0.1:" & CType(libre.LocalEndpoint, IPEndPoint).Port
+        libre.Stop()
+        Dim peticiones As New List(Of String)
+        Dim servidor As New HttpListener
+        servidor.Prefixes.Add(url & "/")
+        servidor.Start()
+        Task.Run(
+            Sub()
+                Do
+                    Dim ctx As HttpListenerContext
+                    Try
+                        ctx = servidor.GetContext()
+                    Catch
+                        Return
+                    End Try
+                    Dim ruta = ctx.Request.HttpMethod & " " & ctx.Request.Url.AbsolutePath
+                    SyncLock peticiones
+                        peticiones.Add(ruta & " " & ctx.Request.Headers("Authorization") & " " & New StreamReader(ctx.Request.InputStream, Encoding.UTF8).ReadToEnd())
+                    End SyncLock
+                    Dim datos = Encoding.UTF8.GetBytes(If(ruta = "POST /autenticar", "{""usuario"":""u"",""token"":""tok1""}", "{""timestamp"":1700000000000,""guid"":""g-1""}"))
+                    ctx.Response.StatusCode = If(ruta = "POST /autenticar", 200, 202)
+                    ctx.Response.KeepAlive = False
+                    ctx.Response.OutputStream.Write(datos, 0, datos.Length)
+                    ctx.Response.Close()
+                Loop
+            End Sub)
+        Dim ini = Path.Combine(Path.GetDirectoryName(GetType(Lanzador).Assembly.Location), "EnergiaComercializadora.ini")
+        Dim original = File.ReadAllText(ini)
+        Try
+            File.WriteAllText(ini, original.Replace("URL=", "URL=" & url))
+            Arrancar("1----usuario----1000----C----ES0021000000000001AA1FA000;;12;a;a0;5;True;False;1;b11;usu;clave")
+        Finally
+            File.WriteAllText(ini, original)
+            servidor.Close()
+        End Try
+
+        Assert.Equal({"POST /autenticar  {""usuario"":""usu"",""contraseña"":""clave""}",
+                      "POST /autoconsumo Bearer tok1 {""cau"":""ES0021000000000001AA1FA000"",""cau_Antiguo"":null,""tipoAutoConsumo"":""12"",""seccion"":""a"",""subseccion"":""a0""," &
+                      """potenciaInstaladaGeneracion"":5,""Colectivo"":true,""InstalacionProximaRed"":false,""NoDisponeUnicoContratoSuministro"":true,""Tecnologia"":""b11""}"}, peticiones)
+    End Sub
+
+    ''' <summary>Option 106: the file named on the command line is written beside it as .bz2, which decompresses to the same bytes.</summary>
+    <Fact>
+    Public Sub Opcion106ComprimeElFicheroEnBz2()
+        Dim fichero = Path.Combine(Path.GetTempPath(), "curvas-" & Guid.NewGuid().ToString("N") & ".txt")
+        Dim bytes = Encoding.UTF8.GetBytes(String.Join(vbCrLf, Enumerable.Range(1, 500).Select(Function(i) "ES0021000000000001AA;2024/01/01;" & i & ";0,125")))
+        File.WriteAllBytes(fichero, bytes)
+        Try
+            Arrancar("1----usuario----106----C----" & fichero)
+            Dim leido As New MemoryStream
+            Using bz2 = File.OpenRead(fichero & ".bz2")
+                BZip2.Decompress(bz2, leido, False)
+            End Using
+            Assert.Equal(bytes, leido.ToArray())
+            Assert.True(File.Exists(fichero))
+        Finally
+            File.Delete(fichero)
+            File.Delete(fichero & ".bz2")
+        End Try
+    End Sub
+
+End Class
