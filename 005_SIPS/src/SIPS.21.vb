@@ -127,6 +127,30 @@ Partial Public Class SIPS
             CP_desde += 1
         Loop
     End Sub
+
+    ''' <summary>
+    ''' Adds to the Búsqueda and Búsqueda LOPD distributor combos, after their placeholder, the distributor names
+    ''' the SIPS store holds (nombreEmpresaDistribuidora, the text cargarDatos and cargarDatosV1 compare with).
+    ''' </summary>
+    Private Sub cargarComboDistribuidora()
+        Try
+            conectarHT()
+            Dim scanSpec As New ScanSpec()
+            scanSpec.AddColumn("nombreEmpresaDistribuidora")
+            Dim s As ITableScanner = Client.OpenNamespace(Datos.nombreBD).OpenTable("Datos").CreateScanner(scanSpec)
+            Dim nombres As New SortedSet(Of String)
+            Dim cell As New Cell()
+            While s.Next(cell)
+                If cell.Value IsNot Nothing AndAlso cell.Value.Length > 0 Then nombres.Add(System.Text.Encoding.UTF8.GetString(cell.Value))
+            End While
+            For Each nombre As String In nombres
+                cmbFiltroDistribuidora.Items.Add(nombre)
+                cmbFiltroDistribuidoraV1.Items.Add(nombre)
+            Next
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, "Welnerio")
+        End Try
+    End Sub
 #End Region
 
 #Region "Consumos a SIGE"

@@ -73,6 +73,8 @@ Partial Public Class SIPS
 
             cargarComboDistribuidoraRev()
 
+            cargarComboDistribuidora()
+
 
             ' Cleared only after both combos are filled.
             arrancando = False

@@ -8,14 +8,15 @@ Imports FormSIPS = SIPS.SIPS
 
 ''' <summary>
 ''' The SIPS form's own search, page, detail, export and transfer routines, run on a Hypertable stand-in store
-''' written here (three 46001 VALENCIA points, one 28001 MADRID point, 150 points in 46002).
+''' written here for each test and removed after it (two 46001 VALENCIA points of distributors A and B, one 28001
+''' MADRID point of A, 150 points in 46002 of B).
 ''' </summary>
 Public Class BusquedaTests
     Implements IDisposable
 
     Private Const Cups1 As String = "ES0021000000000001AB"
     Private Const Cups3 As String = "ES0021000000000003EF"
-    Private Shared ReadOnly almacen As String = CrearAlmacen()
+    Private ReadOnly almacen As String = CrearAlmacen()
     Private ReadOnly cultura As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
 
     ''' <summary>SIPS reads and writes dates the Spanish way (strToDate builds "dd-MM-yyyy").</summary>
@@ -25,23 +26,25 @@ Public Class BusquedaTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Threading.Thread.CurrentThread.CurrentCulture = cultura
+        Directory.Delete(almacen, True)
     End Sub
 
     Private Shared Function CrearAlmacen() As String
         Dim raiz As String = Path.Combine(Path.GetTempPath(), "sips-busqueda-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(Path.Combine(raiz, "SIPS"))
         Dim datos As New Text.StringBuilder
-        Dim punto = Sub(cups As String, cp As String, ciudad As String, provincia As String)
-                        For Each c In {"codigoPostalPS" & vbTab & cp, "municipioPS" & vbTab & ciudad, "codigoProvinciaPS" & vbTab & provincia,
+        Dim punto = Sub(cups As String, cp As String, ciudad As String, provincia As String, distribuidora As String)
+                        For Each c In {"nombreEmpresaDistribuidora" & vbTab & distribuidora, "distriCP" & vbTab & distribuidora & cp,
+                                       "codigoPostalPS" & vbTab & cp, "municipioPS" & vbTab & ciudad, "codigoProvinciaPS" & vbTab & provincia,
                                        "cpCiudad" & vbTab & cp & ciudad, "codigoTarifaATREnVigor" & vbTab & "2.0TD", "potenciasContratadasEnWP1" & vbTab & "3450"}
                             datos.Append(cups & vbTab & c & vbLf)
                         Next
                     End Sub
-        punto(Cups1, "46001", "VALENCIA", "Valencia")
-        punto("ES0021000000000002CD", "46001", "VALENCIA", "Valencia")
-        punto(Cups3, "28001", "MADRID", "Madrid")
+        punto(Cups1, "46001", "VALENCIA", "Valencia", "DISTRIBUIDORA A")
+        punto("ES0021000000000002CD", "46001", "VALENCIA", "Valencia", "DISTRIBUIDORA B")
+        punto(Cups3, "28001", "MADRID", "Madrid", "DISTRIBUIDORA A")
         For n As Integer = 1 To 150
-            punto("ES0031" & n.ToString("000000000000") & "XY", "46002", "VALENCIA", "Valencia")
+            punto("ES0031" & n.ToString("000000000000") & "XY", "46002", "VALENCIA", "Valencia", "DISTRIBUIDORA B")
         Next
         File.WriteAllText(Path.Combine(raiz, "SIPS", "Datos.tsv"), datos.ToString)
         File.WriteAllText(Path.Combine(raiz, "SIPS", "LOPD.tsv"), Cups1 & vbTab & "nombreTitular" & vbTab & "GARCIA PEREZ JUAN" & vbLf & Cups1 & vbTab & "nifTitular" & vbTab & "12345678Z" & vbLf)
@@ -52,7 +55,7 @@ Public Class BusquedaTests
     End Function
 
     ''' <summary>A SIPS form whose INI settings point at the store (or at another folder).</summary>
-    Private Shared Function Formulario(Optional carpeta As String = Nothing) As FormSIPS
+    Private Function Formulario(Optional carpeta As String = Nothing) As FormSIPS
         Datos.server = If(carpeta, almacen)
         Datos.nombreBD = "SIPS"
         Return New FormSIPS()
@@ -95,6 +98,14 @@ Public Class BusquedaTests
             Assert.Equal("VALENCIA", abonados(0).municipioPS)
             Assert.Equal(3450.0, abonados(0).potenciasContratadasEnWP1)
             Assert.Same(abonados, f.gridDatos.DataSource)
+            ' The distributor is picked in its combo, filled from the store once the form has started.
+            Llamar(f, "cargarComboDistribuidora")
+            GetType(FormSIPS).GetField("arrancando", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(f, False)
+            Assert.Equal({"Distribuidora...", "DISTRIBUIDORA A", "DISTRIBUIDORA B"}, f.cmbFiltroDistribuidora.Items.Cast(Of String)().ToArray())
+            Assert.Equal(f.cmbFiltroDistribuidora.Items.Cast(Of String)(), f.cmbFiltroDistribuidoraV1.Items.Cast(Of String)())
+            f.cmbFiltroDistribuidora.SelectedIndex = 1
+            Llamar(f, "cargarDatos")
+            Assert.Equal({Cups1}, f.toddo.Paginas(0).Abonados.Select(Function(a) a.CUPS).ToArray())
         End Using
     End Sub
 
@@ -188,9 +199,11 @@ Public Class BusquedaTests
             f.txtFiltroNombreV1.Text = "garcia"
             Llamar(f, "cargarDatosV1")
             Dim busqueda = f.toddo
-            ' The point is found among the LOPD results; writing it to SIGE then fails here (no SQL Server).
+            ' The point is found among the LOPD results; its first read of SIGE (a Fill on dbSIGE, never opened here,
+            ' as there is no SQL Server) then fails, and that error is the one message shown.
             Dim textos = Mensajes(Sub() Llamar(f, "TraspasarCupV1", Cups1))
-            Assert.DoesNotContain("No se ha encontrado el CUPS", Assert.Single(textos))
+            Dim sinConexion = Assert.Throws(Of InvalidOperationException)(Sub() Call New SqlClient.SqlDataAdapter(New SqlClient.SqlCommand("SELECT 1")).Fill(New DataTable))
+            Assert.Equal(sinConexion.Message, Assert.Single(textos))
             Assert.Same(busqueda, f.toddo)
         End Using
     End Sub

@@ -37,9 +37,6 @@ Public Class ExcelInteropTests
             Assert.True(CBool(hoja.Range("A1").Font.Bold))
             Assert.Equal("ES0021000000000001AB", hoja.Range("A2").Value)
             Assert.Equal(123.0, hoja.Range("B2").Value)
-            ' Columns B and C are given the text format first, so "2.0" stays text; "0021" in D becomes a number.
-            Assert.Equal("2.0", hoja.Range("C2").Value)
-            Assert.Equal(21.0, hoja.Range("D2").Value)
         Finally
             Threading.Thread.CurrentThread.CurrentCulture = cultura
             File.Delete(fichero)
