@@ -1,5 +1,6 @@
 ' Handlers of frmGenerarD1 that no file held: the date boxes and pickers, the route and
-' transformer-centre look-ups, the customer loader and the timer that shows "Cargando Datos".
+' transformer-centre look-ups, the customer loader, the timer that shows "Cargando Datos", the
+' check of billed periods and the grid's colours by it.
 Partial Public Class frmGenerarD1
     Inherits System.Windows.Forms.Form
 
@@ -140,6 +141,85 @@ Partial Public Class frmGenerarD1
     ''' </summary>
     Private Sub Timer1_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Timer1.Tick
         panelCargando.Visible = CargandoClientes Or GenerandoFichero
+    End Sub
+
+    ''' <summary>
+    ''' "Comprobar Periodos Facturados" shows the check panel centred on the form, or hides it;
+    ''' its cancel button hides it.
+    ''' </summary>
+    Private Sub Comprobar_Click(sender As Object, e As EventArgs) Handles Comprobar.Click, btnCancel.Click
+        Try
+            If PanelComprobacionExt.Visible OrElse sender Is btnCancel Then
+                PanelComprobacionExt.Visible = False
+            Else
+                PanelComprobacionExt.Location = New Point(Me.Width / 2 - PanelComprobacionExt.Width / 2, Me.Height / 2 - PanelComprobacionExt.Height / 2)
+                PanelComprobacionExt.Visible = True
+                PanelComprobacionExt.BringToFront()
+            End If
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, "Welnerio")
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Marks each row of dtDatos billed ("1") or not ("0") for the two-monthly period typed:
+    ''' monthly customers always pass, the others need a ReciboGrafico row with AM='A' for that
+    ''' year and period. The labels keep the checked year and period for GenerarD1_Click.
+    ''' </summary>
+    Private Sub btnOkComprobar_Click(sender As Object, e As EventArgs) Handles btnOkComprobar.Click
+        Try
+            Dim año As Integer, periodo As Integer
+            If txtAñoComprobar.Text.Length <> 4 OrElse Not Integer.TryParse(txtAñoComprobar.Text, año) OrElse
+               Not Integer.TryParse(txtMesComprobar.Text, periodo) OrElse periodo < 1 OrElse periodo > 6 Then
+                MessageBox.Show("Indique el año (4 cifras) y el periodo (1 a 6) a comprobar", "Welnerio")
+                Exit Sub
+            End If
+            ' The billed customers are read only when some row is not monthly.
+            Dim dtFacturados As New DataTable
+            If dtDatos.Rows.Cast(Of DataRow).Any(Function(r) r("Meses").ToString <> "1") Then
+                Dim cmdFacturados As New SqlClient.SqlCommand("SELECT DISTINCT CodAbonado FROM ReciboGrafico WHERE Empresa=@Empresa AND AM='A' AND AñoLectura=@Año AND BimLectura=@Periodo", db)
+                cmdFacturados.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa
+                cmdFacturados.Parameters.Add("@Año", SqlDbType.Int).Value = año
+                cmdFacturados.Parameters.Add("@Periodo", SqlDbType.Int).Value = periodo
+                cmdFacturados.CommandTimeout = 0
+                Dim daFacturados As New SqlClient.SqlDataAdapter(cmdFacturados)
+                daFacturados.Fill(dtFacturados)
+            End If
+            pbrComprobar.Value = 0
+            pbrComprobar.Maximum = dtDatos.Rows.Count
+            For Each row As DataRow In dtDatos.Rows
+                If row("Meses").ToString = "1" OrElse dtFacturados.Select("CodAbonado=" & row("Contrato")).Length > 0 Then
+                    row("Facturado") = "1"
+                Else
+                    row("Facturado") = "0"
+                End If
+                pbrComprobar.Value += 1
+            Next
+            ' GenerarD1_Click reads the year from the 7th character and the period from the 10th.
+            lblAñoComprobado.Text = " Año: " & año
+            lblPeriodoComprobado.Text = "Periodo: " & periodo
+            PanelComprobacionExt.Visible = False
+            FiltrarGrid()
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, "Welnerio")
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' After a check, billed rows are painted pale green and unbilled ones light red; rows not
+    ''' yet checked keep the grid's colours.
+    ''' </summary>
+    Private Sub gridDatos_FetchRowStyle(sender As Object, e As C1.Win.C1TrueDBGrid.FetchRowStyleEventArgs) Handles gridDatos.FetchRowStyle
+        Try
+            Dim facturado As String = gridDatos(e.Row)("Facturado").ToString
+            If facturado = "1" Then
+                e.CellStyle.BackColor = Color.PaleGreen
+            ElseIf facturado = "0" Then
+                e.CellStyle.BackColor = Color.FromArgb(255, 221, 221)
+            End If
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, "Welnerio")
+        End Try
     End Sub
 
 End Class

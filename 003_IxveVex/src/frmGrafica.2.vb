@@ -393,10 +393,10 @@ err_:
         End If
     End Sub
 
-    Private Sub GridBuscar_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles gridBuscar.DoubleClick
+    Private Sub GridBuscar_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles gridBuscar.DoubleClick, gridBusquedas.DoubleClick
         Try
-            ' Column 0 of the current grid row is taken as the account number.
-            txtAbonado.Text = gridBuscar.Columns(0).Text.Trim
+            ' Column 0 of the current row of the grid clicked is taken as the account number.
+            txtAbonado.Text = CType(sender, C1.Win.C1TrueDBGrid.C1TrueDBGrid).Columns(0).Text.Trim
             pnlBuscar.Visible = False
             filtrarYCargar()
             ' The button is clicked whether or not filtering narrowed the list to one customer.

@@ -1,7 +1,8 @@
 Imports C1.Win.C1Chart
 
 ' Handlers of frmGrafica that no file held: the client list loader, the chart workers it
-' starts, the search panel, the filters, zoom, nodes, export and save.
+' starts, the search panel, the filters, zoom, nodes (also by a click on a "Separadas" chart, whose
+' twins keep one time axis), export and save.
 Partial Public Class frmGrafica
     Inherits System.Windows.Forms.Form
 
@@ -88,6 +89,36 @@ Partial Public Class frmGrafica
             s.SymbolStyle.Size = If(ver, 3, 0)
         Next
         grafico.Invalidate()
+    End Sub
+
+    ''' <summary>The "Separadas" tab has no "Nodos" button: a click on one of its charts shows or hides its points and values.</summary>
+    Private Sub grafVal_Click(sender As Object, e As EventArgs) Handles grafVal.Click, grafFact.Click
+        Try
+            Dim grafico As C1Chart = CType(sender, C1Chart)
+            Dim series As ChartDataSeriesCollection = grafico.ChartGroups(0).ChartData.SeriesList
+            If series.Count = 0 Then Exit Sub
+            Dim ver As Boolean = Not series(0).DataLabel.Visible
+            For Each s As ChartDataSeries In series
+                s.DataLabel.Visible = ver
+                s.SymbolStyle.Size = If(ver, 3, 0)
+            Next
+            grafico.Invalidate()
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, "Welnerio")
+        End Try
+    End Sub
+
+    ''' <summary>Both charts of "Separadas" show the same hours: leaving one brings the other's time axis into step with it.</summary>
+    Private Sub grafVal_MouseLeave(sender As Object, e As EventArgs) Handles grafVal.MouseLeave, grafFact.MouseLeave
+        Try
+            Dim usado As C1Chart = CType(sender, C1Chart)
+            Dim gemelo As C1Chart = If(usado Is grafVal, grafFact, grafVal)
+            gemelo.ChartArea.AxisX.Min = usado.ChartArea.AxisX.Min
+            gemelo.ChartArea.AxisX.Max = usado.ChartArea.AxisX.Max
+            gemelo.Invalidate()
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, "Welnerio")
+        End Try
     End Sub
 
     ''' <summary>Series 0 of the comparer is the validated curve and series 1 the billable one.</summary>

@@ -22,6 +22,67 @@ Public Class EventosTests
     End Sub
 
     <Fact>
+    Public Sub GenerarD1_ComprobarDejaElAñoYPeriodoQueGenerarD1Lee()
+        Dim empresa As String = IxveVex.Datos.CodigoEmpresa
+        Try
+            IxveVex.Datos.CodigoEmpresa = "1"
+            Using f As New IxveVex.frmGenerarD1
+                ' One monthly customer, as the search leaves it: monthly customers pass without reading ReciboGrafico.
+                Dim dt As New DataTable
+                dt.Columns.Add("Empresa", GetType(Integer))
+                dt.Columns.Add("Contrato", GetType(Integer))
+                dt.Columns.Add("Meses", GetType(Integer))
+                For Each n In {"0", "2", "3", "1"}
+                    dt.Columns.Add("Estado" & n, GetType(String))
+                    dt.Columns.Add("Fecha" & n, GetType(Date))
+                Next
+                dt.Columns.Add("Facturado", GetType(String))
+                dt.Rows.Add(1, 7, 1)
+                GetType(IxveVex.frmGenerarD1).GetField("dtDatos", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, dt)
+                f.txtAñoComprobar.Text = "24"
+                f.txtMesComprobar.Text = "3"
+                Assert.Equal({"MSG Indique el año (4 cifras) y el periodo (1 a 6) a comprobar"}, Mensajes(Sub() Lanzar(f.btnOkComprobar, "Click", EventArgs.Empty)))
+                Assert.Equal("", f.lblAñoComprobado.Text)
+                f.txtAñoComprobar.Text = "2024"
+                Assert.Empty(Mensajes(Sub() Lanzar(f.btnOkComprobar, "Click", EventArgs.Empty)))
+                ' GenerarD1_Click reads them back this way.
+                Assert.Equal("2024", f.lblAñoComprobado.Text.Substring(6))
+                Assert.Equal(3, Int32.Parse(f.lblPeriodoComprobado.Text.Substring(9)))
+                Assert.Equal("1", dt.Rows(0)("Facturado"))
+                Assert.Equal(1, f.gridDatos.RowCount)
+            End Using
+        Finally
+            IxveVex.Datos.CodigoEmpresa = empresa
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub GenerarD1_FilasPintadasSegunFacturado()
+        Using f As New IxveVex.frmGenerarD1
+            Dim dt As New DataTable
+            dt.Columns.Add("Contrato", GetType(Integer))
+            dt.Columns.Add("Facturado", GetType(String))
+            dt.Rows.Add(7, "1")
+            dt.Rows.Add(8, "0")
+            dt.Rows.Add(9, Nothing)
+            f.gridDatos.SetDataBinding(dt, "", True)
+            f.gridDatos.SelectedRows.Clear()
+            Dim view As DataGridView = f.gridDatos.Controls.OfType(Of DataGridView)().Single()
+            Using bmp As New Bitmap(view.Width, view.Height)
+                view.DrawToBitmap(bmp, New Rectangle(0, 0, bmp.Width, bmp.Height))
+                Dim fondo = Function(row As Integer)
+                                Dim r As Rectangle = view.GetCellDisplayRectangle(1, row, False)
+                                Return bmp.GetPixel(r.Right - 3, r.Top + r.Height \ 2).ToArgb()
+                            End Function
+                Assert.Equal(Color.PaleGreen.ToArgb(), fondo(0))
+                Assert.Equal(Color.FromArgb(255, 221, 221).ToArgb(), fondo(1))
+                Assert.NotEqual(Color.PaleGreen.ToArgb(), fondo(2))
+                Assert.NotEqual(Color.FromArgb(255, 221, 221).ToArgb(), fondo(2))
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Grafica_AcercarYVerCompletoCambianLaEscala()
         Using f As New IxveVex.frmGrafica
             f.tabControl.SelectedTab = f.tabGeneral
