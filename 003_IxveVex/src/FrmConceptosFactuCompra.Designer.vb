@@ -202,7 +202,7 @@ Partial Class FrmConceptosFactuCompra
         '
         Me.cmbTipoFactura.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.cmbTipoFactura.FormattingEnabled = True
-        Me.cmbTipoFactura.Items.AddRange(New Object() {"C", "V"})
+        Me.cmbTipoFactura.Items.AddRange(New Object() {"C", "V", "L", "F"})
         Me.cmbTipoFactura.Location = New System.Drawing.Point(624, 26)
         Me.cmbTipoFactura.Name = "cmbTipoFactura"
         Me.cmbTipoFactura.Size = New System.Drawing.Size(45, 21)

@@ -2,8 +2,9 @@ Imports System.Data.SqlClient
 
 ''' <summary>
 ''' Concepts of the pool purchase and sale invoices: table PoolCompraEnergiaConceptos (Empresa,
-''' Concepto, Descripcion, Orden, CodigoContable, ISP, IE, TipoFactura 'C'/'V'), which
+''' Concepto, Descripcion, Orden, CodigoContable, ISP, IE, TipoFactura 'C'/'V'/'L'/'F'), which
 ''' FrmFactuCompraPool and FrmConsulFactuCompraEnergia read. Built like frmMantConceptosPreciosREE.
+''' A concept has a row per type, so Empresa, Concepto and TipoFactura identify a row.
 ''' </summary>
 Public Class FrmConceptosFactuCompra
     Dim dtDatos As DataTable
@@ -55,6 +56,7 @@ L0:
         chkISP.Checked = False
         chkIE.Checked = False
         cmbTipoFactura.Text = "C"
+        cmbTipoFactura.Enabled = True
         txtCodigo.ReadOnly = False
         Bloqueado(True)
         txtCodigo.Focus()
@@ -72,8 +74,9 @@ L0:
         chkISP.Checked = EsMarcado(gridDatos.Columns(4).Text)
         chkIE.Checked = EsMarcado(gridDatos.Columns(5).Text)
         cmbTipoFactura.Text = gridDatos.Columns(6).Text
-        ' Concepto is the key of the UPDATE, so it cannot change here.
+        ' Concepto and TipoFactura are the key of the UPDATE, so they cannot change here.
         txtCodigo.ReadOnly = True
+        cmbTipoFactura.Enabled = False
         Bloqueado(True)
         txtNombre.Focus()
         Exit Sub
@@ -93,9 +96,10 @@ L0:
         If gridDatos.RowCount = 0 Then Exit Sub
         If MessageBox.Show("¿Está seguro que desea eliminar el registro seleccionado?", "Welnerio", MessageBoxButtons.YesNo) <> Windows.Forms.DialogResult.Yes Then Exit Sub
         If db.State <> ConnectionState.Open Then db.Open()
-        Dim delete As New SqlCommand("DELETE FROM PoolCompraEnergiaConceptos WHERE EMPRESA=@EMPRESA AND CONCEPTO=@CONCEPTO", db)
+        Dim delete As New SqlCommand("DELETE FROM PoolCompraEnergiaConceptos WHERE EMPRESA=@EMPRESA AND CONCEPTO=@CONCEPTO AND TIPOFACTURA=@TIPOFACTURA", db)
         delete.Parameters.Add("@EMPRESA", SqlDbType.Int).Value = CodigoEmpresa
         delete.Parameters.Add("@CONCEPTO", SqlDbType.NVarChar).Value = gridDatos.Columns(0).Text
+        delete.Parameters.Add("@TIPOFACTURA", SqlDbType.NVarChar).Value = gridDatos.Columns(6).Text
         delete.ExecuteNonQuery()
         mostrarDatos()
         Exit Sub
@@ -120,7 +124,7 @@ L0:
         cmd.Parameters.Add("@IE", SqlDbType.Bit).Value = chkIE.Checked
         cmd.Parameters.Add("@TIPOFACTURA", SqlDbType.NVarChar).Value = cmbTipoFactura.Text
         If alta Then
-            cmd.CommandText = "SELECT COUNT(EMPRESA) FROM PoolCompraEnergiaConceptos WHERE EMPRESA=@EMPRESA AND CONCEPTO=@CONCEPTO"
+            cmd.CommandText = "SELECT COUNT(EMPRESA) FROM PoolCompraEnergiaConceptos WHERE EMPRESA=@EMPRESA AND CONCEPTO=@CONCEPTO AND TIPOFACTURA=@TIPOFACTURA"
             If cmd.ExecuteScalar <> 0 Then
                 MessageBox.Show("Codigo repetido. Introduzca otro distinto")
                 txtCodigo.Focus()
@@ -130,7 +134,7 @@ L0:
                               "VALUES (@EMPRESA, @CONCEPTO, @DESCRIPCION, @ORDEN, @CODIGOCONTABLE, @ISP, @IE, @TIPOFACTURA)"
         Else
             cmd.CommandText = "UPDATE PoolCompraEnergiaConceptos SET Descripcion=@DESCRIPCION, Orden=@ORDEN, CodigoContable=@CODIGOCONTABLE, " &
-                              "ISP=@ISP, IE=@IE, TipoFactura=@TIPOFACTURA WHERE Empresa=@EMPRESA AND Concepto=@CONCEPTO"
+                              "ISP=@ISP, IE=@IE WHERE Empresa=@EMPRESA AND Concepto=@CONCEPTO AND TipoFactura=@TIPOFACTURA"
         End If
         cmd.ExecuteNonQuery()
         mostrarDatos()

@@ -225,7 +225,7 @@ Partial Public Class FrmConsulFactuCompraEnergia
         Me.Close()
 
     End Sub
-    Private Sub DTPDesde_CloseUp(sender As Object, e As EventArgs) Handles DTPDesde.CloseUp
+    Private Sub DTPDesde_CloseUp(sender As Object, e As EventArgs) Handles DTPDesde.CloseUp, DTPHasta.CloseUp
         Try
             If CType(sender, DateTimePicker).Name.ToUpper = "DTPDESDE" Then
                 ' The picker value is copied into the text box and then goes through the same

@@ -1,7 +1,8 @@
 ''' <summary>
 ''' Runs clsCalculaIndexadoRentabilidad for one invoice: the indexed cost of the client's profiled
 ''' hourly consumption for the year and period (hourly prices, losses and operator fees), shown in
-''' txtImporte. The class stays at 0 when it finds no data for the period.
+''' txtImporte. The class stays at 0 when it finds no data for the period. The reasons it writes in
+''' logErroresExportaLiqui go to LiquidacionesPassPool\Erroneas\ as option 58 writes them, and are shown.
 ''' </summary>
 Public Class frmCalculoRentabilidad
 
@@ -12,9 +13,15 @@ Public Class frmCalculoRentabilidad
                 Exit Sub
             End If
             Me.Cursor = Cursors.WaitCursor
+            logErroresExportaLiqui = ""
             Dim calculo As New clsCalculaIndexadoRentabilidad(CInt(txtCliente.Text), CInt(txtAño.Text), CInt(txtMes.Text), txtFactura.Text)
             calculo.CargarDatos()
             txtImporte.Text = calculo.ImporteCalculado.ToString("N2")
+            If logErroresExportaLiqui.Trim() <> "" Then
+                IO.Directory.CreateDirectory(AppPath(True) & "LiquidacionesPassPool\Erroneas")
+                IO.File.WriteAllText(AppPath(True) & "LiquidacionesPassPool\Erroneas\Liquidacion_" & txtCliente.Text & "_" & txtFactura.Text & "_" & Format(Now, "yyyyMMdd_HHmm") & ".txt", logErroresExportaLiqui)
+                MessageBox.Show(logErroresExportaLiqui, "Welnerio")
+            End If
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Welnerio")
         Finally

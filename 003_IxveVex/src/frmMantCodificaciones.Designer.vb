@@ -40,6 +40,7 @@ Partial Class frmMantCodificaciones
         Me.txtCIE = New System.Windows.Forms.TextBox()
         Me.txtOficina = New System.Windows.Forms.TextBox()
         Me.txtPorcentaje = New System.Windows.Forms.TextBox()
+        Me.chkNoIncluirExentos = New System.Windows.Forms.CheckBox()
         Me.ToolBar.SuspendLayout()
         Me.SuspendLayout()
         '
@@ -175,11 +176,21 @@ Partial Class frmMantCodificaciones
         Me.txtPorcentaje.Size = New System.Drawing.Size(60, 20)
         Me.txtPorcentaje.TabIndex = 7
         '
+        'chkNoIncluirExentos
+        '
+        Me.chkNoIncluirExentos.AutoSize = True
+        Me.chkNoIncluirExentos.Location = New System.Drawing.Point(12, 134)
+        Me.chkNoIncluirExentos.Name = "chkNoIncluirExentos"
+        Me.chkNoIncluirExentos.TabIndex = 8
+        Me.chkNoIncluirExentos.Text = "No incluir exentos en el 560"
+        Me.chkNoIncluirExentos.UseVisualStyleBackColor = True
+        '
         'frmMantCodificaciones
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.ClientSize = New System.Drawing.Size(960, 140)
+        Me.ClientSize = New System.Drawing.Size(960, 165)
+        Me.Controls.Add(Me.chkNoIncluirExentos)
         Me.Controls.Add(Me.lblNIF)
         Me.Controls.Add(Me.lblRazonSocial)
         Me.Controls.Add(Me.lblDomicilio)
@@ -222,4 +233,5 @@ Partial Class frmMantCodificaciones
     Friend WithEvents txtCIE As System.Windows.Forms.TextBox
     Friend WithEvents txtOficina As System.Windows.Forms.TextBox
     Friend WithEvents txtPorcentaje As System.Windows.Forms.TextBox
+    Friend WithEvents chkNoIncluirExentos As System.Windows.Forms.CheckBox
 End Class

@@ -2,8 +2,9 @@ Imports System.Data.SqlClient
 
 ''' <summary>
 ''' View of the REE consumption profiles of a month: table PerfilesREE (Empresa, Año, Mes, Dia, Hora,
-''' Epoca, FechaCoeficiente and the coefficient columns), which DatosModule.CargarPerfiles,
-''' PerfiladoTarificador and PerfiladorEnVuelo read. Nothing in the code writes it.
+''' Epoca and the coefficient columns), which DatosModule.CargarPerfiles, PerfiladoTarificador and
+''' PerfiladorEnVuelo read. Nothing in the code writes it. (FechaCoeficiente is a column of the other
+''' profile table, PerfilHorarioSistema, which PerfiladoTarificador reads by Entorno.)
 ''' </summary>
 Public Class frmMantPerfilesREE
 

@@ -1,0 +1,56 @@
+Imports System.Reflection
+
+''' <summary>The written screens' parts that run without a database (issue 19), through the forms' own controls.</summary>
+Public Class PantallasTests
+
+    ''' <summary>Raises a control's event through its protected On&lt;Event&gt; method, as a click does.</summary>
+    Private Shared Sub Lanzar(control As Object, evento As String, args As EventArgs)
+        control.GetType().GetMethod("On" & evento, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {args.GetType()}, Nothing).Invoke(control, {args})
+    End Sub
+
+    <Fact>
+    Public Sub ConceptosFactuCompra_ElTipoAdmiteCompraVentaLiquidacionYFotovoltaicas()
+        Using f As New IxveVex.FrmConceptosFactuCompra
+            Lanzar(f.Nuevo, "Click", EventArgs.Empty)
+            Assert.Equal("C", f.cmbTipoFactura.Text)
+            Assert.Equal({"C", "V", "L", "F"}, f.cmbTipoFactura.Items.Cast(Of String)())
+            f.cmbTipoFactura.Text = "L"
+            Assert.Equal("L", f.cmbTipoFactura.Text)
+            f.cmbTipoFactura.Text = "F"
+            Assert.Equal("F", f.cmbTipoFactura.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TarifaPlanaClientes_NuevoEditaConLosCodigosConocidosYSinClienteNoGraba()
+        Using f As New IxveVex.frmMantTarifaPlanaClientes
+            Lanzar(f.Nuevo, "Click", EventArgs.Empty)
+            Assert.True(f.Guardar.Enabled)
+            Assert.False(f.Nuevo.Enabled)
+            Assert.Equal({"BI", "RE", "SR"}, f.cmbAplicacion.Items.Cast(Of String)())
+            Assert.Contains("RF", f.cmbTipo.Items.Cast(Of String)())
+            Assert.Contains("S", f.cmbPeriodo.Items.Cast(Of String)())
+            ' Without a client code Guardar stops before the database and stays in edit mode.
+            Assert.Empty(Mensajes(Sub() Lanzar(f.Guardar, "Click", EventArgs.Empty)))
+            Assert.True(f.Guardar.Enabled)
+            Lanzar(f.Cancelar, "Click", EventArgs.Empty)
+            Assert.True(f.Nuevo.Enabled)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ConsulFactuCompraEnergia_ElCalendarioHastaPasaSuFechaAlCampo()
+        Dim f As IxveVex.FrmConsulFactuCompraEnergia = Nothing
+        Mensajes(Sub() f = New IxveVex.FrmConsulFactuCompraEnergia)
+        Using f
+            Dim dia As New Date(2026, 3, 14)
+            ' Mono's picker gives its text only once its window exists.
+            Dim ventana = f.DTPHasta.Handle
+            f.DTPHasta.Value = dia
+            ' The text box's Leave check that follows ends in a message box here (no database).
+            Mensajes(Sub() Lanzar(f.DTPHasta, "CloseUp", EventArgs.Empty))
+            Assert.Equal(Format(dia, "dd/MM/yyyy"), f.TxtHasta.Text)
+        End Using
+    End Sub
+
+End Class
