@@ -59,21 +59,31 @@ Public Module ProcesoFicherosF1
         Public ReactivaAnterior(6), ReactivaActual(6), ReactivaConsumo(6) As Double
         Public SalidaAnterior(6), SalidaActual(6), SalidaConsumo(6) As Double
         Public Maximetro(6) As Double
+        Public Iva2 As Integer
+        Public Ajuste As Double
+        Public CodAjuste As String = ""
+        Public ConsumoAdicional, FactorConversion, ConsumoKwh, FactorConversionAdicional, KwhAdicional As Double
+        Public CaudalConsumido As Integer
+        Public SegundoAparato As String = ""
+        Public FechaBoe As Date
+        Public Nif As String = ""
     End Class
 
-    ''' <summary>The company and screen settings the gas routine reads, for one grid row.</summary>
+    ''' <summary>The company and screen settings the gas routine reads, for one grid row and its invoice.</summary>
     Public Class AjustesF1
         Public NoGrabarLectura, NoCompararFecha, NoCompararLectura, CrearContador, AltasDirectas As Integer
+        Public RectificativaSinAbono, SinAjustes As Integer
     End Class
 
     ''' <summary>
-    ''' Reads an electricity F1 message: the FacturaATR or OtrasFacturas whose NumeroFactura is
-    ''' numFactura (the first one when empty or not found), the sender, receiver and process from
+    ''' Reads an electricity F1 message: the FacturaATR or OtrasFacturas whose NumeroFactura or
+    ''' CodigoFiscalFactura is numFactura (the first one when empty or not found), the sender, receiver and process from
     ''' the header, the invoice's CUPS, date, type, tariff, remittance, total and IVA, its meters
     ''' (the first Aparato's Tipo and NumeroSerie; the serial of the one read last) and every
     ''' Integrador of its Medidas: AE active, R1 reactive, AS exported energy, PM maximeter. The
-    ''' period is the last digit of CodigoPeriodo (a single-period code ending in 0 is P1). An
-    ''' OtrasFacturas has no meters; its Concepto elements become the concept lines.
+    ''' period is the last digit of CodigoPeriodo (a single-period code ending in 0 is P1). The
+    ''' Integradores' AjustePorIntegrador add up to the adjustment (the first CodigoMotivoAjuste
+    ''' is its code). An OtrasFacturas has no meters; its Concepto elements become the concept lines.
     ''' </summary>
     Public Function LeerLecturaElectricidad(ByVal xml As String, ByVal numFactura As String, ByVal pseudoFactura As String) As LecturaFicheroF1
         Dim doc As New XmlDocument
@@ -86,7 +96,7 @@ Public Module ProcesoFicherosF1
         Dim facturas As XmlNodeList = doc.SelectNodes("//*[local-name()='FacturaATR' or local-name()='OtrasFacturas']")
         Dim factura As XmlNode = If(facturas.Count > 0, facturas(0), doc.DocumentElement)
         For Each f As XmlNode In facturas
-            If numFactura <> "" AndAlso TextoF1(f, ".//*[local-name()='NumeroFactura']") = numFactura Then factura = f : Exit For
+            If numFactura <> "" AndAlso (TextoF1(f, ".//*[local-name()='NumeroFactura']") = numFactura OrElse TextoF1(f, ".//*[local-name()='CodigoFiscalFactura']") = numFactura) Then factura = f : Exit For
         Next
         l.NumFactura = TextoF1(factura, ".//*[local-name()='NumeroFactura']")
         l.Cups = TextoF1(factura, ".//*[local-name()='CUPS']")
@@ -99,7 +109,7 @@ Public Module ProcesoFicherosF1
         Dim iva As XmlNode = factura.SelectSingleNode(".//*[local-name()='IVA']")
         If iva IsNot Nothing Then
             l.BaseImponible = NumeroF1(TextoF1(iva, "*[local-name()='BaseImponible']"))
-            l.Iva = CInt(NumeroF1(TextoF1(iva, "*[local-name()='PorcentajeAplicado']")))
+            l.Iva = CInt(NumeroF1(TextoF1(iva, "*[local-name()='Porcentaje']")))
             l.CuotaIva = NumeroF1(TextoF1(iva, "*[local-name()='Importe']"))
         End If
         l.SinMedidas = factura.LocalName = "OtrasFacturas"
@@ -136,6 +146,8 @@ Public Module ProcesoFicherosF1
             Dim actual As Double = NumeroF1(TextoF1(hasta, "*[local-name()='Lectura']"))
             Dim calculado As String = TextoF1(integrador, "*[local-name()='ConsumoCalculado']")
             Dim consumo As Double = If(calculado <> "", NumeroF1(calculado), actual - anterior)
+            l.Ajuste += NumeroF1(TextoF1(integrador, "*[local-name()='Ajuste']/*[local-name()='AjustePorIntegrador']"))
+            If l.CodAjuste = "" Then l.CodAjuste = TextoF1(integrador, "*[local-name()='Ajuste']/*[local-name()='CodigoMotivoAjuste']")
             Select Case TextoF1(integrador, "*[local-name()='Magnitud']")
                 Case "AE"
                     l.ActivaAnterior(p) = anterior : l.ActivaActual(p) = actual : l.ActivaConsumo(p) = consumo
@@ -162,8 +174,10 @@ Public Module ProcesoFicherosF1
     ''' fecfactura, clasefact (N when missing), tipofactura, tipopeaje, idremesa and importetotal;
     ''' its concepts (base and rate from the first 0007, tax from the first 0008, the whole total
     ''' as base at 0 % when neither; the canon from 1911, 1912, 1928 and 1936); and its first
-    ''' medidor: aparato, numseriemedidor, feclecant, feclecact and the numerador's lectant,
-    ''' lecact and consumo as P1 active energy. A factura without listamedidores has no meters.
+    ''' medidor: aparato, numseriemedidor, feclecant, feclecact, factorconver, consumokwh,
+    ''' qdaplicado, ajuste, codajuste and its first numerador's lectant, lecact and consumo as P1
+    ''' active energy (two medidores are merged as MezclarMedidoresF1 says); the first boe's fecboe
+    ''' and numdocumento. A factura without listamedidores has no meters.
     ''' </summary>
     Public Function LeerLecturaGas(ByVal xml As String, ByVal numFactura As String, ByVal pseudoFactura As String) As LecturaFicheroF1
         Dim doc As New XmlDocument
@@ -214,8 +228,17 @@ Public Module ProcesoFicherosF1
                 l.ActivaConsumo(1) = NumeroF1(TextoF1(numerador, "*[local-name()='consumo']"))
                 If Not l.ConLecturas Then l.TipoLectura = TextoF1(numerador, "*[local-name()='tipolec']")
                 l.ConLecturas = True
+                Exit For
             Next
+            l.FactorConversion = NumeroF1(TextoF1(medidor, "*[local-name()='factorconver']"))
+            l.ConsumoKwh = NumeroF1(TextoF1(medidor, "*[local-name()='consumokwh']"))
+            l.CaudalConsumido = CInt(NumeroF1(TextoF1(medidor, "*[local-name()='qdaplicado']")))
+            l.Ajuste = NumeroF1(TextoF1(medidor, "*[local-name()='ajuste']"))
+            l.CodAjuste = TextoF1(medidor, "*[local-name()='codajuste']")
+            If medidores.Count = 2 Then MezclarMedidoresF1(l, medidores(0), medidores(1))
         End If
+        l.FechaBoe = FechaF1(TextoF1(factura, ".//*[local-name()='boe']/*[local-name()='fecboe']"))
+        l.Nif = TextoF1(factura, "*[local-name()='numdocumento']")
         Dim con0007, con0008 As Boolean
         For Each concepto As XmlNode In factura.SelectNodes(".//*[local-name()='concepto']")
             Dim c As New ConceptoF1
@@ -245,18 +268,77 @@ Public Module ProcesoFicherosF1
     End Function
 
     ''' <summary>
+    ''' Two meters, as the gas screen merges them. When both reading dates differ they are two
+    ''' consecutive periods: the window runs from the earlier start to the later end, the previous
+    ''' reading and the consumption come from the earlier meter, the current reading from the later
+    ''' one, whose consumption is the additional one. Otherwise both cover the same period: the
+    ''' main one is the first, or the second when the first's readings add up to zero; the other is
+    ''' the additional one when the second's readings are zero or the consumptions differ (else the
+    ''' main one is also the additional one, as in the gas screen). The additional meter gives the
+    ''' additional consumption, conversion factor and kWh; the adjustment is both meters'. A second
+    ''' serial other than the first is kept to label the additional consumption.
+    ''' </summary>
+    Private Sub MezclarMedidoresF1(ByVal l As LecturaFicheroF1, ByVal m0 As XmlNode, ByVal m1 As XmlNode)
+        Dim m() As XmlNode = {m0, m1}
+        If TextoF1(m0, "*[local-name()='numseriemedidor']") <> TextoF1(m1, "*[local-name()='numseriemedidor']") Then l.SegundoAparato = TextoF1(m1, "*[local-name()='numseriemedidor']")
+        Dim desde0 As Date = FechaF1(TextoF1(m0, "*[local-name()='feclecant']"))
+        Dim desde1 As Date = FechaF1(TextoF1(m1, "*[local-name()='feclecant']"))
+        Dim seguidos As Boolean = desde0 <> desde1 AndAlso TextoF1(m0, "*[local-name()='feclecact']") <> TextoF1(m1, "*[local-name()='feclecact']")
+        Dim principal, adicional As Integer
+        If seguidos Then
+            principal = If(desde0 > desde1, 1, 0)
+            adicional = 1 - principal
+            l.FechaDesde = If(principal = 0, desde0, desde1)
+            l.FechaHasta = FechaF1(TextoF1(m(adicional), "*[local-name()='feclecact']"))
+        Else
+            If SumaNumeradoresF1(m0, "lectant") = 0 AndAlso SumaNumeradoresF1(m0, "lecact") = 0 Then principal = 1 : adicional = 0
+            If SumaNumeradoresF1(m1, "lectant") = 0 AndAlso SumaNumeradoresF1(m1, "lecact") = 0 Then principal = 0 : adicional = 1
+            If SumaNumeradoresF1(m0, "consumo") <> SumaNumeradoresF1(m1, "consumo") Then principal = 0 : adicional = 1
+        End If
+        Dim n As XmlNode = m(principal).SelectSingleNode(".//*[local-name()='numerador']")
+        If n IsNot Nothing Then
+            l.ActivaAnterior(1) = NumeroF1(TextoF1(n, "*[local-name()='lectant']"))
+            l.ActivaActual(1) = NumeroF1(TextoF1(n, "*[local-name()='lecact']"))
+            l.ActivaConsumo(1) = NumeroF1(TextoF1(n, "*[local-name()='consumo']"))
+        End If
+        n = m(adicional).SelectSingleNode(".//*[local-name()='numerador']")
+        If n IsNot Nothing Then
+            l.ConsumoAdicional = NumeroF1(TextoF1(n, "*[local-name()='consumo']"))
+            If seguidos Then l.ActivaActual(1) = NumeroF1(TextoF1(n, "*[local-name()='lecact']"))
+        End If
+        l.FactorConversionAdicional = NumeroF1(TextoF1(m(adicional), "*[local-name()='factorconver']"))
+        l.KwhAdicional = NumeroF1(TextoF1(m(adicional), "*[local-name()='consumokwh']"))
+        l.Ajuste = NumeroF1(TextoF1(m(principal), "*[local-name()='ajuste']")) + NumeroF1(TextoF1(m(adicional), "*[local-name()='ajuste']"))
+        If l.CodAjuste = "" Then l.CodAjuste = TextoF1(m1, "*[local-name()='codajuste']")
+    End Sub
+
+    Private Function SumaNumeradoresF1(ByVal medidor As XmlNode, ByVal campo As String) As Double
+        Dim suma As Double
+        For Each n As XmlNode In medidor.SelectNodes(".//*[local-name()='numerador']")
+            suma += NumeroF1(TextoF1(n, "*[local-name()='" & campo & "']"))
+        Next
+        Return suma
+    End Function
+
+    ''' <summary>
     ''' Processes the grid's rows as described for the module. leer turns a file, the row's
     ''' invoice number and pseudo-invoice into the invoice; esDeLaVersion tells whether the file
     ''' reads as the screen's own message (a file that does not is reported and left as it is);
     ''' ajustes gives the row's company and screen settings; tarifa gives a customer's tariff as
-    ''' the XML names it (getTarifaXML); iniciales stores the first reading of a customer
-    ''' (GrabarLecturasIniciales). conPseudoFactura marks the gas screen: the pseudo-invoice is part
-    ''' of the FacturasXML key and the canon of the gas concepts is applied.
+    ''' the XML names it (getTarifaXML) for a period starting on the given date; iniciales stores
+    ''' the first reading of a customer (GrabarLecturasIniciales). conPseudoFactura marks the gas
+    ''' screen: the pseudo-invoice is part of the FacturasXML key, the canon of the gas concepts is
+    ''' applied, the gas columns of the reading and the extra lines are written. As the gas screen
+    ''' does, an invoice with meters needs its distributor in EmpresasDistribuidoras, its customer
+    ''' is the one with its CUPS (the Alta one first), largo (demasiadoLargo) stops a reading that
+    ''' does not read as a number with a warning, and compras writes the purchase rows
+    ''' (ReciboGraficoCompras, FacturaPeajeCompras) with the customer's row and the supplier.
     ''' </summary>
     Public Sub ProcesarFicherosF1(ByVal origen As Object, ByVal leer As Func(Of String, String, String, LecturaFicheroF1),
-                                  ByVal esDeLaVersion As Func(Of String, Boolean), ByVal ajustes As Func(Of DataRow, AjustesF1),
-                                  ByVal tarifa As Func(Of Integer, String), ByVal iniciales As Action(Of DataTable, DataRow),
-                                  ByVal conPseudoFactura As Boolean)
+                                  ByVal esDeLaVersion As Func(Of String, Boolean), ByVal ajustes As Func(Of DataRow, LecturaFicheroF1, AjustesF1),
+                                  ByVal tarifa As Func(Of Integer, Date, String), ByVal iniciales As Action(Of DataTable, DataRow),
+                                  ByVal conPseudoFactura As Boolean, Optional ByVal largo As Func(Of String, Boolean) = Nothing,
+                                  Optional ByVal compras As Action(Of LecturaFicheroF1, DataRow, Integer) = Nothing)
         Dim tabla As DataTable = If(TypeOf origen Is DataView, CType(origen, DataView).ToTable(), CType(origen, DataTable))
         Dim dtIncidencias As New DataTable
         Dim adpIncidencias As New SqlDataAdapter(New SqlCommand("SELECT * FROM IncidenciasXMLFacturas", db))
@@ -291,32 +373,52 @@ Public Module ProcesoFicherosF1
                 Continue For
             End If
 
-            Dim abonado As DataRow = AbonadoF1(cliente)
+            Dim proveedor As Object = ProveedorF1(l.CodEmisora)
+            If proveedor Is Nothing Then
+                MessageBox.Show("La distribuidora con código " & l.CodEmisora & " no tiene un proveedor asociado", "Welnerio")
+                Continue For
+            End If
+            Dim abonado As DataRow = AbonadoF1(If(l.Cups <> "", l.Cups, row("CUPS").ToString))
             If abonado Is Nothing Then
                 MessageBox.Show("No se encontró ningún abonado con ese CUPS", "Welnerio")
                 Exit Sub
             End If
+            cliente = CInt(abonado("CodAbonado"))
             If abonado("PeriodoFacturacion").ToString = "" Then
                 MessageBox.Show("El cliente con código " & cliente & " no tiene asignado un periodo de facturación.", "Welnerio")
                 Continue For
             End If
             Dim meses As Integer = If(IsDBNull(abonado("meses")), 0, CInt(abonado("meses")))
-            Dim a As AjustesF1 = ajustes(row)
+            Dim a As AjustesF1 = ajustes(row, l)
 
             If a.CrearContador = 1 Then CrearContadorF1(cliente, l.NumSerieContador)
-            If conPseudoFactura Then ActualizarCanonF1(l, cliente)
+            Dim excede As String = ""
+            If largo IsNot Nothing Then excede = If(largo(l.ActivaActual(1).ToString), l.ActivaActual(1).ToString, If(largo(l.ActivaAnterior(1).ToString), l.ActivaAnterior(1).ToString, ""))
+            If excede <> "" Then
+                MessageBox.Show("No se puede grabar la siguiente información" & Chr(13) & "Factura:" & Chr(13) & nombre & Chr(13) & "Activa: " & excede, "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            ElseIf compras IsNot Nothing Then
+                compras(l, abonado, CInt(proveedor))
+            End If
+            If conPseudoFactura AndAlso excede = "" Then ActualizarCanonF1(l, cliente)
 
             Dim continuar As Boolean = codigo <> 10
-            If Not (a.NoGrabarLectura = 1 AndAlso abonado("SinConsumo").ToString <> "E") Then
+            If excede = "" AndAlso Not (a.NoGrabarLectura = 1 AndAlso abonado("SinConsumo").ToString <> "E") Then
                 Dim año, bim As Integer
                 Dim conLectura As Boolean
                 ComprobarLecturaF1(l, cliente, meses, a, codigo, texto, dtIncidencias, continuar, año, bim, conLectura)
                 ComprobarFacturaF1(l, cliente, meses, tarifa, codigo, texto, dtIncidencias)
+                If l.Ajuste <> 0 AndAlso a.SinAjustes <> 1 Then
+                    If codigo = 0 Then codigo = 14
+                    Dim filas() As DataRow = dtIncidencias.Select("Codigo=14")
+                    If filas.Length > 0 Then texto &= CInt(Val(l.CodAjuste)) & "-" & filas(0)("Texto").ToString & "-(" & l.Ajuste & "). "
+                End If
                 Dim cmd As New SqlCommand("", db)
                 cmd.Parameters.Add("@incidencia", SqlDbType.Int).Value = codigo
                 cmd.Parameters.Add("@textoIncidencia", SqlDbType.NVarChar).Value = texto
                 MarcarFacturaF1(l, "CodigoIncidencia=@incidencia, TextoIncidencia=@textoIncidencia", cmd, conPseudoFactura)
-                If continuar AndAlso l.ClaseFact = "N" AndAlso l.ConLecturas Then GrabarLecturaF1(l, cliente, año, bim, conLectura, iniciales, row)
+                If continuar AndAlso (l.ClaseFact = "N" OrElse (l.ClaseFact = "R" AndAlso a.RectificativaSinAbono = 1)) AndAlso l.ConLecturas Then
+                    If GrabarLecturaF1(l, cliente, año, bim, conLectura, iniciales, row, conPseudoFactura) AndAlso conPseudoFactura Then GrabarLineasAdicionalesF1(l, cliente, año, bim)
+                End If
             End If
 
             ControlClientesF1(row, l, cliente, codigo)
@@ -336,15 +438,38 @@ Public Module ProcesoFicherosF1
         cmd.ExecuteNonQuery()
     End Sub
 
-    ''' <summary>The customer's billing period, its months and SinConsumo; Nothing when there is no such customer.</summary>
-    Private Function AbonadoF1(ByVal cliente As Integer) As DataRow
-        Dim cmd As New SqlCommand("select Abonados.PeriodoFacturacion, Periodos.meses, Abonados.SinConsumo from Abonados left join Periodos on Abonados.empresa=Periodos.empresa and Abonados.PeriodoFacturacion=Periodos.Tipo where Abonados.empresa=@Empresa and Abonados.CodAbonado=@Cliente", db)
-        cmd.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa
-        cmd.Parameters.Add("@Cliente", SqlDbType.Int).Value = cliente
+    ''' <summary>
+    ''' The customer whose CUPS starts with the invoice's first 20 characters, as the gas screen
+    ''' finds it: the Alta one with the lowest code, else any, the latest FechaBaja first; with its
+    ''' billing period, months, SinConsumo and the fields of the purchase rows. Nothing when none.
+    ''' </summary>
+    Private Function AbonadoF1(ByVal cups As String) As DataRow
+        Dim consulta As String = "select Abonados.CodAbonado,Abonados.PeriodoFacturacion,Periodos.meses,Abonados.SinConsumo,Abonados.NombreAbonado,Domicilios.NombreCalle,Abonados.NumDomicilio,Abonados.Ciudad,Ciudades.[texto-ciudad]," &
+            "Abonados.cnae,Abonados.poliza,Abonados.CentroTransformacion,Abonados.Circuito,Abonados.Modo,Abonados.extnumerodomici1,Abonados.NCC_ACTI,Abonados.N_CC_REAC,Abonados.Cteacti,Abonados.MAXISN,Abonados.CTE_MAXI,Abonados.DistriPostal,Abonados.cups,Abonados.ampextension1" &
+            " from ((Abonados left join Periodos on Abonados.empresa=Periodos.empresa and Abonados.PeriodoFacturacion=Periodos.Tipo) left join Domicilios on Abonados.empresa=Domicilios.empresa and Abonados.ciudad=Domicilios.Ciudad and Abonados.Domicilio=Domicilios.Codigo)" &
+            " left join Ciudades on Abonados.empresa=Ciudades.empresa and Abonados.Ciudad=Ciudades.Codigo where Abonados.empresa=@Empresa and left(Abonados.cups, 20)=@Cups"
+        For Each orden As String In {" and Abonados.CondAbo='Alta' order by Abonados.CodAbonado", " order by Abonados.FechaBaja desc"}
+            Dim cmd As New SqlCommand(consulta & orden, db)
+            cmd.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa
+            cmd.Parameters.Add("@Cups", SqlDbType.NVarChar).Value = Left(cups, 20)
+            Dim dt As New DataTable
+            Dim da As New SqlDataAdapter(cmd)
+            da.Fill(dt)
+            If dt.Rows.Count <> 0 Then Return dt.Rows(0)
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>The distributor's supplier (Proveedor, 0 when empty); Nothing when EmpresasDistribuidoras has no row for it.</summary>
+    Private Function ProveedorF1(ByVal codEmisora As String) As Object
+        Dim cmd As New SqlCommand("SELECT proveedor FROM EmpresasDistribuidoras where empresa=@empresa and codigo=@codigo", db)
+        cmd.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
+        cmd.Parameters.Add("@codigo", SqlDbType.NVarChar).Value = codEmisora
         Dim dt As New DataTable
         Dim da As New SqlDataAdapter(cmd)
         da.Fill(dt)
-        Return If(dt.Rows.Count = 0, Nothing, dt.Rows(0))
+        If dt.Rows.Count = 0 Then Return Nothing
+        Return If(dt.Rows(0)("Proveedor").ToString <> "", dt.Rows(0)("Proveedor"), 0)
     End Function
 
     ''' <summary>Creates the customer's Contadores row (active meter, last 15 characters of the serial) when it has none.</summary>
@@ -468,14 +593,14 @@ Public Module ProcesoFicherosF1
     End Sub
 
     ''' <summary>
-    ''' Incident 7 when the IVA rate is zero; 8 when the first meter is an active or combined one
+    ''' Incident 7 when both IVA rates are zero; 8 when the first meter is an active or combined one
     ''' (CA, CC) whose serial differs, leading zeros aside, from the customer's meter in
     ''' Contadores; 11 for a two-month customer of a company with ClientesBIMLecturaMES 1 when the
-    ''' invoice spans under 45 days; 13 when the customer's tariff is not the invoice's.
+    ''' invoice spans under 45 days; 13 when the customer's tariff for the invoice's period is not the invoice's.
     ''' </summary>
-    Private Sub ComprobarFacturaF1(ByVal l As LecturaFicheroF1, ByVal cliente As Integer, ByVal meses As Integer, ByVal tarifa As Func(Of Integer, String),
+    Private Sub ComprobarFacturaF1(ByVal l As LecturaFicheroF1, ByVal cliente As Integer, ByVal meses As Integer, ByVal tarifa As Func(Of Integer, Date, String),
                                    ByRef codigo As Integer, ByRef texto As String, ByVal dtIncidencias As DataTable)
-        If l.Iva = 0 Then AnotarIncidenciaF1(7, codigo, texto, dtIncidencias)
+        If l.Iva = 0 AndAlso l.Iva2 = 0 Then AnotarIncidenciaF1(7, codigo, texto, dtIncidencias)
         If l.TipoAparato = "CA" OrElse l.TipoAparato = "CC" Then
             Dim cmd As New SqlCommand("Select numero from contadores where empresa=@Empresa and TipoAparato=1 and ClaseAparato=1 and Abonado=@Abonado", db)
             cmd.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa
@@ -493,16 +618,18 @@ Public Module ProcesoFicherosF1
                 AnotarIncidenciaF1(11, codigo, texto, dtIncidencias)
             End If
         End If
-        If tarifa(cliente) <> l.Tarifa Then AnotarIncidenciaF1(13, codigo, texto, dtIncidencias)
+        If tarifa(cliente, If(l.ConLecturas, l.FechaDesde, l.FechaFactura)) <> l.Tarifa Then AnotarIncidenciaF1(13, codigo, texto, dtIncidencias)
     End Sub
 
     ''' <summary>
     ''' Writes the reading for the given period. An existing row for that period is replaced only
     ''' if the user agrees, as in the gas screen. The first reading of a customer is also handed to
-    ''' iniciales before it is stored.
+    ''' iniciales before it is stored. On the gas screen the reading also carries the first
+    ''' meter's conversion factor, kWh and flow, and the additional consumption plus the
+    ''' adjustment as an extra (K, +, labelled with the second meter's serial). True when written.
     ''' </summary>
-    Private Sub GrabarLecturaF1(ByVal l As LecturaFicheroF1, ByVal cliente As Integer, ByVal año As Integer, ByVal bim As Integer,
-                                ByVal conLectura As Boolean, ByVal iniciales As Action(Of DataTable, DataRow), ByVal fila As DataRow)
+    Private Function GrabarLecturaF1(ByVal l As LecturaFicheroF1, ByVal cliente As Integer, ByVal año As Integer, ByVal bim As Integer,
+                                ByVal conLectura As Boolean, ByVal iniciales As Action(Of DataTable, DataRow), ByVal fila As DataRow, ByVal gas As Boolean) As Boolean
         Dim sel As New SqlCommand("Select * from Lecturas where Empresa=@Empresa and AñoLectura=@Año and BimLectura=@Bim and CodAbonado=@Cliente", db)
         sel.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa
         sel.Parameters.Add("@Año", SqlDbType.Int).Value = año
@@ -513,7 +640,7 @@ Public Module ProcesoFicherosF1
         Dim dtLectura As New DataTable
         daLectura.Fill(dtLectura)
         If dtLectura.Rows.Count <> 0 Then
-            If MsgBox("Ya existe lectura en el Cliente " & cliente & " ¿Desea sobreescribirla?", MsgBoxStyle.YesNo) <> MsgBoxResult.Yes Then Exit Sub
+            If MsgBox("Ya existe lectura en el Cliente " & cliente & " ¿Desea sobreescribirla?", MsgBoxStyle.YesNo) <> MsgBoxResult.Yes Then Return False
             dtLectura.Rows(0).Delete()
             daLectura.Update(dtLectura)
             dtLectura.AcceptChanges()
@@ -538,9 +665,58 @@ Public Module ProcesoFicherosF1
             nueva("P" & p & "Maximetro") = l.Maximetro(p)
         Next
         If SeñalF1(l) <> "" Then nueva("Señal") = SeñalF1(l)
+        If gas Then
+            nueva("P1Activa") = l.ConsumoAdicional + l.Ajuste
+            nueva("FactorConversionAdicional") = l.FactorConversionAdicional
+            nueva("ConsumokWhAdicional") = l.KwhAdicional
+            nueva("CaudalConsumido") = l.CaudalConsumido
+            nueva("FactorConversion") = l.FactorConversion
+            nueva("ConsumokWh") = l.ConsumoKwh
+            If l.ConsumoAdicional + l.Ajuste <> 0 Then
+                If l.SegundoAparato <> "" Then nueva("Texto") = "Segundo Aparato " & l.SegundoAparato.TrimStart("0"c)
+                nueva("Signo") = "+"
+                nueva("TipoExtra") = "K"
+            End If
+        End If
         dtLectura.Rows.Add(nueva)
         If conLectura Then iniciales(dtLectura, fila)
         daLectura.Update(dtLectura)
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Gas: each concept other than those carried elsewhere (0003, 0014, 0016, 0017, the canon
+    ''' 1911/1912/1928/1936, 0007, 0008, 0000) with a non-zero amount becomes a
+    ''' FacturasMLLineasAdicionales line of the reading's year and period, numbered after the
+    ''' highest line there, with its description, its units rounded (1 when 0) and its amount.
+    ''' </summary>
+    Private Sub GrabarLineasAdicionalesF1(ByVal l As LecturaFicheroF1, ByVal cliente As Integer, ByVal año As Integer, ByVal bim As Integer)
+        Dim cmd As New SqlCommand("Select * from FacturasMLLineasAdicionales where empresa=@Empresa and Cliente=@Cliente and AñoAFacturar=@Año and MesAFacturar=@Mes order by Linea", db)
+        cmd.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa
+        cmd.Parameters.Add("@Cliente", SqlDbType.Int).Value = cliente
+        cmd.Parameters.Add("@Año", SqlDbType.Int).Value = año
+        cmd.Parameters.Add("@Mes", SqlDbType.Int).Value = bim
+        Dim da As New SqlDataAdapter(cmd)
+        Dim cb As New SqlCommandBuilder(da)
+        Dim dt As New DataTable
+        da.Fill(dt)
+        Dim linea As Long = If(dt.Rows.Count = 0, 1, CLng(dt.Rows(dt.Rows.Count - 1)("Linea")) + 1)
+        For Each c As ConceptoF1 In l.Conceptos
+            If {"0003", "0014", "0017", "0016", "1911", "1912", "1928", "1936", "0007", "0008", "0000"}.Contains(c.Codigo) OrElse c.Importe = 0 Then Continue For
+            Dim nueva As DataRow = dt.NewRow
+            nueva("Empresa") = CodigoEmpresa
+            nueva("Cliente") = cliente
+            nueva("AñoAfacturar") = año
+            nueva("MesAFacturar") = bim
+            nueva("linea") = linea
+            linea += 1
+            nueva("Descripcion") = c.Descripcion
+            nueva("Cantidad") = If(Datos.RoundSys(c.Unidades, 0) = 0, 1, Datos.RoundSys(c.Unidades, 0))
+            nueva("PrecioUnitario") = c.Importe
+            nueva("Importe") = c.Importe
+            dt.Rows.Add(nueva)
+        Next
+        da.Update(dt)
     End Sub
 
     ''' <summary>The gas reading type as a signal: tipolec 0 is E (estimated), 2 is C; otherwise none.</summary>
