@@ -10,12 +10,14 @@ Imports System.Xml
 ''' processed: an invoice without meters (an electricity OtrasFacturas, a gas factura without
 ''' listamedidores) is stored in FacturasVariosXML with one FacturasVariosLineasXML row per
 ''' concept and filed under FacturasVariosXML\Aceptados. An invoice with meters gets, in the gas
-''' routine's order: the Contadores row (CrearContador), the canon of the gas concepts
-''' (CanonFinca and Abonados.canon, gas screen only), the checks against the customer's last
-''' reading (incidents 4, 5, 12), the checks 7 (no IVA), 8 (meter serial), 11 (short two-month
-''' period) and 13 (tariff), the incident stored in FacturasXML, the reading written to LECTURAS
-''' for normal (N) invoices, the ControlClientesDFacturas row, the Procesado mark and the file
-''' filed under Aceptados. Each screen first checks that the file still reads as its own
+''' routine's order: the supplier check (EmpresasDistribuidoras), the customer found by its
+''' CUPS, the Contadores row (CrearContador), the reading check and, on the gas screen, the
+''' purchase rows and the canon of the gas concepts (CanonFinca and Abonados.canon), the checks
+''' against the customer's last reading (incidents 4, 5, 12), the checks 7 (no IVA), 8 (meter
+''' serial), 11 (short two-month period), 13 (tariff) and 14 (meter adjustment), the incident
+''' stored in FacturasXML, the reading written to LECTURAS for normal (N) invoices (and R ones
+''' with RectificativaSinAbono), on the gas screen the extra lines, the ControlClientesDFacturas
+''' row, the Procesado mark and the file filed under Aceptados. Each screen first checks that the file still reads as its own
 ''' version's message.
 ''' </summary>
 Public Module ProcesoFicherosF1
