@@ -1,21 +1,6 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class frmTPLiquiDesviosControl
-    Inherits System.Windows.Forms.Form
-
-    'Form reemplaza a Dispose para limpiar la lista de componentes.
-    <System.Diagnostics.DebuggerNonUserCode()> _
-    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
-        Try
-            If disposing AndAlso components IsNot Nothing Then
-                components.Dispose()
-            End If
-        Finally
-            MyBase.Dispose(disposing)
-        End Try
-    End Sub
-
-    'Requerido por el Diseñador de Windows Forms
-    Private components As System.ComponentModel.IContainer
+    Inherits frmTPLiquiDesvios
 
     'NOTA: el Diseñador de Windows Forms necesita el siguiente procedimiento
     'Se puede modificar usando el Diseñador de Windows Forms.  
@@ -24,14 +9,16 @@ Partial Class frmTPLiquiDesviosControl
     Private Sub InitializeComponent()
         Me.SuspendLayout()
         '
+        'Label9
+        '
+        Me.Label9.Text = "Liquidación Desvíos Tarifa Plana Control"
+        '
         'frmTPLiquiDesviosControl
         '
-        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
-        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.ClientSize = New System.Drawing.Size(640, 400)
         Me.Name = "frmTPLiquiDesviosControl"
         Me.Text = "Liquidación Desvíos Tarifa Plana Control"
         Me.ResumeLayout(False)
+        Me.PerformLayout()
 
     End Sub
 End Class
