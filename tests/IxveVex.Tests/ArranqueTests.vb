@@ -1,18 +1,5 @@
-Imports System.IO
-
 ''' <summary>Sub Main as its users start it: the command line, the INI file it picks, the screen of each option.</summary>
 Public Class ArranqueTests
-
-    Private Shared Function Arrancar(linea As String) As String
-        Dim exe = GetType(Lanzador).Assembly.Location
-        Dim info As New ProcessStartInfo("mono", """" & exe & """ """ & linea & """") With {
-            .UseShellExecute = False, .RedirectStandardOutput = True, .WorkingDirectory = Path.GetDirectoryName(exe)}
-        Using p = Process.Start(info)
-            Dim salida = p.StandardOutput.ReadToEndAsync()
-            If Not p.WaitForExit(120000) Then p.Kill()
-            Return salida.Result
-        End Using
-    End Function
 
     <Fact>
     Public Sub OpcionConDatosLeeSusCamposYAbreSuPantalla()

@@ -61,4 +61,16 @@ Public Module Lanzador
         Return textos
     End Function
 
+    ''' <summary>Starts this exe (so Sub Main) in a new process with the command line linea and returns what it printed.</summary>
+    Public Function Arrancar(linea As String) As String
+        Dim exe = GetType(Lanzador).Assembly.Location
+        Dim info As New ProcessStartInfo("mono", """" & exe & """ """ & linea & """") With {
+            .UseShellExecute = False, .RedirectStandardOutput = True, .WorkingDirectory = IO.Path.GetDirectoryName(exe)}
+        Using p = Process.Start(info)
+            Dim salida = p.StandardOutput.ReadToEndAsync()
+            If Not p.WaitForExit(120000) Then p.Kill()
+            Return salida.Result
+        End Using
+    End Function
+
 End Module

@@ -7,17 +7,6 @@ Imports ICSharpCode.SharpZipLib.BZip2
 ''' <summary>Sub Main's jobs that run here without a database, started through the launcher as their callers start them.</summary>
 Public Class TareasTests
 
-    Private Shared Function Arrancar(linea As String) As String
-        Dim exe = GetType(Lanzador).Assembly.Location
-        Dim info As New ProcessStartInfo("mono", """" & exe & """ """ & linea & """") With {
-            .UseShellExecute = False, .RedirectStandardOutput = True, .WorkingDirectory = Path.GetDirectoryName(exe)}
-        Using p = Process.Start(info)
-            Dim salida = p.StandardOutput.ReadToEndAsync()
-            If Not p.WaitForExit(120000) Then p.Kill()
-            Return salida.Result
-        End Using
-    End Function
-
     ''' <summary>Option 1000: logs in to the platform named by [Datadis] URL= and posts the command line's self-consumption fields.</summary>
     <Fact>
     Public Sub Opcion1000EnviaElAutoconsumoDeLaLineaAlaPlataforma()
