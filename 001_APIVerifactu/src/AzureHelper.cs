@@ -54,10 +54,10 @@ namespace APIVerifactu
             {
                 string url = $"https://login.microsoftonline.com/{tenantId}/oauth2/token";
 
-                // The values are put into the form body without URL encoding. A secret containing
-                // '&', '=' or '+' would change how the form is parsed.
+                // The client values are URL encoded so that '&', '=' or '+' in them do not change
+                // how the form is parsed.
                 var data = new StringContent(
-                    $"resource=https://vault.azure.net&client_id={clientId}&client_secret={clientSecret}&grant_type=client_credentials",
+                    $"resource=https://vault.azure.net&client_id={Uri.EscapeDataString(clientId)}&client_secret={Uri.EscapeDataString(clientSecret)}&grant_type=client_credentials",
                     Encoding.UTF8,
                     "application/x-www-form-urlencoded");
 
