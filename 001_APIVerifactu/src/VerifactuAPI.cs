@@ -212,8 +212,8 @@ namespace APIVerifactu
 
                 var certObtenido = certificate?.SubjectName;
 
-                // Both checks throw inside the try. The catch turns them into an Exception whose
-                // message is the still-empty Result.
+                // Both checks throw inside the try. The catch rethrows them wrapped, keeping their
+                // message.
                 if (certificate == null) throw new System.ArgumentNullException("Certificate is null. Maybe serial number in configuration was wrong.");
                 if (certificate.NotAfter < DateTime.Now) throw new System.ArgumentNullException(string.Format("Certificate is out of date. NotAfter: {0}.", certificate.NotAfter));
 
@@ -246,12 +246,19 @@ namespace APIVerifactu
                 Result = Result.Replace("</env:Body>", "");
                 Result = Result.Replace("</env:Envelope>", "");
             }
-            catch (Exception)
+            catch (Exception ex)
             {
                 // Any failure, including a non-2xx reply that GetResponse raises as a
-                // WebException, is rethrown with Result as the message. Before a reply has been
-                // read, that message is empty.
-                throw new Exception(Result);
+                // WebException, is rethrown wrapping the original exception. The body of an error
+                // reply is read into Result; when Result is empty the original message is used.
+                if (ex is WebException we && we.Response != null)
+                {
+                    using (var errReader = new StreamReader(we.Response.GetResponseStream()))
+                    {
+                        Result = errReader.ReadToEnd();
+                    }
+                }
+                throw new Exception(string.IsNullOrEmpty(Result) ? ex.Message : Result, ex);
             }
             return Result;
         }
@@ -313,9 +320,16 @@ namespace APIVerifactu
                 Result = Result.Replace("</env:Body>", "");
                 Result = Result.Replace("</env:Envelope>", "");
             }
-            catch (Exception)
+            catch (Exception ex)
             {
-                throw new Exception(Result);
+                if (ex is WebException we && we.Response != null)
+                {
+                    using (var errReader = new StreamReader(we.Response.GetResponseStream()))
+                    {
+                        Result = errReader.ReadToEnd();
+                    }
+                }
+                throw new Exception(string.IsNullOrEmpty(Result) ? ex.Message : Result, ex);
             }
             return Result;
         }
