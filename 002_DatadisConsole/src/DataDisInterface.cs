@@ -96,19 +96,19 @@ namespace DatadisConsole
                         string respuesta = string.Empty;
 
                         // Other failures are expected to carry a JSON list of element errors. A
-                        // body that is not such a list makes the deserializer throw. An empty or
-                        // blank body deserializes to null, and rk.Any() then throws
-                        // ArgumentNullException.
-                        List<RespuestasKO> rk = JsonConvert.DeserializeObject<List<RespuestasKO>>(response.Content);
-                        if (rk.Any())
+                        // body that is empty or not such a list yields null and falls through to
+                        // the status-code message.
+                        List<RespuestasKO> rk = LeeRespuestasKO(response.Content);
+                        if (rk != null && rk.Any())
                         {
                             respuesta = InterpretaRespuestaKO(rk);
                             throw new Exception(respuesta);
                         }
                         else
                         {
-                            // This fallback is reached only for an empty JSON array, "[]". The
-                            // message shows the status code, the description and the raw body.
+                            // This fallback is reached for an empty JSON array, "[]", or a body that
+                            // is not an error list. The message shows the status code, the
+                            // description and the raw body.
                             throw new Exception(string.Format(@"{0}({1}): {2}", response.StatusCode, response.StatusDescription, response.Content));
                         }
                     }
@@ -174,7 +174,7 @@ namespace DatadisConsole
                         throw new Exception(response.Content);
                     }
 
-                    if (rk.Any())
+                    if (rk != null && rk.Any())
                     {
                         respuesta = InterpretaRespuestaKO(rk);
                         throw new Exception(respuesta);
@@ -239,7 +239,7 @@ namespace DatadisConsole
                         throw new Exception(response.Content);
                     }
 
-                    if (rk.Any())
+                    if (rk != null && rk.Any())
                     {
                         respuesta = InterpretaRespuestaKO(rk);
                         throw new Exception(respuesta);
@@ -295,8 +295,8 @@ namespace DatadisConsole
                 {
                     string respuesta = string.Empty;
 
-                    List<RespuestasKO> rk = JsonConvert.DeserializeObject<List<RespuestasKO>>(response.Content);
-                    if (rk.Any())
+                    List<RespuestasKO> rk = LeeRespuestasKO(response.Content);
+                    if (rk != null && rk.Any())
                     {
                         respuesta = InterpretaRespuestaKO(rk);
                         throw new Exception(respuesta);
@@ -350,8 +350,8 @@ namespace DatadisConsole
                 {
                     string respuesta = string.Empty;
 
-                    List<RespuestasKO> rk = JsonConvert.DeserializeObject<List<RespuestasKO>>(response.Content);
-                    if (rk.Any())
+                    List<RespuestasKO> rk = LeeRespuestasKO(response.Content);
+                    if (rk != null && rk.Any())
                     {
                         respuesta = InterpretaRespuestaKO(rk);
                         throw new Exception(respuesta);
@@ -405,8 +405,8 @@ namespace DatadisConsole
                 {
                     string respuesta = string.Empty;
 
-                    List<RespuestasKO> rk = JsonConvert.DeserializeObject<List<RespuestasKO>>(response.Content);
-                    if (rk.Any())
+                    List<RespuestasKO> rk = LeeRespuestasKO(response.Content);
+                    if (rk != null && rk.Any())
                     {
                         respuesta = InterpretaRespuestaKO(rk);
                         throw new Exception(respuesta);
@@ -462,8 +462,8 @@ namespace DatadisConsole
                 {
                     string respuesta = string.Empty;
 
-                    List<RespuestasKO> rk = JsonConvert.DeserializeObject<List<RespuestasKO>>(response.Content);
-                    if (rk.Any())
+                    List<RespuestasKO> rk = LeeRespuestasKO(response.Content);
+                    if (rk != null && rk.Any())
                     {
                         respuesta = InterpretaRespuestaKO(rk);
                         throw new Exception(respuesta);
@@ -478,6 +478,26 @@ namespace DatadisConsole
             catch (Exception ex)
             {
                 throw ex;
+            }
+        }
+
+        /// <summary>
+        /// Reads the service's error list from a response body. Returns null when the body is
+        /// empty or is not such a list.
+        /// </summary>
+        private List<RespuestasKO> LeeRespuestasKO(string contenido)
+        {
+            if (string.IsNullOrWhiteSpace(contenido))
+            {
+                return null;
+            }
+            try
+            {
+                return JsonConvert.DeserializeObject<List<RespuestasKO>>(contenido);
+            }
+            catch (JsonException)
+            {
+                return null;
             }
         }
 

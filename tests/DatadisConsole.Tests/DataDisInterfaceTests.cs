@@ -125,12 +125,23 @@ public class DataDisInterfaceTests
     [InlineData(401, "", "Imposible autenticar. Usuario o contraseña incorrectos.")]
     [InlineData(400, "[{\"elemento\":\"cau\",\"errores\":[\"invalido\",\"longitud\"]},{\"elemento\":\"seccion\",\"errores\":[\"x\"]}]", "cau: invalido | longitud\nseccion: x")]
     [InlineData(500, "servicio no disponible", "servicio no disponible")]
+    [InlineData(503, "", "ServiceUnavailable(Service Unavailable): ")]
     public void FailuresBecomeTheExceptionMessage(int estado, string cuerpo, string mensaje)
     {
         using (var servidor = new Plataforma(p => p == "POST /autenticar" && estado != 401 ? Aceptar(p) : (estado, cuerpo)))
         {
             var ex = Assert.Throws<Exception>(() => new DataDisInterface("u", "p", servidor.Url).EnviarAutoconsumo(new EnvioAutoconsumo { cau = "X" }));
             Assert.Equal(mensaje.Replace("\n", Environment.NewLine), ex.Message);
+        }
+    }
+
+    [Fact]
+    public void LoginFailureWithABodyThatIsNotAnErrorListGivesTheStatus()
+    {
+        using (var servidor = new Plataforma(p => (500, "servicio no disponible")))
+        {
+            var ex = Assert.Throws<Exception>(() => new DataDisInterface("u", "p", servidor.Url).GetDataDisLogin());
+            Assert.Equal("InternalServerError(Internal Server Error): servicio no disponible", ex.Message);
         }
     }
 }
