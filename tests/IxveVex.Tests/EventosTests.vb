@@ -1,6 +1,6 @@
 Imports System.Reflection
 
-''' <summary>Events joined to their handlers (issue 13), raised on the constructed forms as the controls raise them.</summary>
+''' <summary>Events joined to their handlers, raised on the constructed forms as the controls raise them.</summary>
 Public Class EventosTests
 
     ''' <summary>Raises a control's event through its protected On&lt;Event&gt; method, as a key or click does.</summary>

@@ -1,6 +1,6 @@
 Imports System.Reflection
 
-''' <summary>The written screens' parts that run without a database (issue 19), through the forms' own controls.</summary>
+''' <summary>The written screens' parts that run without a database, through the forms' own controls.</summary>
 Public Class PantallasTests
 
     ''' <summary>Raises a control's event through its protected On&lt;Event&gt; method, as a click does.</summary>
