@@ -179,7 +179,7 @@ errormanager:
     ''' </summary>
     Public Function getConsumos(cups As String) As Consumos
         Try
-            Dim x As New i
+            Dim buscador As New BuscadorLectura
             conectarHT()
             Dim ns As INamespace = Client.OpenNamespace(Datos.nombreBD)
             Dim t As ITable = ns.OpenTable("Consumos")
@@ -188,7 +188,7 @@ errormanager:
 
             ' The scanner refills this same Cell on every Next, so each value must be decoded
             ' before the next call.
-            x.cell = New Cell
+            buscador.celda = New Cell
             Dim fecha As String = ""
 
             Dim scan As New ScanSpec()
@@ -198,30 +198,30 @@ errormanager:
             ' q is declared outside the loop so that every cell in a qualifier group writes to the
             ' same reading.
             Dim q As New Lectura
-            Do While scanner.Next(x.cell)
+            Do While scanner.Next(buscador.celda)
 
                 ' Scanning stops at the first row key that does not start with "ES".
-                If Not x.cell.Key.Row.StartsWith("ES") Then
+                If Not buscador.celda.Key.Row.StartsWith("ES") Then
                     Exit Do
                 End If
 
-                ' A new qualifier starts a new group. The first reading matched by x.f is reused;
+                ' A new qualifier starts a new group. The first reading matched by buscador.terminaEnFechaCelda is reused;
                 ' if none matches, a new reading is added.
-                If x.cell.Key.ColumnQualifier <> fecha Then
+                If buscador.celda.Key.ColumnQualifier <> fecha Then
 
                     If l.lecturas.Count > 0 Then
-                        q = l.lecturas.Where(AddressOf x.f).FirstOrDefault
+                        q = l.lecturas.Where(AddressOf buscador.terminaEnFechaCelda).FirstOrDefault
                     Else
                         q = New Lectura
-                        q.fechaFin = Datos.strToDate(x.cell.Key.ColumnQualifier)
-                        q.CUPS = x.cell.Key.Row
+                        q.fechaFin = Datos.strToDate(buscador.celda.Key.ColumnQualifier)
+                        q.CUPS = buscador.celda.Key.Row
                         l.lecturas.Add(q)
                     End If
 
                     If q Is Nothing Then
                         q = New Lectura
-                        q.fechaFin = Datos.strToDate(x.cell.Key.ColumnQualifier)
-                        q.CUPS = x.cell.Key.Row
+                        q.fechaFin = Datos.strToDate(buscador.celda.Key.ColumnQualifier)
+                        q.CUPS = buscador.celda.Key.Row
                         l.lecturas.Add(q)
                     End If
 
@@ -240,97 +240,97 @@ errormanager:
 
                     ' This is updated only after the start date is set, so that fecha still holds
                     ' the previous qualifier during that step.
-                    fecha = x.cell.Key.ColumnQualifier
+                    fecha = buscador.celda.Key.ColumnQualifier
                 End If
                 ' Null values are skipped only after grouping, so a qualifier whose cells are all
                 ' empty still produces a reading.
-                If x.cell.Value Is Nothing Then
+                If buscador.celda.Value Is Nothing Then
                     Continue Do
                 End If
 
-                If x.cell.Key.ColumnFamily = "fechaInicio" Then
-                    q.fechaInicio = Datos.strToDate(System.Text.Encoding.UTF8.GetString(x.cell.Value))
-                ElseIf x.cell.Key.ColumnFamily = "fechaFin" Then
-                    q.fechaFin = Datos.strToDate(System.Text.Encoding.UTF8.GetString(x.cell.Value))
-                ElseIf x.cell.Key.ColumnFamily = "codigoTipoLectura" Then
-                    q.codigoTipoLectura = getValor("044", System.Text.Encoding.UTF8.GetString(x.cell.Value))
-                ElseIf x.cell.Key.ColumnFamily = "codigoTarifaATR" Then
-                    q.codigoTarifaATR = System.Text.Encoding.UTF8.GetString(x.cell.Value)
+                If buscador.celda.Key.ColumnFamily = "fechaInicio" Then
+                    q.fechaInicio = Datos.strToDate(System.Text.Encoding.UTF8.GetString(buscador.celda.Value))
+                ElseIf buscador.celda.Key.ColumnFamily = "fechaFin" Then
+                    q.fechaFin = Datos.strToDate(System.Text.Encoding.UTF8.GetString(buscador.celda.Value))
+                ElseIf buscador.celda.Key.ColumnFamily = "codigoTipoLectura" Then
+                    q.codigoTipoLectura = getValor("044", System.Text.Encoding.UTF8.GetString(buscador.celda.Value))
+                ElseIf buscador.celda.Key.ColumnFamily = "codigoTarifaATR" Then
+                    q.codigoTarifaATR = System.Text.Encoding.UTF8.GetString(buscador.celda.Value)
                 Else
                     ' Quantities are stored as text and divided by 1000, so "12345" becomes
                     ' 12.345. Text that does not parse, using the current culture, leaves the
                     ' field unchanged.
                     Dim exp As Double = New Double
-                    If x.cell.Key.ColumnFamily = "activa1" Then
-                        If Double.TryParse(System.Text.Encoding.UTF8.GetString(x.cell.Value), exp) Then
+                    If buscador.celda.Key.ColumnFamily = "activa1" Then
+                        If Double.TryParse(System.Text.Encoding.UTF8.GetString(buscador.celda.Value), exp) Then
                             q.activa1 = exp / 1000
                         End If
-                    ElseIf x.cell.Key.ColumnFamily = "activa2" Then
-                        If Double.TryParse(System.Text.Encoding.UTF8.GetString(x.cell.Value), exp) Then
+                    ElseIf buscador.celda.Key.ColumnFamily = "activa2" Then
+                        If Double.TryParse(System.Text.Encoding.UTF8.GetString(buscador.celda.Value), exp) Then
                             q.activa2 = exp / 1000
                         End If
-                    ElseIf x.cell.Key.ColumnFamily = "activa3" Then
-                        If Double.TryParse(System.Text.Encoding.UTF8.GetString(x.cell.Value), exp) Then
+                    ElseIf buscador.celda.Key.ColumnFamily = "activa3" Then
+                        If Double.TryParse(System.Text.Encoding.UTF8.GetString(buscador.celda.Value), exp) Then
                             q.activa3 = exp / 1000
                         End If
-                    ElseIf x.cell.Key.ColumnFamily = "activa4" Then
-                        If Double.TryParse(System.Text.Encoding.UTF8.GetString(x.cell.Value), exp) Then
+                    ElseIf buscador.celda.Key.ColumnFamily = "activa4" Then
+                        If Double.TryParse(System.Text.Encoding.UTF8.GetString(buscador.celda.Value), exp) Then
                             q.activa4 = exp / 1000
                         End If
-                    ElseIf x.cell.Key.ColumnFamily = "activa5" Then
-                        If Double.TryParse(System.Text.Encoding.UTF8.GetString(x.cell.Value), exp) Then
+                    ElseIf buscador.celda.Key.ColumnFamily = "activa5" Then
+                        If Double.TryParse(System.Text.Encoding.UTF8.GetString(buscador.celda.Value), exp) Then
                             q.activa5 = exp / 1000
                         End If
-                    ElseIf x.cell.Key.ColumnFamily = "activa6" Then
-                        If Double.TryParse(System.Text.Encoding.UTF8.GetString(x.cell.Value), exp) Then
+                    ElseIf buscador.celda.Key.ColumnFamily = "activa6" Then
+                        If Double.TryParse(System.Text.Encoding.UTF8.GetString(buscador.celda.Value), exp) Then
                             q.activa6 = exp / 1000
                         End If
-                    ElseIf x.cell.Key.ColumnFamily = "reactiva1" Then
-                        If Double.TryParse(System.Text.Encoding.UTF8.GetString(x.cell.Value), exp) Then
+                    ElseIf buscador.celda.Key.ColumnFamily = "reactiva1" Then
+                        If Double.TryParse(System.Text.Encoding.UTF8.GetString(buscador.celda.Value), exp) Then
                             q.reactiva1 = exp / 1000
                         End If
-                    ElseIf x.cell.Key.ColumnFamily = "reactiva2" Then
-                        If Double.TryParse(System.Text.Encoding.UTF8.GetString(x.cell.Value), exp) Then
+                    ElseIf buscador.celda.Key.ColumnFamily = "reactiva2" Then
+                        If Double.TryParse(System.Text.Encoding.UTF8.GetString(buscador.celda.Value), exp) Then
                             q.reactiva2 = exp / 1000
                         End If
-                    ElseIf x.cell.Key.ColumnFamily = "reactiva3" Then
-                        If Double.TryParse(System.Text.Encoding.UTF8.GetString(x.cell.Value), exp) Then
+                    ElseIf buscador.celda.Key.ColumnFamily = "reactiva3" Then
+                        If Double.TryParse(System.Text.Encoding.UTF8.GetString(buscador.celda.Value), exp) Then
                             q.reactiva3 = exp / 1000
                         End If
-                    ElseIf x.cell.Key.ColumnFamily = "reactiva4" Then
-                        If Double.TryParse(System.Text.Encoding.UTF8.GetString(x.cell.Value), exp) Then
+                    ElseIf buscador.celda.Key.ColumnFamily = "reactiva4" Then
+                        If Double.TryParse(System.Text.Encoding.UTF8.GetString(buscador.celda.Value), exp) Then
                             q.reactiva4 = exp / 1000
                         End If
-                    ElseIf x.cell.Key.ColumnFamily = "reactiva5" Then
-                        If Double.TryParse(System.Text.Encoding.UTF8.GetString(x.cell.Value), exp) Then
+                    ElseIf buscador.celda.Key.ColumnFamily = "reactiva5" Then
+                        If Double.TryParse(System.Text.Encoding.UTF8.GetString(buscador.celda.Value), exp) Then
                             q.reactiva5 = exp / 1000
                         End If
-                    ElseIf x.cell.Key.ColumnFamily = "reactiva6" Then
-                        If Double.TryParse(System.Text.Encoding.UTF8.GetString(x.cell.Value), exp) Then
+                    ElseIf buscador.celda.Key.ColumnFamily = "reactiva6" Then
+                        If Double.TryParse(System.Text.Encoding.UTF8.GetString(buscador.celda.Value), exp) Then
                             q.reactiva6 = exp / 1000
                         End If
-                    ElseIf x.cell.Key.ColumnFamily = "potencia1" Then
-                        If Double.TryParse(System.Text.Encoding.UTF8.GetString(x.cell.Value), exp) Then
+                    ElseIf buscador.celda.Key.ColumnFamily = "potencia1" Then
+                        If Double.TryParse(System.Text.Encoding.UTF8.GetString(buscador.celda.Value), exp) Then
                             q.potencia1 = exp / 1000
                         End If
-                    ElseIf x.cell.Key.ColumnFamily = "potencia2" Then
-                        If Double.TryParse(System.Text.Encoding.UTF8.GetString(x.cell.Value), exp) Then
+                    ElseIf buscador.celda.Key.ColumnFamily = "potencia2" Then
+                        If Double.TryParse(System.Text.Encoding.UTF8.GetString(buscador.celda.Value), exp) Then
                             q.potencia2 = exp / 1000
                         End If
-                    ElseIf x.cell.Key.ColumnFamily = "potencia3" Then
-                        If Double.TryParse(System.Text.Encoding.UTF8.GetString(x.cell.Value), exp) Then
+                    ElseIf buscador.celda.Key.ColumnFamily = "potencia3" Then
+                        If Double.TryParse(System.Text.Encoding.UTF8.GetString(buscador.celda.Value), exp) Then
                             q.potencia3 = exp / 1000
                         End If
-                    ElseIf x.cell.Key.ColumnFamily = "potencia4" Then
-                        If Double.TryParse(System.Text.Encoding.UTF8.GetString(x.cell.Value), exp) Then
+                    ElseIf buscador.celda.Key.ColumnFamily = "potencia4" Then
+                        If Double.TryParse(System.Text.Encoding.UTF8.GetString(buscador.celda.Value), exp) Then
                             q.potencia4 = exp / 1000
                         End If
-                    ElseIf x.cell.Key.ColumnFamily = "potencia5" Then
-                        If Double.TryParse(System.Text.Encoding.UTF8.GetString(x.cell.Value), exp) Then
+                    ElseIf buscador.celda.Key.ColumnFamily = "potencia5" Then
+                        If Double.TryParse(System.Text.Encoding.UTF8.GetString(buscador.celda.Value), exp) Then
                             q.potencia5 = exp / 1000
                         End If
-                    ElseIf x.cell.Key.ColumnFamily = "potencia6" Then
-                        If Double.TryParse(System.Text.Encoding.UTF8.GetString(x.cell.Value), exp) Then
+                    ElseIf buscador.celda.Key.ColumnFamily = "potencia6" Then
+                        If Double.TryParse(System.Text.Encoding.UTF8.GetString(buscador.celda.Value), exp) Then
                             q.potencia6 = exp / 1000
                         End If
                     End If

@@ -282,12 +282,12 @@ Partial Public Class SIPS
 End Class
 
 ''' <summary>
-''' Reading finder of getConsumos: f tells whether a reading ends on the date of the current cell's qualifier.
+''' Reading finder of getConsumos: terminaEnFechaCelda tells whether a reading ends on the date of the current cell's qualifier.
 ''' </summary>
-Public Class i
-    Public cell As Hypertable.Cell
+Public Class BuscadorLectura
+    Public celda As Hypertable.Cell
 
-    Public Function f(ByVal l As SIPS.Lectura) As Boolean
-        Return l.fechaFin = Datos.strToDate(cell.Key.ColumnQualifier)
+    Public Function terminaEnFechaCelda(ByVal l As SIPS.Lectura) As Boolean
+        Return l.fechaFin = Datos.strToDate(celda.Key.ColumnQualifier)
     End Function
 End Class
