@@ -98,25 +98,25 @@ namespace APIVerifactu
         /// </summary>
         public Verifactu.RespuestaRegFactuSistemaFacturacionType PeticionAEATCliente(RegFactuSistemaFacturacion facAPresentar, string action = "RegistroAlta")
         {
-            sfPortTypeVerifactuClient RPServICE = CrearClienteVerifactu();
+            sfPortTypeVerifactuClient cliente = CrearClienteVerifactu();
 
             if (config.TipoEntorno != "PROD")
             {
                 facAPresentar = MockPeticionDebug(facAPresentar);
             }
-            Verifactu.RespuestaRegFactuSistemaFacturacionType respuesta = RPServICE.RegFactuSistemaFacturacion(facAPresentar);
+            Verifactu.RespuestaRegFactuSistemaFacturacionType respuesta = cliente.RegFactuSistemaFacturacion(facAPresentar);
             return respuesta;
         }
 
         public Verifactu.RespuestaConsultaFactuSistemaFacturacionType PeticionAEATConsultaCliente(ConsultaFactuSistemaFacturacionType consulta, string action = "RegistroAlta")
         {
-            sfPortTypeVerifactuClient RPServICE = CrearClienteVerifactu();
+            sfPortTypeVerifactuClient cliente = CrearClienteVerifactu();
 
             if (config.TipoEntorno != "PROD")
             {
                 consulta = MockPeticionDebugConsulta(consulta);
             }
-            Verifactu.RespuestaConsultaFactuSistemaFacturacionType respuesta = RPServICE.ConsultaFactuSistemaFacturacion(consulta);
+            Verifactu.RespuestaConsultaFactuSistemaFacturacionType respuesta = cliente.ConsultaFactuSistemaFacturacion(consulta);
             return respuesta;
         }
 
@@ -127,7 +127,7 @@ namespace APIVerifactu
             Uri uri = new Uri(Config.URLEnvioVerifactu);
             var binding = GetBasicHttpBinding(uri);
             var endpointAddress = new EndpointAddress(uri);
-            sfPortTypeVerifactuClient RPServICE = new sfPortTypeVerifactuClient(binding, endpointAddress);
+            sfPortTypeVerifactuClient cliente = new sfPortTypeVerifactuClient(binding, endpointAddress);
 
             // Configurar seguridad TLS
             ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12;
@@ -136,10 +136,10 @@ namespace APIVerifactu
             X509Certificate2 certificate = AzureHelper.ObtenerCertificadoAzure(config.NombreCertificadoAzure).Result; ;
 
             // Asignar credenciales
-            RPServICE.ClientCredentials.ClientCertificate.Certificate = certificate;
-            RPServICE.ClientCredentials.UseIdentityConfiguration = true;
-            RPServICE.ClientCredentials.SupportInteractive = true;
-            return RPServICE;
+            cliente.ClientCredentials.ClientCertificate.Certificate = certificate;
+            cliente.ClientCredentials.UseIdentityConfiguration = true;
+            cliente.ClientCredentials.SupportInteractive = true;
+            return cliente;
         }
         /// <summary>
         /// Rewrites the header issuer and every alta record's issuer, rectified-invoice issuer and
