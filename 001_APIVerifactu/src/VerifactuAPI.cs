@@ -176,11 +176,11 @@ namespace APIVerifactu
         /// </summary>
         private ConsultaFactuSistemaFacturacionType MockPeticionDebugConsulta(ConsultaFactuSistemaFacturacionType datosConsulta)
         {
-            var CabeceraConsultaSfType = new ObligadoEmisionConsultaType();
-            CabeceraConsultaSfType.NIF = "B00000000";
-            CabeceraConsultaSfType.NombreRazon = "Welnerio System S.L.";
+            var obligadoEmision = new ObligadoEmisionConsultaType();
+            obligadoEmision.NIF = "B00000000";
+            obligadoEmision.NombreRazon = "Welnerio System S.L.";
             datosConsulta.Cabecera = new CabeceraConsultaSf();
-            datosConsulta.Cabecera.Item = CabeceraConsultaSfType;
+            datosConsulta.Cabecera.Item = obligadoEmision;
             return datosConsulta;
         }
 
