@@ -23,8 +23,7 @@ namespace APIVerifactu
                 var appSettings = ConfigurationManager.AppSettings;
                 // A missing key, or a config section that cannot be read, gives an empty string
                 // rather than null.
-                string result = appSettings[key] ?? "";
-                return result;
+                return appSettings[key] ?? "";
             }
             catch (ConfigurationErrorsException)
             {

@@ -55,8 +55,7 @@ namespace APIVerifactu
             // The reply root element sits in the response namespace, not in the namespace of the
             // type. That is why the root is given explicitly.
             XmlSerializer ser2 = new XmlSerializer(typeof(RespuestaRegFactuSistemaFacturacionType), new XmlRootAttribute() { ElementName = "RespuestaRegFactuSistemaFacturacion", Namespace = "https://www2.agenciatributaria.gob.es/static_files/common/internet/dep/aplicaciones/es/aeat/tike/cont/ws/RespuestaSuministro.xsd" });
-            var respuesta = (RespuestaRegFactuSistemaFacturacionType)ser2.Deserialize(sr);
-            return respuesta;
+            return (RespuestaRegFactuSistemaFacturacionType)ser2.Deserialize(sr);
         }
 
         /// <summary>
@@ -88,8 +87,7 @@ namespace APIVerifactu
 
             StringReader sr = new StringReader(facXmlReceived);
             XmlSerializer ser2 = new XmlSerializer(typeof(RespuestaConsultaFactuSistemaFacturacionType), new XmlRootAttribute() { ElementName = "RespuestaConsultaFactuSistemaFacturacion", Namespace = "https://www2.agenciatributaria.gob.es/static_files/common/internet/dep/aplicaciones/es/aeat/tike/cont/ws/RespuestaConsultaLR.xsd" });
-            var respuesta = (RespuestaConsultaFactuSistemaFacturacionType)ser2.Deserialize(sr);
-            return respuesta;
+            return (RespuestaConsultaFactuSistemaFacturacionType)ser2.Deserialize(sr);
         }
 
         /// <summary>
@@ -104,8 +102,7 @@ namespace APIVerifactu
             {
                 facAPresentar = MockPeticionDebug(facAPresentar);
             }
-            Verifactu.RespuestaRegFactuSistemaFacturacionType respuesta = cliente.RegFactuSistemaFacturacion(facAPresentar);
-            return respuesta;
+            return cliente.RegFactuSistemaFacturacion(facAPresentar);
         }
 
         public Verifactu.RespuestaConsultaFactuSistemaFacturacionType PeticionAEATConsultaCliente(ConsultaFactuSistemaFacturacionType consulta, string action = "RegistroAlta")
@@ -116,8 +113,7 @@ namespace APIVerifactu
             {
                 consulta = MockPeticionDebugConsulta(consulta);
             }
-            Verifactu.RespuestaConsultaFactuSistemaFacturacionType respuesta = cliente.ConsultaFactuSistemaFacturacion(consulta);
-            return respuesta;
+            return cliente.ConsultaFactuSistemaFacturacion(consulta);
         }
 
         private sfPortTypeVerifactuClient CrearClienteVerifactu()
@@ -356,8 +352,7 @@ namespace APIVerifactu
             try
             {
                 var inv = new System.Security.Cryptography.RSACryptoServiceProvider();
-                var certpkcs = new System.Security.Cryptography.X509Certificates.X509Certificate2(Config.RutaCertificado, Config.PassCertificado);
-                return certpkcs;
+                return new System.Security.Cryptography.X509Certificates.X509Certificate2(Config.RutaCertificado, Config.PassCertificado);
             }
             catch (Exception)
             {
@@ -371,7 +366,7 @@ namespace APIVerifactu
         /// </summary>
         public static BasicHttpBinding GetBasicHttpBinding(Uri uri)
         {
-            var binding = new BasicHttpBinding()
+            return new BasicHttpBinding()
             {
                 MaxReceivedMessageSize = 2147483647,
                 ReaderQuotas = new XmlDictionaryReaderQuotas()
@@ -403,7 +398,6 @@ namespace APIVerifactu
                 TransferMode = TransferMode.Buffered,
                 UseDefaultWebProxy = true
             };
-            return binding;
         }
 
         /// <summary>
