@@ -368,7 +368,7 @@ namespace APIVerifactu
         {
             return new BasicHttpBinding()
             {
-                MaxReceivedMessageSize = 2147483647,
+                MaxReceivedMessageSize = int.MaxValue,
                 ReaderQuotas = new XmlDictionaryReaderQuotas()
                 {
                     MaxStringContentLength = int.MaxValue,
