@@ -55,8 +55,7 @@ namespace APIVerifactu
             // The reply root element sits in the response namespace, not in the namespace of the
             // type. That is why the root is given explicitly.
             XmlSerializer ser2 = new XmlSerializer(typeof(RespuestaRegFactuSistemaFacturacionType), new XmlRootAttribute() { ElementName = "RespuestaRegFactuSistemaFacturacion", Namespace = "https://www2.agenciatributaria.gob.es/static_files/common/internet/dep/aplicaciones/es/aeat/tike/cont/ws/RespuestaSuministro.xsd" });
-            var respuesta = (RespuestaRegFactuSistemaFacturacionType)ser2.Deserialize(sr);
-            return respuesta;
+            return (RespuestaRegFactuSistemaFacturacionType)ser2.Deserialize(sr);
         }
 
         /// <summary>
@@ -88,8 +87,7 @@ namespace APIVerifactu
 
             StringReader sr = new StringReader(facXmlReceived);
             XmlSerializer ser2 = new XmlSerializer(typeof(RespuestaConsultaFactuSistemaFacturacionType), new XmlRootAttribute() { ElementName = "RespuestaConsultaFactuSistemaFacturacion", Namespace = "https://www2.agenciatributaria.gob.es/static_files/common/internet/dep/aplicaciones/es/aeat/tike/cont/ws/RespuestaConsultaLR.xsd" });
-            var respuesta = (RespuestaConsultaFactuSistemaFacturacionType)ser2.Deserialize(sr);
-            return respuesta;
+            return (RespuestaConsultaFactuSistemaFacturacionType)ser2.Deserialize(sr);
         }
 
         /// <summary>
@@ -98,26 +96,24 @@ namespace APIVerifactu
         /// </summary>
         public Verifactu.RespuestaRegFactuSistemaFacturacionType PeticionAEATCliente(RegFactuSistemaFacturacion facAPresentar, string action = "RegistroAlta")
         {
-            sfPortTypeVerifactuClient RPServICE = CrearClienteVerifactu();
+            sfPortTypeVerifactuClient cliente = CrearClienteVerifactu();
 
             if (config.TipoEntorno != "PROD")
             {
                 facAPresentar = MockPeticionDebug(facAPresentar);
             }
-            Verifactu.RespuestaRegFactuSistemaFacturacionType respuesta = RPServICE.RegFactuSistemaFacturacion(facAPresentar);
-            return respuesta;
+            return cliente.RegFactuSistemaFacturacion(facAPresentar);
         }
 
         public Verifactu.RespuestaConsultaFactuSistemaFacturacionType PeticionAEATConsultaCliente(ConsultaFactuSistemaFacturacionType consulta, string action = "RegistroAlta")
         {
-            sfPortTypeVerifactuClient RPServICE = CrearClienteVerifactu();
+            sfPortTypeVerifactuClient cliente = CrearClienteVerifactu();
 
             if (config.TipoEntorno != "PROD")
             {
                 consulta = MockPeticionDebugConsulta(consulta);
             }
-            Verifactu.RespuestaConsultaFactuSistemaFacturacionType respuesta = RPServICE.ConsultaFactuSistemaFacturacion(consulta);
-            return respuesta;
+            return cliente.ConsultaFactuSistemaFacturacion(consulta);
         }
 
         private sfPortTypeVerifactuClient CrearClienteVerifactu()
@@ -127,7 +123,7 @@ namespace APIVerifactu
             Uri uri = new Uri(Config.URLEnvioVerifactu);
             var binding = GetBasicHttpBinding(uri);
             var endpointAddress = new EndpointAddress(uri);
-            sfPortTypeVerifactuClient RPServICE = new sfPortTypeVerifactuClient(binding, endpointAddress);
+            sfPortTypeVerifactuClient cliente = new sfPortTypeVerifactuClient(binding, endpointAddress);
 
             // Configurar seguridad TLS
             ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12;
@@ -136,10 +132,10 @@ namespace APIVerifactu
             X509Certificate2 certificate = AzureHelper.ObtenerCertificadoAzure(config.NombreCertificadoAzure).Result; ;
 
             // Asignar credenciales
-            RPServICE.ClientCredentials.ClientCertificate.Certificate = certificate;
-            RPServICE.ClientCredentials.UseIdentityConfiguration = true;
-            RPServICE.ClientCredentials.SupportInteractive = true;
-            return RPServICE;
+            cliente.ClientCredentials.ClientCertificate.Certificate = certificate;
+            cliente.ClientCredentials.UseIdentityConfiguration = true;
+            cliente.ClientCredentials.SupportInteractive = true;
+            return cliente;
         }
         /// <summary>
         /// Rewrites the header issuer and every alta record's issuer, rectified-invoice issuer and
@@ -176,11 +172,11 @@ namespace APIVerifactu
         /// </summary>
         private ConsultaFactuSistemaFacturacionType MockPeticionDebugConsulta(ConsultaFactuSistemaFacturacionType datosConsulta)
         {
-            var CabeceraConsultaSfType = new ObligadoEmisionConsultaType();
-            CabeceraConsultaSfType.NIF = "B00000000";
-            CabeceraConsultaSfType.NombreRazon = "Welnerio System S.L.";
+            var obligadoEmision = new ObligadoEmisionConsultaType();
+            obligadoEmision.NIF = "B00000000";
+            obligadoEmision.NombreRazon = "Welnerio System S.L.";
             datosConsulta.Cabecera = new CabeceraConsultaSf();
-            datosConsulta.Cabecera.Item = CabeceraConsultaSfType;
+            datosConsulta.Cabecera.Item = obligadoEmision;
             return datosConsulta;
         }
 
@@ -356,8 +352,7 @@ namespace APIVerifactu
             try
             {
                 var inv = new System.Security.Cryptography.RSACryptoServiceProvider();
-                var certpkcs = new System.Security.Cryptography.X509Certificates.X509Certificate2(Config.RutaCertificado, Config.PassCertificado);
-                return certpkcs;
+                return new System.Security.Cryptography.X509Certificates.X509Certificate2(Config.RutaCertificado, Config.PassCertificado);
             }
             catch (Exception)
             {
@@ -371,9 +366,9 @@ namespace APIVerifactu
         /// </summary>
         public static BasicHttpBinding GetBasicHttpBinding(Uri uri)
         {
-            var binding = new BasicHttpBinding()
+            return new BasicHttpBinding()
             {
-                MaxReceivedMessageSize = 2147483647,
+                MaxReceivedMessageSize = int.MaxValue,
                 ReaderQuotas = new XmlDictionaryReaderQuotas()
                 {
                     MaxStringContentLength = int.MaxValue,
@@ -403,7 +398,6 @@ namespace APIVerifactu
                 TransferMode = TransferMode.Buffered,
                 UseDefaultWebProxy = true
             };
-            return binding;
         }
 
         /// <summary>
