@@ -134,18 +134,18 @@ Partial Public Class FrmConsulFactuCompraEnergia
         sqldetalle.Parameters.Add("@Fecha", SqlDbType.DateTime)
 
 
-        For lizard = 0 To dttraspaso.Rows.Count - 1
+        For indiceFactura = 0 To dttraspaso.Rows.Count - 1
 
             ' The counter is zero-based and shown before the row is processed, so the first row
             ' reads "0 de N".
-            LabelProgreso.Text = lizard & " de " & dttraspaso.Rows.Count
+            LabelProgreso.Text = indiceFactura & " de " & dttraspaso.Rows.Count
 
             LabelProgreso.Refresh()
 
 
-            sqldetalle.Parameters("@Proveedor").Value = dttraspaso.Rows(lizard).Item("Proveedor")
-            sqldetalle.Parameters("@NumFactura").Value = dttraspaso.Rows(lizard).Item("NumeroFactura")
-            sqldetalle.Parameters("@Fecha").Value = dttraspaso.Rows(lizard).Item("FechaFactura")
+            sqldetalle.Parameters("@Proveedor").Value = dttraspaso.Rows(indiceFactura).Item("Proveedor")
+            sqldetalle.Parameters("@NumFactura").Value = dttraspaso.Rows(indiceFactura).Item("NumeroFactura")
+            sqldetalle.Parameters("@Fecha").Value = dttraspaso.Rows(indiceFactura).Item("FechaFactura")
 
             ' The adapter and builder are rebuilt on each pass alongside the key parameters.
             ' Update then writes dtPedido back to the same FacturaProv row selected by these keys.
@@ -166,16 +166,16 @@ Partial Public Class FrmConsulFactuCompraEnergia
                 ' Only the first row of POOLRELACIONCUENTAS is read. The supplier is matched
                 ' against the OMIE, MEFF, OMEL and CNMC supplier codes in that order, and the
                 ' first match gives the customer code. With no match, codigo stays 0.
-                If dtClientes.Rows(0)("OMIEPROVEEDOR") = dttraspaso.Rows(lizard)("PROVEEDOR") Then
+                If dtClientes.Rows(0)("OMIEPROVEEDOR") = dttraspaso.Rows(indiceFactura)("PROVEEDOR") Then
                     codigo = dtClientes.Rows(0)("OMIECLIENTE")
                 Else
-                    If dtClientes.Rows(0)("MEFFPROVEEDOR") = dttraspaso.Rows(lizard)("PROVEEDOR") Then
+                    If dtClientes.Rows(0)("MEFFPROVEEDOR") = dttraspaso.Rows(indiceFactura)("PROVEEDOR") Then
                         codigo = dtClientes.Rows(0)("MEFFCLIENTE")
                     Else
-                        If dtClientes.Rows(0)("OMELPROVEEDOR") = dttraspaso.Rows(lizard)("PROVEEDOR") Then
+                        If dtClientes.Rows(0)("OMELPROVEEDOR") = dttraspaso.Rows(indiceFactura)("PROVEEDOR") Then
                             codigo = dtClientes.Rows(0)("OMELCLIENTE")
                         Else
-                            If dtClientes.Rows(0)("CNMCPROVEEDOR") = dttraspaso.Rows(lizard)("PROVEEDOR") Then
+                            If dtClientes.Rows(0)("CNMCPROVEEDOR") = dttraspaso.Rows(indiceFactura)("PROVEEDOR") Then
                                 codigo = dtClientes.Rows(0)("CNMCCLIENTE")
                             End If
                         End If
@@ -187,14 +187,14 @@ Partial Public Class FrmConsulFactuCompraEnergia
             ' Estado is the receipt state description reached through NumeroREcibo. It is null
             ' when no receipt is linked. Any other state skips all creation and only flags the
             ' invoice as transferred.
-            If dttraspaso.Rows(lizard).Item("Estado") Is System.DBNull.Value OrElse dttraspaso.Rows(lizard).Item("Estado") = "N" Then
+            If dttraspaso.Rows(indiceFactura).Item("Estado") Is System.DBNull.Value OrElse dttraspaso.Rows(indiceFactura).Item("Estado") = "N" Then
 
 
                 Dim sqlRecupera = New SqlClient.SqlCommand("Select * from FacturaProv where empresa=@Empresa and Proveedor=@Proveedor and NumFactura=@NumFactura and Fecha=@Fecha", db)
                 sqlRecupera.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa
-                sqlRecupera.Parameters.Add("@Proveedor", SqlDbType.Int).Value = dttraspaso.Rows(lizard).Item("Proveedor")
-                sqlRecupera.Parameters.Add("@NumFactura", SqlDbType.NVarChar).Value = dttraspaso.Rows(lizard).Item("NumeroFactura").ToString
-                sqlRecupera.Parameters.Add("@Fecha", SqlDbType.NVarChar).Value = Format(dttraspaso.Rows(lizard).Item("FechaFactura"), "dd/MM/yyyy")
+                sqlRecupera.Parameters.Add("@Proveedor", SqlDbType.Int).Value = dttraspaso.Rows(indiceFactura).Item("Proveedor")
+                sqlRecupera.Parameters.Add("@NumFactura", SqlDbType.NVarChar).Value = dttraspaso.Rows(indiceFactura).Item("NumeroFactura").ToString
+                sqlRecupera.Parameters.Add("@Fecha", SqlDbType.NVarChar).Value = Format(dttraspaso.Rows(indiceFactura).Item("FechaFactura"), "dd/MM/yyyy")
 
                 Dim dasqlRecupera = New SqlClient.SqlDataAdapter(sqlRecupera)
 
@@ -205,7 +205,7 @@ Partial Public Class FrmConsulFactuCompraEnergia
                 ' Charges, or rows with no CargoAbono, become payment receipts. Sales ('V') also
                 ' become payment receipts when ChkVentasPagos is ticked, and otherwise go to the
                 ' Else branch as collection receipts.
-                If (dttraspaso.Rows(lizard).Item("CargoAbono") Is System.DBNull.Value OrElse dttraspaso.Rows(lizard).Item("CargoAbono") = "C") OrElse (dttraspaso.Rows(lizard).Item("CargoAbono") = "V" AndAlso ChkVentasPagos.Checked = True) Then
+                If (dttraspaso.Rows(indiceFactura).Item("CargoAbono") Is System.DBNull.Value OrElse dttraspaso.Rows(indiceFactura).Item("CargoAbono") = "C") OrElse (dttraspaso.Rows(indiceFactura).Item("CargoAbono") = "V" AndAlso ChkVentasPagos.Checked = True) Then
 
                     ' A receipt is created only when no FacturaProv row with the same supplier,
                     ' number and date exists yet. This way, an invoice already present in supplier
@@ -246,10 +246,10 @@ Partial Public Class FrmConsulFactuCompraEnergia
                             drnew("CODIGO_EMPRESA") = Datos.CodigoEmpresa
                             drnew("NUMERO_RECIBO") = Recibo
 
-                            drnew("CODIGO_PROVEEDOR") = dttraspaso.Rows(lizard).Item("Proveedor")
+                            drnew("CODIGO_PROVEEDOR") = dttraspaso.Rows(indiceFactura).Item("Proveedor")
 
-                            drnew("CODIGO_FACTURA") = dttraspaso.Rows(lizard).Item("NumeroFactura")
-                            drnew("FECHA_FACTURA") = dttraspaso.Rows(lizard).Item("FechaFactura")
+                            drnew("CODIGO_FACTURA") = dttraspaso.Rows(indiceFactura).Item("NumeroFactura")
+                            drnew("FECHA_FACTURA") = dttraspaso.Rows(indiceFactura).Item("FechaFactura")
                             drnew("Remesa") = 0
                             drnew("SITUACION_EFECTO") = "PE"
                             drnew("SITUACION_LISTADO") = "NO"
@@ -259,10 +259,10 @@ Partial Public Class FrmConsulFactuCompraEnergia
                             Dim Negativo As Integer = 1
                             ' A sale entered as a payment receipt is stored negated. For example,
                             ' a TotalFactura of 150.00 is stored as -150.00.
-                            If dttraspaso.Rows(lizard).Item("CargoAbono") = "V" AndAlso ChkVentasPagos.Checked = True Then
+                            If dttraspaso.Rows(indiceFactura).Item("CargoAbono") = "V" AndAlso ChkVentasPagos.Checked = True Then
                                 Negativo = -1
                             End If
-                            drnew("IMPORTE") = dttraspaso.Rows(lizard).Item("TotalFactura") * Negativo
+                            drnew("IMPORTE") = dttraspaso.Rows(indiceFactura).Item("TotalFactura") * Negativo
 
                             If txtCodDoc.Text <> "" Then
                                 drnew("TipoDoc") = txtCodDoc.Text
@@ -281,7 +281,7 @@ Partial Public Class FrmConsulFactuCompraEnergia
 
                             sqlRecupera = New SqlCommand("Select [pro-pag],[pro-raz],[PRO-BANCOPAGO],[PRO-SUCURSAL],[PRO-CODIGOCUENTA],[pro-bancoproveedor],[pro-cuentaproveedor] from TablaProveedores where [pro-emp]=@Empresa and [pro-cod]=@Proveedor", db)
                             sqlRecupera.Parameters.Add("@Empresa", SqlDbType.Int).Value = Datos.CodigoEmpresa
-                            sqlRecupera.Parameters.Add("@Proveedor", SqlDbType.Int).Value = dttraspaso.Rows(lizard).Item("Proveedor")
+                            sqlRecupera.Parameters.Add("@Proveedor", SqlDbType.Int).Value = dttraspaso.Rows(indiceFactura).Item("Proveedor")
 
                             dasqlRecupera = New SqlDataAdapter(sqlRecupera)
 
@@ -328,17 +328,17 @@ Partial Public Class FrmConsulFactuCompraEnergia
                                     drnew("Tipodoc") = RecuperaComprasLiquidaciones.Rows(0).Item("Fpa-doc")
 
                                     If Not IsDBNull(RecuperaComprasLiquidaciones.Rows(0).Item("fpa-vto")) Then
-                                        drnew("FECHA_VENCIMIENTO") = dttraspaso.Rows(lizard).Item("FechaFactura")
+                                        drnew("FECHA_VENCIMIENTO") = dttraspaso.Rows(indiceFactura).Item("FechaFactura")
                                     Else
-                                        drnew("Fecha_Vencimiento") = dttraspaso.Rows(lizard).Item("FechaFactura")
+                                        drnew("Fecha_Vencimiento") = dttraspaso.Rows(indiceFactura).Item("FechaFactura")
                                     End If
                                 Else
-                                    drnew("Fecha_Vencimiento") = dttraspaso.Rows(lizard).Item("FechaFactura")
+                                    drnew("Fecha_Vencimiento") = dttraspaso.Rows(indiceFactura).Item("FechaFactura")
                                 End If
                                 RecuperaComprasLiquidaciones = Nothing
 
                             Else
-                                drnew("Fecha_Vencimiento") = dttraspaso.Rows(lizard).Item("FechaFactura")
+                                drnew("Fecha_Vencimiento") = dttraspaso.Rows(indiceFactura).Item("FechaFactura")
                             End If
 
                             drnew("CIF") = ""
@@ -351,7 +351,7 @@ Partial Public Class FrmConsulFactuCompraEnergia
                     End If
 
                 Else
-                    If dttraspaso.Rows(lizard).Item("CargoAbono") = "V" Then
+                    If dttraspaso.Rows(indiceFactura).Item("CargoAbono") = "V" Then
                         ' The same check applies here: a collection receipt is added only when the
                         ' supplier invoice does not exist yet.
                         If RecuperaComprasLiquidaciones.Rows.Count = 0 Then
@@ -394,17 +394,17 @@ Partial Public Class FrmConsulFactuCompraEnergia
                                 ' lookup below finds no row.
                                 drnew("CODIGO_CLIENTE") = codigo
 
-                                If dttraspaso.Rows(lizard).Item("TIPOENERGIA") = "F" Then
+                                If dttraspaso.Rows(indiceFactura).Item("TIPOENERGIA") = "F" Then
                                     ' For energy type 'F', only the numeric part of the invoice
                                     ' number is kept. Other types put Serie in front of it.
-                                    drnew("CODIGO_FACTURA") = Datos.DevuelveParteNumerica(dttraspaso.Rows(lizard).Item("NumeroFactura").ToString)
+                                    drnew("CODIGO_FACTURA") = Datos.DevuelveParteNumerica(dttraspaso.Rows(indiceFactura).Item("NumeroFactura").ToString)
                                 Else
 
 
-                                    drnew("CODIGO_FACTURA") = dttraspaso.Rows(lizard).Item("Serie") & Datos.DevuelveParteNumerica(dttraspaso.Rows(lizard).Item("NumeroFactura").ToString)
+                                    drnew("CODIGO_FACTURA") = dttraspaso.Rows(indiceFactura).Item("Serie") & Datos.DevuelveParteNumerica(dttraspaso.Rows(indiceFactura).Item("NumeroFactura").ToString)
                                 End If
 
-                                drnew("FECHA_FACTURA") = dttraspaso.Rows(lizard).Item("FechaFactura")
+                                drnew("FECHA_FACTURA") = dttraspaso.Rows(indiceFactura).Item("FechaFactura")
                                 drnew("Codigo_Remesa") = 0
                                 drnew("SITUACION_EFECTO") = "PE"
                                 drnew("SITUACION_LISTADO") = "NO"
@@ -412,7 +412,7 @@ Partial Public Class FrmConsulFactuCompraEnergia
                                 drnew("OBSERVACIONES") = ""
                                 drnew("TEXTO") = " "
 
-                                drnew("IMPORTE") = dttraspaso.Rows(lizard).Item("TotalFactura")
+                                drnew("IMPORTE") = dttraspaso.Rows(indiceFactura).Item("TotalFactura")
 
                                 If txtCodDoc.Text <> "" Then
                                     drnew("TipoDoc") = txtCodDoc.Text
@@ -467,17 +467,17 @@ Partial Public Class FrmConsulFactuCompraEnergia
                                     If RecuperaComprasLiquidaciones.Rows.Count <> 0 Then
                                         drnew("Tipodoc") = RecuperaComprasLiquidaciones.Rows(0).Item("Fpa-doc")
                                         If Not IsDBNull(RecuperaComprasLiquidaciones.Rows(0).Item("fpa-vto")) Then
-                                            drnew("FECHA_VENCIMIENTO") = dttraspaso.Rows(lizard).Item("FechaFactura")
+                                            drnew("FECHA_VENCIMIENTO") = dttraspaso.Rows(indiceFactura).Item("FechaFactura")
                                         Else
-                                            drnew("Fecha_Vencimiento") = dttraspaso.Rows(lizard).Item("FechaFactura")
+                                            drnew("Fecha_Vencimiento") = dttraspaso.Rows(indiceFactura).Item("FechaFactura")
                                         End If
                                     Else
-                                        drnew("Fecha_Vencimiento") = dttraspaso.Rows(lizard).Item("FechaFactura")
+                                        drnew("Fecha_Vencimiento") = dttraspaso.Rows(indiceFactura).Item("FechaFactura")
                                     End If
                                     RecuperaComprasLiquidaciones = Nothing
 
                                 Else
-                                    drnew("Fecha_Vencimiento") = dttraspaso.Rows(lizard).Item("FechaFactura")
+                                    drnew("Fecha_Vencimiento") = dttraspaso.Rows(indiceFactura).Item("FechaFactura")
                                 End If
 
 
@@ -497,15 +497,15 @@ Partial Public Class FrmConsulFactuCompraEnergia
                     Dim drNew As DataRow
                     drNew = dtPedido.NewRow
                     drNew("empresa") = Datos.CodigoEmpresa
-                    drNew("proveedor") = dttraspaso.Rows(lizard).Item("Proveedor")
-                    drNew("NumFactura") = dttraspaso.Rows(lizard).Item("NumeroFactura")
-                    drNew("Fecha") = dttraspaso.Rows(lizard).Item("FechaFactura")
+                    drNew("proveedor") = dttraspaso.Rows(indiceFactura).Item("Proveedor")
+                    drNew("NumFactura") = dttraspaso.Rows(indiceFactura).Item("NumeroFactura")
+                    drNew("Fecha") = dttraspaso.Rows(indiceFactura).Item("FechaFactura")
                     dtPedido.Rows.Add(drNew)
                 End If
 
                 sqlRecupera = New SqlCommand("Select [pro-pag],[pro-cif],[pro-raz],[PRO-BANCOPAGO],[PRO-SUCURSAL],[PRO-CODIGOCUENTA],[pro-bancoproveedor],[pro-cuentaproveedor] from TablaProveedores where [pro-emp]=@Empresa and [pro-cod]=@Proveedor", db)
                 sqlRecupera.Parameters.Add("@Empresa", SqlDbType.Int).Value = Datos.CodigoEmpresa
-                sqlRecupera.Parameters.Add("@Proveedor", SqlDbType.Int).Value = dttraspaso.Rows(lizard).Item("Proveedor")
+                sqlRecupera.Parameters.Add("@Proveedor", SqlDbType.Int).Value = dttraspaso.Rows(indiceFactura).Item("Proveedor")
 
                 dasqlRecupera = New SqlDataAdapter(sqlRecupera)
 
@@ -539,11 +539,11 @@ Partial Public Class FrmConsulFactuCompraEnergia
 
                 Dim vencimiento As Integer = 0
 
-                If Not dttraspaso.Rows(lizard).Item("FormaPago") Is DBNull.Value Then
+                If Not dttraspaso.Rows(indiceFactura).Item("FormaPago") Is DBNull.Value Then
 
                     SqlVencimiento = New SqlCommand("select isnull([fpa-vto],0)  as Vencimiento from tablafpago where [fpa-emp]=@empresa and [fpa-cod]=@codpago", db)
                     SqlVencimiento.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
-                    SqlVencimiento.Parameters.Add("@codpago", SqlDbType.Int).Value = dttraspaso.Rows(lizard).Item("FormaPago")
+                    SqlVencimiento.Parameters.Add("@codpago", SqlDbType.Int).Value = dttraspaso.Rows(indiceFactura).Item("FormaPago")
 
                     ' ExecuteScalar needs an open connection, unlike Fill, which opens and closes
                     ' it on its own.
@@ -560,37 +560,37 @@ Partial Public Class FrmConsulFactuCompraEnergia
                 ' vcto1 is the invoice date plus the payment form's days. For example, with 30
                 ' days it falls 30 days after FechaFactura. The date goes through text and
                 ' DateTime.Parse, so it depends on the current culture.
-                dtPedido.Rows(0).Item("vcto1") = (DateTime.Parse(dttraspaso.Rows(lizard).Item("FechaFactura")).AddDays(vencimiento))
-                dtPedido.Rows(0).Item("importe1") = (dttraspaso.Rows(lizard).Item("TotalFactura"))
-                dtPedido.Rows(0).Item("CA") = (dttraspaso.Rows(lizard).Item("CargoAbono"))
-                dtPedido.Rows(0).Item("EF") = (dttraspaso.Rows(lizard).Item("TipoEnergia"))
+                dtPedido.Rows(0).Item("vcto1") = (DateTime.Parse(dttraspaso.Rows(indiceFactura).Item("FechaFactura")).AddDays(vencimiento))
+                dtPedido.Rows(0).Item("importe1") = (dttraspaso.Rows(indiceFactura).Item("TotalFactura"))
+                dtPedido.Rows(0).Item("CA") = (dttraspaso.Rows(indiceFactura).Item("CargoAbono"))
+                dtPedido.Rows(0).Item("EF") = (dttraspaso.Rows(indiceFactura).Item("TipoEnergia"))
 
 
-                dtPedido.Rows(0).Item("Base1") = (dttraspaso.Rows(lizard).Item("Base1"))
-                dtPedido.Rows(0).Item("iva1") = (dttraspaso.Rows(lizard).Item("PorcentajeIva1"))
-                dtPedido.Rows(0).Item("ImporteIva1") = (dttraspaso.Rows(lizard).Item("ImporteIva1"))
+                dtPedido.Rows(0).Item("Base1") = (dttraspaso.Rows(indiceFactura).Item("Base1"))
+                dtPedido.Rows(0).Item("iva1") = (dttraspaso.Rows(indiceFactura).Item("PorcentajeIva1"))
+                dtPedido.Rows(0).Item("ImporteIva1") = (dttraspaso.Rows(indiceFactura).Item("ImporteIva1"))
 
-                dtPedido.Rows(0).Item("Base2") = (dttraspaso.Rows(lizard).Item("Base2"))
-                dtPedido.Rows(0).Item("iva2") = (dttraspaso.Rows(lizard).Item("PorcentajeIva2"))
-                dtPedido.Rows(0).Item("ImporteIva2") = (dttraspaso.Rows(lizard).Item("ImporteIva2"))
+                dtPedido.Rows(0).Item("Base2") = (dttraspaso.Rows(indiceFactura).Item("Base2"))
+                dtPedido.Rows(0).Item("iva2") = (dttraspaso.Rows(indiceFactura).Item("PorcentajeIva2"))
+                dtPedido.Rows(0).Item("ImporteIva2") = (dttraspaso.Rows(indiceFactura).Item("ImporteIva2"))
 
-                dtPedido.Rows(0).Item("Base3") = (dttraspaso.Rows(lizard).Item("Base3"))
-                dtPedido.Rows(0).Item("iva3") = (dttraspaso.Rows(lizard).Item("PorcentajeIva3"))
-                dtPedido.Rows(0).Item("ImporteIva3") = (dttraspaso.Rows(lizard).Item("ImporteIva3"))
+                dtPedido.Rows(0).Item("Base3") = (dttraspaso.Rows(indiceFactura).Item("Base3"))
+                dtPedido.Rows(0).Item("iva3") = (dttraspaso.Rows(indiceFactura).Item("PorcentajeIva3"))
+                dtPedido.Rows(0).Item("ImporteIva3") = (dttraspaso.Rows(indiceFactura).Item("ImporteIva3"))
 
 
-                dtPedido.Rows(0).Item("total") = (dttraspaso.Rows(lizard).Item("TotalFactura"))
-                dtPedido.Rows(0).Item("Total") = (dttraspaso.Rows(lizard).Item("TotalFactura"))
+                dtPedido.Rows(0).Item("total") = (dttraspaso.Rows(indiceFactura).Item("TotalFactura"))
+                dtPedido.Rows(0).Item("Total") = (dttraspaso.Rows(indiceFactura).Item("TotalFactura"))
                 ' Every transferred invoice is recorded as paid.
                 dtPedido.Rows(0).Item("Pagado") = "SI"
-                dtPedido.Rows(0).Item("CA") = (dttraspaso.Rows(lizard).Item("CARGOABONO"))
-                dtPedido.Rows(0).Item("EF") = (dttraspaso.Rows(lizard).Item("TIPOENERGIA"))
+                dtPedido.Rows(0).Item("CA") = (dttraspaso.Rows(indiceFactura).Item("CARGOABONO"))
+                dtPedido.Rows(0).Item("EF") = (dttraspaso.Rows(indiceFactura).Item("TIPOENERGIA"))
                 dtPedido.Rows(0).Item("TipoFactura") = "O"
                 ' An ISP flag of 'S' sets the matching Intra column to 1. Any other value,
                 ' including null, gives 0.
-                dtPedido.Rows(0).Item("Intra1") = IIf(dttraspaso.Rows(lizard).Item("ISP1").ToString = "S", 1, 0)
-                dtPedido.Rows(0).Item("Intra2") = IIf(dttraspaso.Rows(lizard).Item("ISP2").ToString = "S", 1, 0)
-                dtPedido.Rows(0).Item("Intra3") = IIf(dttraspaso.Rows(lizard).Item("ISP3").ToString = "S", 1, 0)
+                dtPedido.Rows(0).Item("Intra1") = IIf(dttraspaso.Rows(indiceFactura).Item("ISP1").ToString = "S", 1, 0)
+                dtPedido.Rows(0).Item("Intra2") = IIf(dttraspaso.Rows(indiceFactura).Item("ISP2").ToString = "S", 1, 0)
+                dtPedido.Rows(0).Item("Intra3") = IIf(dttraspaso.Rows(indiceFactura).Item("ISP3").ToString = "S", 1, 0)
 
                 Dim sqldetallefacturalineas As SqlCommand
                 ' Line amounts are totalled per ledger account, and accounts that sum to zero are
@@ -598,9 +598,9 @@ Partial Public Class FrmConsulFactuCompraEnergia
                 sqldetallefacturalineas = New SqlCommand("SELECT CODIGOCONTABLE, SUM(IMPORTE) AS IMPORTE FROM POOLCOMPRASFACTURASLINEAS WHERE EMPRESA=@EMPRESA AND PROVEEDOR=@PROVEEDOR AND SERIE=@SERIE AND NUMEROFACTURA=@NUMEROFACTURA GROUP BY CODIGOCONTABLE HAVING SUM(IMPORTE) <> 0", db)
 
                 sqldetallefacturalineas.Parameters.Add("@EMPRESA", SqlDbType.Int).Value = CodigoEmpresa
-                sqldetallefacturalineas.Parameters.Add("@PROVEEDOR", SqlDbType.Int).Value = dttraspaso.Rows(lizard).Item("PROVEEDOR")
-                sqldetallefacturalineas.Parameters.Add("@SERIE", SqlDbType.NVarChar).Value = dttraspaso.Rows(lizard).Item("SERIE")
-                sqldetallefacturalineas.Parameters.Add("@NUMEROFACTURA", SqlDbType.NVarChar).Value = dttraspaso.Rows(lizard).Item("NUMEROFACTURA")
+                sqldetallefacturalineas.Parameters.Add("@PROVEEDOR", SqlDbType.Int).Value = dttraspaso.Rows(indiceFactura).Item("PROVEEDOR")
+                sqldetallefacturalineas.Parameters.Add("@SERIE", SqlDbType.NVarChar).Value = dttraspaso.Rows(indiceFactura).Item("SERIE")
+                sqldetallefacturalineas.Parameters.Add("@NUMEROFACTURA", SqlDbType.NVarChar).Value = dttraspaso.Rows(indiceFactura).Item("NUMEROFACTURA")
 
                 Dim dadetallefacturalineas = New SqlDataAdapter(sqldetallefacturalineas)
                 Dim dtdetallefacturalineas As New DataTable
@@ -637,9 +637,9 @@ Partial Public Class FrmConsulFactuCompraEnergia
                 ' a flagged invoice is never picked up again.
                 Dim SqlUpdatealbaranes = New SqlCommand("update PoolComprasFacturasDatos set Traspasado='SI' where empresa=@Empresa and Proveedor=@Proveedor and Serie=@Serie and NumeroFactura=@NumeroFactura", db)
                 SqlUpdatealbaranes.Parameters.Add("@Empresa", SqlDbType.Int).Value = Datos.CodigoEmpresa
-                SqlUpdatealbaranes.Parameters.Add("@Proveedor", SqlDbType.Int).Value = dttraspaso.Rows(lizard).Item("Proveedor")
-                SqlUpdatealbaranes.Parameters.Add("@Serie", SqlDbType.NVarChar).Value = dttraspaso.Rows(lizard).Item("Serie").ToString
-                SqlUpdatealbaranes.Parameters.Add("@NumeroFactura", SqlDbType.NVarChar).Value = dttraspaso.Rows(lizard).Item("NumeroFactura").ToString
+                SqlUpdatealbaranes.Parameters.Add("@Proveedor", SqlDbType.Int).Value = dttraspaso.Rows(indiceFactura).Item("Proveedor")
+                SqlUpdatealbaranes.Parameters.Add("@Serie", SqlDbType.NVarChar).Value = dttraspaso.Rows(indiceFactura).Item("Serie").ToString
+                SqlUpdatealbaranes.Parameters.Add("@NumeroFactura", SqlDbType.NVarChar).Value = dttraspaso.Rows(indiceFactura).Item("NumeroFactura").ToString
                 SqlUpdatealbaranes.ExecuteNonQuery()
             Else
                 ' This branch covers an invoice whose linked receipt has a state other than 'N'.
@@ -648,9 +648,9 @@ Partial Public Class FrmConsulFactuCompraEnergia
 
                 Dim SqlUpdatealbaranes = New SqlCommand("update PoolComprasFacturasDatos set Traspasado='SI' where empresa=@Empresa and Proveedor=@Proveedor and Serie=@Serie and NumeroFactura=@NumeroFactura", db)
                 SqlUpdatealbaranes.Parameters.Add("@Empresa", SqlDbType.Int).Value = Datos.CodigoEmpresa
-                SqlUpdatealbaranes.Parameters.Add("@Proveedor", SqlDbType.Int).Value = dttraspaso.Rows(lizard).Item("Proveedor")
-                SqlUpdatealbaranes.Parameters.Add("@Serie", SqlDbType.NVarChar).Value = dttraspaso.Rows(lizard).Item("Serie").ToString
-                SqlUpdatealbaranes.Parameters.Add("@NumeroFactura", SqlDbType.NVarChar).Value = dttraspaso.Rows(lizard).Item("NumeroFactura").ToString
+                SqlUpdatealbaranes.Parameters.Add("@Proveedor", SqlDbType.Int).Value = dttraspaso.Rows(indiceFactura).Item("Proveedor")
+                SqlUpdatealbaranes.Parameters.Add("@Serie", SqlDbType.NVarChar).Value = dttraspaso.Rows(indiceFactura).Item("Serie").ToString
+                SqlUpdatealbaranes.Parameters.Add("@NumeroFactura", SqlDbType.NVarChar).Value = dttraspaso.Rows(indiceFactura).Item("NumeroFactura").ToString
                 SqlUpdatealbaranes.ExecuteNonQuery()
 
             End If
