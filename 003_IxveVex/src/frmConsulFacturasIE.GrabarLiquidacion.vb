@@ -292,25 +292,25 @@ Partial Public Class frmConsulFacturasIE
                 Dim ModificadoBase As Boolean = False
                 Dim ModificadoLiquidable As Boolean = False
                 Dim Liquidable As Boolean = False
-                Dim BaseTotal, BaseLiquidableF, BaseLiquidableUnidad, importeắidos, BaseTotalCuota As Double
+                Dim BaseTotal, BaseLiquidableF, BaseLiquidableUnidad, importeDeclarado, BaseTotalCuota As Double
                 Dim TipoImpositivo As Double = 0
                 ' The declared amount comes from the text boxes. The general pass uses
                 ' txtSumaImporte, and the reduced pass uses RD2021 plus RD2021Min. Empty boxes
                 ' count as 0, and non-numeric text ends in the outer Catch.
                 If Reduccion2021 = 0 Then
                     If txtSumaImporte.Text <> "" Then
-                        importeắidos = RedondeoLegal(Double.Parse(txtSumaImporte.Text))
+                        importeDeclarado = RedondeoLegal(Double.Parse(txtSumaImporte.Text))
                     Else
-                        importeắidos = RedondeoLegal(0)
+                        importeDeclarado = RedondeoLegal(0)
                     End If
                 Else
                     If txtSumaImporteRD2021.Text <> "" Then
-                        importeắidos = RedondeoLegal(Double.Parse(txtSumaImporteRD2021.Text))
+                        importeDeclarado = RedondeoLegal(Double.Parse(txtSumaImporteRD2021.Text))
                     Else
-                        importeắidos = RedondeoLegal(0)
+                        importeDeclarado = RedondeoLegal(0)
                     End If
                     If txtSumaImporteRD2021Min.Text <> "" Then
-                        importeắidos += RedondeoLegal(Double.Parse(txtSumaImporteRD2021Min.Text))
+                        importeDeclarado += RedondeoLegal(Double.Parse(txtSumaImporteRD2021Min.Text))
                     End If
                 End If
                 Dim BaseImponible6UI As Double = 0
@@ -389,15 +389,15 @@ Partial Public Class frmConsulFacturasIE
                     cmd.Parameters.Add("@TipoImpositivo4", SqlDbType.Float).Value = TipoImpositivo
                     ' The declared amount fills the full cuota, the total and the paid amount. The
                     ' UI/OU fields are always written as 0 here.
-                    cmd.Parameters.Add("@CuotaIntegra5", SqlDbType.Float).Value = importeắidos
+                    cmd.Parameters.Add("@CuotaIntegra5", SqlDbType.Float).Value = importeDeclarado
                     cmd.Parameters.Add("@BaseImponible6UI", SqlDbType.Float).Value = BaseImponible6UI
                     cmd.Parameters.Add("@BaseImponible6OU", SqlDbType.Float).Value = BaseImponible6OU
                     cmd.Parameters.Add("@TipoImpositivo7UI", SqlDbType.Float).Value = TipoImpositivo7UI
                     cmd.Parameters.Add("@TipoImpositivo7OU", SqlDbType.Float).Value = TipoImpositivo7OU
                     cmd.Parameters.Add("@CuotaIntegra8UI", SqlDbType.Float).Value = CuotaIntegra8UI
                     cmd.Parameters.Add("@CuotaIntegra8OU", SqlDbType.Float).Value = CuotaIntegra8OU
-                    cmd.Parameters.Add("@CuotaIntegraTotal9", SqlDbType.Float).Value = importeắidos
-                    cmd.Parameters.Add("@ImporteIngresado", SqlDbType.Float).Value = importeắidos
+                    cmd.Parameters.Add("@CuotaIntegraTotal9", SqlDbType.Float).Value = importeDeclarado
+                    cmd.Parameters.Add("@ImporteIngresado", SqlDbType.Float).Value = importeDeclarado
                     ' The flag is derived back from the rate. For example, 0.5 gives 1, 1 gives 2,
                     ' and any rate above 1 gives 0.
                     cmd.Parameters.Add("@ReduccionRD2021", SqlDbType.Int).Value =
