@@ -133,7 +133,7 @@ L0:
     ''' The tables must exist before CargarDatosEmail runs its SELECT against them. Resume Next
     ''' means a failing step is reported and loading goes on with the next statement.
     ''' </summary>
-    Private Sub frmControlFactuWeb_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmControlFactuTelsaNor_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         On Error GoTo L0
         If Existetabla("ConfiguracionEmailPropio") = False Then
             CrearTabla()

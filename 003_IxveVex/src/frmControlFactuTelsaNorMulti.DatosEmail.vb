@@ -16,7 +16,7 @@ Partial Public Class frmControlFactuTelsaNorMulti
     ''' Any error in this handler shows its message and then resumes at the following statement, so
     ''' the remaining tables, loads and buttons are still processed after a failure.
     ''' </summary>
-    Private Sub frmControlFactuWeb_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmControlFactuTelsaNorMulti_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         On Error GoTo error_Renamed
         NombreNIF = False
         ' The company code is compared in upper case, so "c" and "C" both enable the name/NIF

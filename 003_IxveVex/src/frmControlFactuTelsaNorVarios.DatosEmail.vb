@@ -42,7 +42,7 @@ Partial Public Class frmControlFactuTelsaNorVarios
     ''' Any exception stops the remaining steps, so a later step such as MostrarDatos does not run
     ''' once an earlier one fails.
     ''' </summary>
-    Private Sub frmControlFactuWeb_Load(sender As Object, e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmControlFactuTelsaNorVarios_Load(sender As Object, e As System.EventArgs) Handles MyBase.Load
         Try
 
             ' The B, C, Mas and Indiv tables are created only on this branch. Indiv settings are

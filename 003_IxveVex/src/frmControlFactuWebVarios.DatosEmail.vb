@@ -43,7 +43,7 @@ Partial Public Class frmControlFactuWebVarios
     End Sub
 
 
-    Private Sub frmControlFactuWeb_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmControlFactuWebVarios_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
             ' A nonzero report type sets up the B, C, Mas and Indiv mail configurations. Each one
             ' creates its table first if it is missing, so the load that follows has a table to
