@@ -344,7 +344,7 @@ L0:
         PanelCuentaCorreo.Visible = False
     End Sub
 
-    Private Sub ToolStripButton1_Click(sender As System.Object, e As System.EventArgs) Handles ConfigurarModo2.Click
+    Private Sub ConfigurarModo2_Click(sender As System.Object, e As System.EventArgs) Handles ConfigurarModo2.Click
         ' Centres the panel on the form. With a width of 800 and a panel width of 300, X is 400 -
         ' 150 = 250.
         PanelCuentaCorreo.Location = New Point((Me.Width / 2) - (PanelCuentaCorreo.Width / 2), (Me.Height / 2) - (PanelCuentaCorreo.Height / 2))

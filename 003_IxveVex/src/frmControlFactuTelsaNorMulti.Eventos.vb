@@ -102,7 +102,7 @@ Termina:
         PanelCuentaCorreo.Visible = False
     End Sub
 
-    Private Sub ToolStripButton1_Click(sender As Object, e As EventArgs) Handles ConfigurarModo2.Click
+    Private Sub ConfigurarModo2_Click(sender As Object, e As EventArgs) Handles ConfigurarModo2.Click
         ' Centers the panel in the form. For example, a form 800 wide and a panel 300 wide give X
         ' = 250.
         PanelCuentaCorreo.Location = New Point(Me.Width / 2 - PanelCuentaCorreo.Width / 2, Me.Height / 2 - PanelCuentaCorreo.Height / 2)

@@ -118,7 +118,7 @@ e0:
         PanelCuentaCorreo.Visible = False
     End Sub
 
-    Private Sub ToolStripButton1_Click(sender As Object, e As EventArgs) Handles ConfigurarModo2.Click
+    Private Sub ConfigurarModo2_Click(sender As Object, e As EventArgs) Handles ConfigurarModo2.Click
         ' The panel is recentred on every click, e.g. a form 800 wide with a panel 300 wide gives
         ' X = 250.
         PanelCuentaCorreo.Location = New Point((Me.Width / 2) - (PanelCuentaCorreo.Width / 2), (Me.Height / 2) - (PanelCuentaCorreo.Height / 2))

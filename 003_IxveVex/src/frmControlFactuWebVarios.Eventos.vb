@@ -96,7 +96,7 @@ L_ERROR:
     Private Sub btnCancelMAIL_Click(sender As Object, e As EventArgs) Handles btnCancelMAIL.Click
         PanelCuentaCorreo.Visible = False
     End Sub
-    Private Sub ToolStripButton1_Click(sender As Object, e As EventArgs) Handles ConfigurarModo2.Click
+    Private Sub ConfigurarModo2_Click(sender As Object, e As EventArgs) Handles ConfigurarModo2.Click
 
         ' This centres the panel on the form. For example, a form 800 wide and a panel 300 wide
         ' give X = 400 - 150 = 250.
