@@ -21,7 +21,7 @@ vbError:
     ''' The branch is chosen from the sender's Name, so the same body serves whichever of the three
     ''' buttons raised the event.
     ''' </summary>
-    Private Sub btnBuscarTipoDoc1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBuscarTipoDoc3.Click
+    Private Sub btnBuscarTipoDoc3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBuscarTipoDoc3.Click
         On Error GoTo vbError
 
 
