@@ -305,7 +305,7 @@ error1:
     ''' <summary>
     ''' The panel stays open if saving throws.
     ''' </summary>
-    Private Sub Button2_Click(sender As Object, e As EventArgs) Handles btnGuardarEmailC.Click
+    Private Sub btnGuardarEmailC_Click(sender As Object, e As EventArgs) Handles btnGuardarEmailC.Click
         Try
             GuardarDatosEmailC()
             PanelCuentaCorreoC.Visible = False
@@ -314,7 +314,7 @@ error1:
         End Try
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles btnCancelEmailC.Click
+    Private Sub btnCancelEmailC_Click(sender As Object, e As EventArgs) Handles btnCancelEmailC.Click
         PanelCuentaCorreoC.Visible = False
     End Sub
 
@@ -509,7 +509,7 @@ error1:
     ''' Fires on every selection change of cbTipo, including changes made in code.
     ''' CargarDatosEmailIndiv runs before MostrarDatosEmailIndiv.
     ''' </summary>
-    Private Sub cbTrimestre_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cbTipo.SelectedIndexChanged
+    Private Sub cbTipo_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cbTipo.SelectedIndexChanged
         CargarDatosEmailIndiv()
         MostrarDatosEmailIndiv()
     End Sub

@@ -614,7 +614,7 @@ ErrFactuWeb:
     ''' Loads before showing, because MostrarDatosEmailIndiv reads what CargarDatosEmailIndiv just
     ''' filled for the chosen type.
     ''' </summary>
-    Private Sub cbTrimestre_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbTipo.SelectedIndexChanged
+    Private Sub cbTipo_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbTipo.SelectedIndexChanged
         CargarDatosEmailIndiv()
         MostrarDatosEmailIndiv()
     End Sub

@@ -284,7 +284,7 @@ ErrHandler:
         End Try
     End Sub
 
-    Private Sub Button2_Click(sender As Object, e As EventArgs) Handles btnGuardarEmailC.Click
+    Private Sub btnGuardarEmailC_Click(sender As Object, e As EventArgs) Handles btnGuardarEmailC.Click
         Try
             GuardarDatosEmailC()
             PanelCuentaCorreoC.Visible = False
@@ -293,7 +293,7 @@ ErrHandler:
         End Try
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles btnCancelEmailC.Click
+    Private Sub btnCancelEmailC_Click(sender As Object, e As EventArgs) Handles btnCancelEmailC.Click
         PanelCuentaCorreoC.Visible = False
 
     End Sub
@@ -518,7 +518,7 @@ ErrHandler:
     ''' Changing the report type loads the individual account settings for that type and then shows
     ''' them in the panel.
     ''' </summary>
-    Private Sub cbTrimestre_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cbTipo.SelectedIndexChanged
+    Private Sub cbTipo_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cbTipo.SelectedIndexChanged
         CargarDatosEmailIndiv()
         MostrarDatosEmailIndiv()
     End Sub

@@ -41,7 +41,7 @@ Partial Public Class frmControlFactuWebVarios
         PanelCuentaCorreoIndiv.Visible = Not PanelCuentaCorreoIndiv.Visible
     End Sub
 
-    Private Sub cbTrimestre_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbTipo.SelectedIndexChanged
+    Private Sub cbTipo_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbTipo.SelectedIndexChanged
         ' Loaded before it is shown, so the boxes show the account for the newly chosen type.
         CargarDatosEmailIndiv()
         MostrarDatosEmailIndiv()
