@@ -414,7 +414,7 @@ Partial Public Class FrmFactuCompraPool
                             If Concepto = ConceptosCompraISP(ISPK) Then
                                 ISP = False
                                 ISP = True
-                                DirectCast(dtb.Rows(0), DataRow)("Base2") += ImporteLinea
+                                dtb.Rows(0)("Base2") += ImporteLinea
                                 dtb.Rows(0)("Importe2") += ImporteLinea
                                 dtb.Rows(0)("ISP2") = "S"
                             End If
