@@ -1,7 +1,7 @@
 Imports System.Data.SqlClient
 Imports System.Net.Mail
 
-' Enviar.Click of this form, ported from frmControlFactuWebVarios.4.vb onto this form's own
+' Enviar.Click of this form, ported from frmControlFactuWebVarios.Enviar.vb onto this form's own
 ' table (FacturasPDFClientes) and clients (Abonados, as MostrarDatos reads them).
 Partial Public Class frmControlFactuWeb
 
