@@ -6,7 +6,7 @@ Partial Public Class frmGenerar42015
     ''' before generation. Datos.CodigoUsuario is read only here, so a later change of user does not
     ''' rename the tables.
     ''' </summary>
-    Private Sub frmGenerar42014_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub frmGenerar42015_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         'Nombre tablas únicas por usuario
         nombretabla1 = "TmpInformacionGEO1" + Datos.CodigoUsuario
         ' Each name is the format's fixed prefix followed directly by the user code, with no

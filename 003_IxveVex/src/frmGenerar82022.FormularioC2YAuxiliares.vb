@@ -594,7 +594,7 @@ L0:
         FormularioB3()
     End Sub
 
-    Private Sub bgA4_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles bgf4.DoWork
+    Private Sub bgf4_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles bgf4.DoWork
         FormularioA4()
     End Sub
 

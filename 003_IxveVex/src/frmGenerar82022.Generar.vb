@@ -12,7 +12,7 @@ Partial Public Class frmGenerar82022
     ''' Each temporary table name ends with CodigoUsuario, so two users generating reports at the
     ''' same time write to separate tables.
     ''' </summary>
-    Private Sub frmGenerar42014_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub frmGenerar82022_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         nombretabla1 = "TmpInformacionA1" & CodigoUsuario
         nombretabla2 = "TmpInformacionA2" & CodigoUsuario
         nombretabla4 = "TmpInformacionA4" & CodigoUsuario
