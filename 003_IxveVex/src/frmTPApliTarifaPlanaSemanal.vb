@@ -506,13 +506,13 @@ err_primero:
             End If
         End If
 
-        Dim asdf As String = ""
-        If T1 Then asdf &= " OR Periodo = '1T'"
-        If T2 Then asdf &= " OR Periodo = '2T'"
-        If T3 Then asdf &= " OR Periodo = '3T'"
-        If T4 Then asdf &= " OR Periodo = '4T'"
+        Dim condicionTrimestres As String = ""
+        If T1 Then condicionTrimestres &= " OR Periodo = '1T'"
+        If T2 Then condicionTrimestres &= " OR Periodo = '2T'"
+        If T3 Then condicionTrimestres &= " OR Periodo = '3T'"
+        If T4 Then condicionTrimestres &= " OR Periodo = '4T'"
 
-        Return asdf
+        Return condicionTrimestres
     End Function
 
     ''' <summary>
