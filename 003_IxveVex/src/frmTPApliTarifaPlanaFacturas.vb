@@ -802,8 +802,7 @@ Err_Renamed:
     Private Function ParseBD(ByVal entrada As Object) As Integer
         Try
             If Not entrada Is Nothing AndAlso Not entrada Is DBNull.Value Then
-                Dim iResultado As Integer = Convert.ToInt32(entrada)
-                Return iResultado
+                Return Convert.ToInt32(entrada)
             Else
                 Return 0
             End If
@@ -818,8 +817,7 @@ Err_Renamed:
     Private Function ParseBD(ByVal entrada As Object, ByVal muestra As Double) As Double
         Try
             If Not entrada Is Nothing AndAlso Not entrada Is DBNull.Value Then
-                Dim iResultado As Double = Convert.ToDouble(entrada)
-                Return iResultado
+                Return Convert.ToDouble(entrada)
             Else
                 Return 0
             End If
@@ -834,8 +832,7 @@ Err_Renamed:
     Private Function ParseBD(ByVal entrada As Object, ByVal muestra As String) As String
         Try
             If Not entrada Is Nothing AndAlso Not entrada Is DBNull.Value Then
-                Dim iResultado As String = Convert.ToString(entrada)
-                Return iResultado
+                Return Convert.ToString(entrada)
             Else
                 Return ""
             End If

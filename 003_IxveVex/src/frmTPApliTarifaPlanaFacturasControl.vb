@@ -909,11 +909,9 @@ control:
     Private Function ParseBD(entrada As Object) As Integer
         Try
             If entrada IsNot Nothing AndAlso Not entrada Is DBNull.Value Then
-                Dim salida As Integer
                 ' Convert.ToInt32 rounds a fractional value to the nearest integer, with ties
                 ' going to the even one.
-                salida = System.Convert.ToInt32(entrada)
-                Return salida
+                Return System.Convert.ToInt32(entrada)
             Else
                 Return 0
             End If
@@ -924,9 +922,7 @@ control:
     Private Function ParseBD(entrada As Object, muestra As Double) As Double
         Try
             If entrada IsNot Nothing AndAlso Not entrada Is DBNull.Value Then
-                Dim salida As Double
-                salida = System.Convert.ToDouble(entrada)
-                Return salida
+                Return System.Convert.ToDouble(entrada)
             Else
                 Return 0
             End If
@@ -937,9 +933,7 @@ control:
     Private Function ParseBD(entrada As Object, muestra As String) As String
         Try
             If entrada IsNot Nothing AndAlso Not entrada Is DBNull.Value Then
-                Dim salida As String
-                salida = System.Convert.ToString(entrada)
-                Return salida
+                Return System.Convert.ToString(entrada)
             Else
                 Return ""
             End If

@@ -416,7 +416,6 @@ err_primero:
     ''' 3145 - 3140 = 5 and the result is 3.15.
     ''' </summary>
     Private Function RedondeoLegal(Numero As Double) As Double
-        Dim rtn As Double
         Dim Sep As String
         Dim A1 As Double
         Dim A2 As Integer
@@ -430,9 +429,7 @@ err_primero:
             A1 = A1 + 0.01
         End If
 
-        rtn = A1
-
-        Return rtn
+        Return A1
     End Function
 
     ''' <summary>
@@ -780,8 +777,7 @@ err_primero:
     Private Function ParseBD(ByVal entrada As Object) As Integer
         Try
             If entrada IsNot Nothing AndAlso entrada IsNot DBNull.Value Then
-                Dim salida As Integer = Convert.ToInt32(entrada)
-                Return salida
+                Return Convert.ToInt32(entrada)
             End If
             Return 0
         Catch ex As Exception
@@ -796,8 +792,7 @@ err_primero:
     Private Function ParseBD(ByVal entrada As Object, ByVal muestra As Double) As Double
         Try
             If entrada IsNot Nothing AndAlso entrada IsNot DBNull.Value Then
-                Dim salida As Double = Convert.ToDouble(entrada)
-                Return salida
+                Return Convert.ToDouble(entrada)
             End If
             Return 0
         Catch ex As Exception
@@ -811,8 +806,7 @@ err_primero:
     Private Function ParseBD(ByVal entrada As Object, ByVal muestra As String) As String
         Try
             If entrada IsNot Nothing AndAlso entrada IsNot DBNull.Value Then
-                Dim salida As String = Convert.ToString(entrada)
-                Return salida
+                Return Convert.ToString(entrada)
             End If
             Return ""
         Catch ex As Exception

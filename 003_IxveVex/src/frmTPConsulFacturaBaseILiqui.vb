@@ -680,8 +680,7 @@ ERR:    MessageBox.Show(Err.Description, "Welnerio")
     Private Function ParseBD(entrada As Object, muestra As Integer) As Integer
         Try
             If entrada IsNot Nothing AndAlso entrada IsNot DBNull.Value Then
-                Dim Salida As Integer = Convert.ToInt32(entrada)
-                Return Salida
+                Return Convert.ToInt32(entrada)
             Else
                 Return 0
             End If
@@ -692,8 +691,7 @@ ERR:    MessageBox.Show(Err.Description, "Welnerio")
     Private Function ParseBD(entrada As Object, muestra As Double) As Double
         Try
             If entrada IsNot Nothing AndAlso entrada IsNot DBNull.Value Then
-                Dim Salida As Double = Convert.ToDouble(entrada)
-                Return Salida
+                Return Convert.ToDouble(entrada)
             Else
                 Return 0
             End If
@@ -704,8 +702,7 @@ ERR:    MessageBox.Show(Err.Description, "Welnerio")
     Private Function ParseBD(entrada As Object, muestra As String) As String
         Try
             If entrada IsNot Nothing AndAlso entrada IsNot DBNull.Value Then
-                Dim Salida As String = Convert.ToString(entrada)
-                Return Salida
+                Return Convert.ToString(entrada)
             Else
                 Return ""
             End If

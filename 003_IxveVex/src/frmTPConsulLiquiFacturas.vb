@@ -385,8 +385,7 @@ Public Class frmTPConsulLiquiFacturas
     Private Overloads Function ParseBD(ByVal entrada As Object, ByVal muestra As Integer) As Integer
         Try
             If Not entrada Is Nothing AndAlso Not entrada Is DBNull.Value Then
-                Dim valor As Integer = Convert.ToInt32(entrada)
-                Return valor
+                Return Convert.ToInt32(entrada)
             Else
                 Return 0
             End If
@@ -397,8 +396,7 @@ Public Class frmTPConsulLiquiFacturas
     Private Overloads Function ParseBD(ByVal entrada As Object, ByVal muestra As Double) As Double
         Try
             If Not entrada Is Nothing AndAlso Not entrada Is DBNull.Value Then
-                Dim valor As Double = Convert.ToDouble(entrada)
-                Return valor
+                Return Convert.ToDouble(entrada)
             Else
                 Return 0.0
             End If
@@ -409,8 +407,7 @@ Public Class frmTPConsulLiquiFacturas
     Private Overloads Function ParseBD(ByVal entrada As Object, ByVal muestra As String) As String
         Try
             If Not entrada Is Nothing AndAlso Not entrada Is DBNull.Value Then
-                Dim valor As String = Convert.ToString(entrada)
-                Return valor
+                Return Convert.ToString(entrada)
             Else
                 Return ""
             End If

@@ -240,8 +240,7 @@ Public Class frmTPConsulTarifaPlanaResumida
         ParseBD = 0
         Try
             If Not entrada Is Nothing AndAlso Not entrada Is DBNull.Value Then
-                Dim miInteger As Integer = Convert.ToInt32(entrada)
-                ParseBD = miInteger
+                ParseBD = Convert.ToInt32(entrada)
             End If
         Catch ex As Exception
             ParseBD = 0
@@ -251,8 +250,7 @@ Public Class frmTPConsulTarifaPlanaResumida
         ParseBD = 0
         Try
             If Not entrada Is Nothing AndAlso Not entrada Is DBNull.Value Then
-                Dim miInteger As Double = Convert.ToDouble(entrada)
-                ParseBD = miInteger
+                ParseBD = Convert.ToDouble(entrada)
             End If
         Catch ex As Exception
             ParseBD = 0
@@ -262,8 +260,7 @@ Public Class frmTPConsulTarifaPlanaResumida
         ParseBD = ""
         Try
             If Not entrada Is Nothing AndAlso Not entrada Is DBNull.Value Then
-                Dim miInteger As String = Convert.ToString(entrada)
-                ParseBD = miInteger
+                ParseBD = Convert.ToString(entrada)
             End If
         Catch ex As Exception
             ParseBD = ""

@@ -320,8 +320,7 @@ Public Class frmTPConsulTarifaPlanaResumidaControl
   Private Function ParseBD(ByVal entrada As Object, ByVal muestra As Integer) As Integer
     Try
       If Not entrada Is Nothing AndAlso Not entrada Is DBNull.Value Then
-        Dim res As Integer = Convert.ToInt32(entrada)
-        Return res
+        Return Convert.ToInt32(entrada)
       Else
         Return 0
       End If
@@ -336,8 +335,7 @@ Public Class frmTPConsulTarifaPlanaResumidaControl
   Private Function ParseBD(ByVal entrada As Object, ByVal muestra As Double) As Double
     Try
       If Not entrada Is Nothing AndAlso Not entrada Is DBNull.Value Then
-        Dim res As Double = Convert.ToDouble(entrada)
-        Return res
+        Return Convert.ToDouble(entrada)
       Else
         Return 0.0
       End If
@@ -352,8 +350,7 @@ Public Class frmTPConsulTarifaPlanaResumidaControl
   Private Function ParseBD(ByVal entrada As Object, ByVal muestra As String) As String
     Try
       If Not entrada Is Nothing AndAlso Not entrada Is DBNull.Value Then
-        Dim res As String = Convert.ToString(entrada)
-        Return res
+        Return Convert.ToString(entrada)
       Else
         Return ""
       End If

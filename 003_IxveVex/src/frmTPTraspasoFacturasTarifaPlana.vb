@@ -372,9 +372,7 @@ Public Class frmTPTraspasoFacturasTarifaPlana
             If Not entrada Is Nothing AndAlso entrada IsNot DBNull.Value Then
                 ' Convert.ToInt32 rounds fractional values to the nearest even integer, so 2.5
                 ' gives 2 and 3.5 gives 4.
-                Dim salida As Integer = Convert.ToInt32(entrada)
-
-                Return salida
+                Return Convert.ToInt32(entrada)
             Else
                 Return 0
             End If
@@ -389,9 +387,7 @@ Public Class frmTPTraspasoFacturasTarifaPlana
 
         Try
             If Not entrada Is Nothing AndAlso entrada IsNot DBNull.Value Then
-                Dim salida As Double = Convert.ToDouble(entrada)
-
-                Return salida
+                Return Convert.ToDouble(entrada)
             Else
                 Return 0
             End If
@@ -406,9 +402,7 @@ Public Class frmTPTraspasoFacturasTarifaPlana
 
         Try
             If Not entrada Is Nothing AndAlso entrada IsNot DBNull.Value Then
-                Dim salida As String = Convert.ToString(entrada)
-
-                Return salida
+                Return Convert.ToString(entrada)
             Else
                 Return ""
             End If
