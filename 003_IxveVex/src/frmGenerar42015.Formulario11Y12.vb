@@ -132,7 +132,7 @@ Partial Public Class frmGenerar42015
                 registro("porcentaje") = r("Propiedad")
 
                 ' Every row reports the year before the run.
-                registro("año") = CInt(Now.Year) - 1
+                registro("año") = Now.Year - 1
 
 
                 ' A non-numeric GIS count leaves _num at 0, so the stored transformer count is
@@ -156,7 +156,7 @@ Partial Public Class frmGenerar42015
             ' Arithmetic binds tighter than &, so the year is subtracted before the file name is
             ' joined. A run in year N writes "_N-1.txt" and replaces any file of that name, since
             ' append is False.
-            Dim sw As New StreamWriter(Datos.AppPath(True) & "\CIR4_2015_11_" & codigoEmpresaR1 & "_" & CInt(Now.Year) - 1 & ".txt", False)
+            Dim sw As New StreamWriter(Datos.AppPath(True) & "\CIR4_2015_11_" & codigoEmpresaR1 & "_" & Now.Year - 1 & ".txt", False)
             ' This write order is the file layout:
             ' nudo;ct;cini;x;y;z;municipio;provincia;tension;tipo;potencia;energia;picoActiva;picoReactiva;salidasUtilizadas;salidasMaximas;COD_DIS;perteneceCompañia;maquinas;año.
             ' Maquinas comes before año here, unlike the table.
@@ -324,7 +324,7 @@ Partial Public Class frmGenerar42015
                     registro("propiedad") = "1"
                 End If
 
-                registro("año") = CInt(Now.Year) - 1
+                registro("año") = Now.Year - 1
 
 
                 dtordenes.Rows.Add(registro)
@@ -332,7 +332,7 @@ Partial Public Class frmGenerar42015
 
             ' The year is subtracted before concatenation. An existing file of the same name is
             ' overwritten.
-            Dim sw As New StreamWriter(Datos.AppPath(True) & "\CIR4_2015_12_" & codigoEmpresaR1 & "_" & CInt(Now.Year) - 1 & ".txt", False)
+            Dim sw As New StreamWriter(Datos.AppPath(True) & "\CIR4_2015_12_" & codigoEmpresaR1 & "_" & Now.Year - 1 & ".txt", False)
             ' The layout is
             ' nudo;ct;cini;maquina;potencia;perdidasvacio;perdidascortocircuito;propiedad;año. The
             ' tension and tipo columns are not written.

@@ -136,7 +136,7 @@ Partial Public Class frmGenerar82022
                         ten = dr("Tension").ToString.Substring(pos - 3, 3)
                         Dim tentr As Double
                         If Double.TryParse(ten, tentr) Then
-                            ten = FormatNumber(CDbl(tentr / 1000), 3)
+                            ten = FormatNumber(tentr / 1000, 3)
                         End If
                     Else
                         ten = dr("Tension")
@@ -146,7 +146,7 @@ Partial Public Class frmGenerar82022
                         End If
                         Dim tentr As Double
                         If Double.TryParse(ten, tentr) Then
-                            ten = FormatNumber(CDbl(tentr / 1000), 3)
+                            ten = FormatNumber(tentr / 1000, 3)
                         End If
                     End If
                 End If

@@ -592,14 +592,14 @@ Partial Public Class frmImportarCierres
                     ' cteI1 = 2 gives 600.
                     If dtLecturas3.Rows(0).Item("P" & CStr(i) & "ActivaActual") >= dtLecturas3.Rows(0).Item("P" & CStr(i) & "ActivaAnterior") Then
                         dtLecturas3.Rows(0).Item("P" & CStr(i) & "ActivaConsumo") = (dtLecturas3.Rows(0).Item("P" & CStr(i) & "ActivaActual") -
-                            dtLecturas3.Rows(0).Item("P" & CStr(i) & "ActivaAnterior")) * CInt(cteI1)
+                            dtLecturas3.Rows(0).Item("P" & CStr(i) & "ActivaAnterior")) * cteI1
                     Else
                         ' A lower Actual than Anterior is taken as a counter rollover at 10^nccI1.
                         ' For example, with nccI1 = 5, Anterior 99990 and Actual 20 give (100000 -
                         ' 99990 + 20) = 30, times cteI1. The default of 10 digits applies when
                         ' ABONADOS gives no value.
-                        dtLecturas3.Rows(0).Item("P" & CStr(i) & "ActivaConsumo") = (10 ^ CInt(nccI1) - dtLecturas3.Rows(0).Item("P" & CStr(i) & "ActivaAnterior") + _
-                            dtLecturas3.Rows(0).Item("P" & CStr(i) & "ActivaActual")) * CInt(cteI1)
+                        dtLecturas3.Rows(0).Item("P" & CStr(i) & "ActivaConsumo") = (10 ^ nccI1 - dtLecturas3.Rows(0).Item("P" & CStr(i) & "ActivaAnterior") + _
+                            dtLecturas3.Rows(0).Item("P" & CStr(i) & "ActivaActual")) * cteI1
                     End If
                 Else
                     dtLecturas3.Rows(0).Item("P" & CStr(i) & "ActivaConsumo") = 0
@@ -610,19 +610,19 @@ Partial Public Class frmImportarCierres
                     End If
                     If dtLecturas3.Rows(0).Item("P" & CStr(i) & "SalidaActual") >= dtLecturas3.Rows(0).Item("P" & CStr(i) & "SalidaAnterior") Then
                         dtLecturas3.Rows(0).Item("P" & CStr(i) & "SalidaConsumo") = (dtLecturas3.Rows(0).Item("P" & CStr(i) & "SalidaActual") -
-                            dtLecturas3.Rows(0).Item("P" & CStr(i) & "SalidaAnterior")) * CInt(cteI1)
+                            dtLecturas3.Rows(0).Item("P" & CStr(i) & "SalidaAnterior")) * cteI1
                         ' ExcedenteP<i> always receives the same value as P<i>SalidaConsumo, in
                         ' every branch, including the 0 branch.
                         dtLecturas3.Rows(0).Item("ExcedenteP" & CStr(i)) = (dtLecturas3.Rows(0).Item("P" & CStr(i) & "SalidaActual") -
-                            dtLecturas3.Rows(0).Item("P" & CStr(i) & "SalidaAnterior")) * CInt(cteI1)
+                            dtLecturas3.Rows(0).Item("P" & CStr(i) & "SalidaAnterior")) * cteI1
                     Else
                         ' Exported energy uses the active multiplier and the active digit count
                         ' (cteI1, nccI1), not the reactive ones. Rollover works as for active
                         ' energy.
-                        dtLecturas3.Rows(0).Item("P" & CStr(i) & "SalidaConsumo") = (10 ^ CInt(nccI1) - dtLecturas3.Rows(0).Item("P" & CStr(i) & "SalidaAnterior") + _
-                            dtLecturas3.Rows(0).Item("P" & CStr(i) & "SalidaActual")) * CInt(cteI1)
-                        dtLecturas3.Rows(0).Item("ExcedenteP" & CStr(i)) = (10 ^ CInt(nccI1) - dtLecturas3.Rows(0).Item("P" & CStr(i) & "SalidaAnterior") + _
-                            dtLecturas3.Rows(0).Item("P" & CStr(i) & "SalidaActual")) * CInt(cteI1)
+                        dtLecturas3.Rows(0).Item("P" & CStr(i) & "SalidaConsumo") = (10 ^ nccI1 - dtLecturas3.Rows(0).Item("P" & CStr(i) & "SalidaAnterior") + _
+                            dtLecturas3.Rows(0).Item("P" & CStr(i) & "SalidaActual")) * cteI1
+                        dtLecturas3.Rows(0).Item("ExcedenteP" & CStr(i)) = (10 ^ nccI1 - dtLecturas3.Rows(0).Item("P" & CStr(i) & "SalidaAnterior") + _
+                            dtLecturas3.Rows(0).Item("P" & CStr(i) & "SalidaActual")) * cteI1
                     End If
                 Else
                     dtLecturas3.Rows(0).Item("P" & CStr(i) & "SalidaConsumo") = 0
@@ -637,13 +637,13 @@ Partial Public Class frmImportarCierres
                     End If
                     If dtLecturas3.Rows(0).Item("P" & CStr(i) & "ReactivaActual") >= dtLecturas3.Rows(0).Item("P" & CStr(i) & "ReactivaAnterior") Then
                         dtLecturas3.Rows(0).Item("P" & CStr(i) & "ReactivaConsumo") = (dtLecturas3.Rows(0).Item("P" & CStr(i) & "ReactivaActual") -
-                            dtLecturas3.Rows(0).Item("P" & CStr(i) & "ReactivaAnterior")) * CInt(cteR1)
+                            dtLecturas3.Rows(0).Item("P" & CStr(i) & "ReactivaAnterior")) * cteR1
                     Else
                         ' Reactive rollover uses the reactive digit count nccR1 and the reactive
                         ' multiplier cteR1. For example, nccR1 = 6, Anterior 999900 and Actual 50
                         ' give 150, times cteR1.
-                        dtLecturas3.Rows(0).Item("P" & CStr(i) & "ReactivaConsumo") = (10 ^ CInt(nccR1) - dtLecturas3.Rows(0).Item("P" & CStr(i) & "ReactivaAnterior") + _
-                                dtLecturas3.Rows(0).Item("P" & CStr(i) & "ReactivaActual")) * CInt(cteR1)
+                        dtLecturas3.Rows(0).Item("P" & CStr(i) & "ReactivaConsumo") = (10 ^ nccR1 - dtLecturas3.Rows(0).Item("P" & CStr(i) & "ReactivaAnterior") + _
+                                dtLecturas3.Rows(0).Item("P" & CStr(i) & "ReactivaActual")) * cteR1
                     End If
                 Else
                     dtLecturas3.Rows(0).Item("P" & CStr(i) & "ReactivaConsumo") = 0

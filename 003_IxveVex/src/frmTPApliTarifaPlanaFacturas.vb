@@ -350,12 +350,12 @@ Err_Renamed:
                     dr.Item("DeduccionTarifaPlana") = DBNull.Value
                 Else
                     'bIMPONIBLEREAL
-                    Dim dMaxBaseActual As Double = ParseBD(drX(0).Item("Importe"), CDbl(0.1))
-                    Dim dMaxBaseOrigen As Double = ParseBD(dr.Item("BaseImponible"), CDbl(0.1))
+                    Dim dMaxBaseActual As Double = ParseBD(drX(0).Item("Importe"), 0.1)
+                    Dim dMaxBaseOrigen As Double = ParseBD(dr.Item("BaseImponible"), 0.1)
                     Dim dDeduccion As Double = dMaxBaseActual - dMaxBaseOrigen
                     ' Iva comes from isnull(RG.iva1,0), so an invoice without a rate gets 0 VAT on
                     ' the flat base.
-                    Dim dImpIVA As Double = dMaxBaseActual * ParseBD(dr.Item("Iva") / 100, CDbl(0.1))
+                    Dim dImpIVA As Double = dMaxBaseActual * ParseBD(dr.Item("Iva") / 100, 0.1)
                     Dim dMaxBaseActualConIva As Double = dMaxBaseActual + dImpIVA
 
                     ' BaseImponible keeps the original base and only BaseImponibleFacturada gets
@@ -380,13 +380,13 @@ Err_Renamed:
             Dim SumRecibo As Double = 0
             Dim SumRActual As Double = 0
             For Each dr In dtDatos.Rows
-                SumBase += ParseBD(dr.Item("BaseImponible"), CDbl(0.1))
-                SumDed += ParseBD(dr.Item("DeduccionTarifaPlana"), CDbl(0.1))
-                SumFac += ParseBD(dr.Item("BaseImponibleFacturada"), CDbl(0.1))
-                SumIVA += ParseBD(dr.Item("ImporteIVA"), CDbl(0.1))
-                SumTotal += ParseBD(dr.Item("Importe"), CDbl(0.1))
-                SumRecibo += ParseBD(dr.Item("Recibo"), CDbl(0.1))
-                SumRActual += ParseBD(dr.Item("RActual"), CDbl(0.1))
+                SumBase += ParseBD(dr.Item("BaseImponible"), 0.1)
+                SumDed += ParseBD(dr.Item("DeduccionTarifaPlana"), 0.1)
+                SumFac += ParseBD(dr.Item("BaseImponibleFacturada"), 0.1)
+                SumIVA += ParseBD(dr.Item("ImporteIVA"), 0.1)
+                SumTotal += ParseBD(dr.Item("Importe"), 0.1)
+                SumRecibo += ParseBD(dr.Item("Recibo"), 0.1)
+                SumRActual += ParseBD(dr.Item("RActual"), 0.1)
             Next
             ' Zero totals show as empty text. The report receives these texts as they appear.
             txtSumaBase.Text = IIf(SumBase <> 0, SumBase.ToString("N"), "")
@@ -905,9 +905,9 @@ Err_Renamed:
                     cmd.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa
                     cmd.Parameters.Add("@CodAbonado", SqlDbType.Int).Value = ParseBD(dr.Item("CodAbonado"))
                     cmd.Parameters.Add("@NumFactura", SqlDbType.Int).Value = ParseBD(dr.Item("NumFactura"))
-                    cmd.Parameters.Add("@BaseImponible", SqlDbType.Float).Value = ParseBD(dr.Item("BaseImponibleFacturada"), CDbl(0.1))
-                    cmd.Parameters.Add("@ImporteIVA", SqlDbType.Float).Value = ParseBD(dr.Item("ImporteIVA"), CDbl(0.1))
-                    cmd.Parameters.Add("@Importe", SqlDbType.Float).Value = ParseBD(dr.Item("Importe"), CDbl(0.1))
+                    cmd.Parameters.Add("@BaseImponible", SqlDbType.Float).Value = ParseBD(dr.Item("BaseImponibleFacturada"), 0.1)
+                    cmd.Parameters.Add("@ImporteIVA", SqlDbType.Float).Value = ParseBD(dr.Item("ImporteIVA"), 0.1)
+                    cmd.Parameters.Add("@Importe", SqlDbType.Float).Value = ParseBD(dr.Item("Importe"), 0.1)
                     cmd.ExecuteNonQuery()
 
                     'modificamos factura peaje
@@ -920,9 +920,9 @@ Err_Renamed:
                     cmd.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa
                     cmd.Parameters.Add("@CodAbonado", SqlDbType.Int).Value = ParseBD(dr.Item("CodAbonado"))
                     cmd.Parameters.Add("@NumFactura", SqlDbType.Int).Value = ParseBD(dr.Item("NumFactura"))
-                    cmd.Parameters.Add("@BaseImponible", SqlDbType.Float).Value = ParseBD(dr.Item("BaseImponibleFacturada"), CDbl(0.1))
-                    cmd.Parameters.Add("@ImporteIVA", SqlDbType.Float).Value = ParseBD(dr.Item("ImporteIVA"), CDbl(0.1))
-                    cmd.Parameters.Add("@Importe", SqlDbType.Float).Value = ParseBD(dr.Item("Importe"), CDbl(0.1))
+                    cmd.Parameters.Add("@BaseImponible", SqlDbType.Float).Value = ParseBD(dr.Item("BaseImponibleFacturada"), 0.1)
+                    cmd.Parameters.Add("@ImporteIVA", SqlDbType.Float).Value = ParseBD(dr.Item("ImporteIVA"), 0.1)
+                    cmd.Parameters.Add("@Importe", SqlDbType.Float).Value = ParseBD(dr.Item("Importe"), 0.1)
                     cmd.ExecuteNonQuery()
 
                     'linea de factura adicional
@@ -955,10 +955,10 @@ Err_Renamed:
                     cmd.Parameters.Add("@CodigoBiblioteca", SqlDbType.Int).Value = 500
                     cmd.Parameters.Add("@Descripcion", SqlDbType.NVarChar).Value = "Aplicacion de Tarifa Plana"
                     cmd.Parameters.Add("@Cantidad", SqlDbType.Int).Value = 1
-                    cmd.Parameters.Add("@PrecioUnitario", SqlDbType.Float).Value = ParseBD(dr.Item("DeduccionTarifaPlana"), CDbl(0.1))
+                    cmd.Parameters.Add("@PrecioUnitario", SqlDbType.Float).Value = ParseBD(dr.Item("DeduccionTarifaPlana"), 0.1)
                     ' The deduction goes in with quantity 1 as both unit price and amount, so the
                     ' line carries the same sign as DeduccionTarifaPlana.
-                    cmd.Parameters.Add("@Importe", SqlDbType.Float).Value = ParseBD(dr.Item("DeduccionTarifaPlana"), CDbl(0.1))
+                    cmd.Parameters.Add("@Importe", SqlDbType.Float).Value = ParseBD(dr.Item("DeduccionTarifaPlana"), 0.1)
                     cmd.Parameters.Add("@FacturaIncluida", SqlDbType.Int).Value = ParseBD(dr.Item("NumFactura"))
                     cmd.ExecuteNonQuery()
 
@@ -992,8 +992,8 @@ Err_Renamed:
                     cmd.Parameters.Add("@CodigoBiblioteca", SqlDbType.Int).Value = 500
                     cmd.Parameters.Add("@Descripcion", SqlDbType.NVarChar).Value = "Aplicacion de Tarifa Plana"
                     cmd.Parameters.Add("@Cantidad", SqlDbType.Int).Value = 1
-                    cmd.Parameters.Add("@PrecioUnitario", SqlDbType.Float).Value = ParseBD(dr.Item("DeduccionTarifaPlana"), CDbl(0.1))
-                    cmd.Parameters.Add("@Importe", SqlDbType.Float).Value = ParseBD(dr.Item("DeduccionTarifaPlana"), CDbl(0.1))
+                    cmd.Parameters.Add("@PrecioUnitario", SqlDbType.Float).Value = ParseBD(dr.Item("DeduccionTarifaPlana"), 0.1)
+                    cmd.Parameters.Add("@Importe", SqlDbType.Float).Value = ParseBD(dr.Item("DeduccionTarifaPlana"), 0.1)
                     cmd.Parameters.Add("@TipoPeriodo", SqlDbType.NVarChar).Value = dr.Item("TipoPeriodo").ToString
                     cmd.Parameters.Add("@AM", SqlDbType.NVarChar).Value = dr.Item("AM").ToString
                     cmd.ExecuteNonQuery()
@@ -1051,31 +1051,31 @@ Err_Renamed:
                 cmd.Parameters.Add("@CUPS", SqlDbType.NVarChar).Value = ParseBD(drRec.Item("CUPS"), "")
                 cmd.Parameters.Add("@Tipo", SqlDbType.NVarChar).Value = ParseBD(dr.Item("Tipo"), "")
                 cmd.Parameters.Add("@Aplicacion", SqlDbType.NVarChar).Value = ParseBD(dr.Item("Aplicacion"), "")
-                cmd.Parameters.Add("@BaseImponibleReal", SqlDbType.Float).Value = ParseBD(dr.Item("BaseImponible"), CDbl(0.1))
-                cmd.Parameters.Add("@PorcIVAOrigen", SqlDbType.Float).Value = ParseBD(drRec.Item("IVA1"), CDbl(0.1))
-                cmd.Parameters.Add("@ImporteIVAOrigen", SqlDbType.Float).Value = ParseBD(drRec.Item("ImporteIVA"), CDbl(0.1))
-                cmd.Parameters.Add("@DeduccionTarifaPlana", SqlDbType.Float).Value = ParseBD(dr.Item("DeduccionTarifaPlana"), CDbl(0.1))
+                cmd.Parameters.Add("@BaseImponibleReal", SqlDbType.Float).Value = ParseBD(dr.Item("BaseImponible"), 0.1)
+                cmd.Parameters.Add("@PorcIVAOrigen", SqlDbType.Float).Value = ParseBD(drRec.Item("IVA1"), 0.1)
+                cmd.Parameters.Add("@ImporteIVAOrigen", SqlDbType.Float).Value = ParseBD(drRec.Item("ImporteIVA"), 0.1)
+                cmd.Parameters.Add("@DeduccionTarifaPlana", SqlDbType.Float).Value = ParseBD(dr.Item("DeduccionTarifaPlana"), 0.1)
                 ' Rows that are not "BI" store null for the billed base, VAT percentage and VAT
                 ' amount, since those were not changed.
                 If dr.Item("Aplicacion") = "BI" Then
-                    cmd.Parameters.Add("@BaseImponibleFacturada", SqlDbType.Float).Value = ParseBD(dr.Item("BaseImponibleFacturada"), CDbl(0.1))
-                    cmd.Parameters.Add("@PorcIVA", SqlDbType.Float).Value = ParseBD(drRec.Item("IVA1"), CDbl(0.1))
-                    cmd.Parameters.Add("@ImporteIVA", SqlDbType.Float).Value = ParseBD(dr.Item("ImporteIVA"), CDbl(0.1))
+                    cmd.Parameters.Add("@BaseImponibleFacturada", SqlDbType.Float).Value = ParseBD(dr.Item("BaseImponibleFacturada"), 0.1)
+                    cmd.Parameters.Add("@PorcIVA", SqlDbType.Float).Value = ParseBD(drRec.Item("IVA1"), 0.1)
+                    cmd.Parameters.Add("@ImporteIVA", SqlDbType.Float).Value = ParseBD(dr.Item("ImporteIVA"), 0.1)
                 Else
                     cmd.Parameters.Add("@BaseImponibleFacturada", SqlDbType.Float).Value = DBNull.Value
                     cmd.Parameters.Add("@PorcIVA", SqlDbType.Float).Value = DBNull.Value
                     cmd.Parameters.Add("@ImporteIVA", SqlDbType.Float).Value = DBNull.Value
                 End If
-                cmd.Parameters.Add("@ImporteFactura", SqlDbType.Float).Value = ParseBD(dr.Item("Importe"), CDbl(0.1))
-                cmd.Parameters.Add("@ImporteReciboOrigen", SqlDbType.Float).Value = ParseBD(dr.Item("Recibo"), CDbl(0.1))
-                cmd.Parameters.Add("@ImporteReciboActual", SqlDbType.Float).Value = ParseBD(dr.Item("RActual"), CDbl(0.1))
+                cmd.Parameters.Add("@ImporteFactura", SqlDbType.Float).Value = ParseBD(dr.Item("Importe"), 0.1)
+                cmd.Parameters.Add("@ImporteReciboOrigen", SqlDbType.Float).Value = ParseBD(dr.Item("Recibo"), 0.1)
+                cmd.Parameters.Add("@ImporteReciboActual", SqlDbType.Float).Value = ParseBD(dr.Item("RActual"), 0.1)
                 ' Consumption is the sum of the six period totals; a null period counts as 0.
-                cmd.Parameters.Add("@kWhConsumido", SqlDbType.Float).Value = ParseBD(drFact.Item("TotConsumoP1"), CDbl(0.1)) +
-                    ParseBD(drFact.Item("TotConsumoP2"), CDbl(0.1)) +
-                    ParseBD(drFact.Item("TotConsumoP3"), CDbl(0.1)) +
-                    ParseBD(drFact.Item("TotConsumoP4"), CDbl(0.1)) +
-                    ParseBD(drFact.Item("TotConsumoP5"), CDbl(0.1)) +
-                    ParseBD(drFact.Item("TotConsumoP6"), CDbl(0.1))
+                cmd.Parameters.Add("@kWhConsumido", SqlDbType.Float).Value = ParseBD(drFact.Item("TotConsumoP1"), 0.1) +
+                    ParseBD(drFact.Item("TotConsumoP2"), 0.1) +
+                    ParseBD(drFact.Item("TotConsumoP3"), 0.1) +
+                    ParseBD(drFact.Item("TotConsumoP4"), 0.1) +
+                    ParseBD(drFact.Item("TotConsumoP5"), 0.1) +
+                    ParseBD(drFact.Item("TotConsumoP6"), 0.1)
                 cmd.ExecuteNonQuery()
 
                 'modificamos el importe en el recibo
@@ -1088,7 +1088,7 @@ Err_Renamed:
                 cmd.Parameters.Add("@Cliente", SqlDbType.Int).Value = ParseBD(dr.Item("CodAbonado"))
                 cmd.Parameters.Add("@Factura", SqlDbType.Int).Value = ParseBD(dr.Item("NumFactura"))
                 ' IMPORTE and IMPORTE_EUROS both receive RActual.
-                cmd.Parameters.Add("@Importe", SqlDbType.Float).Value = ParseBD(dr.Item("RActual"), CDbl(0.1))
+                cmd.Parameters.Add("@Importe", SqlDbType.Float).Value = ParseBD(dr.Item("RActual"), 0.1)
                 cmd.ExecuteNonQuery()
             Next
 

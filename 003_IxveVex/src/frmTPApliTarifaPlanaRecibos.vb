@@ -162,7 +162,7 @@ Public Class frmTPApliTarifaPlanaRecibos
                 End If
             Else
                 ' An empty box resets Fecha1 to the default DateTime value.
-                If CDate(Fecha1) <> CDate("01/01/0001") Then Fecha1 = CDate("01/01/0001")
+                If Fecha1 <> CDate("01/01/0001") Then Fecha1 = CDate("01/01/0001")
             End If
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Welnerio")
@@ -184,7 +184,7 @@ Public Class frmTPApliTarifaPlanaRecibos
                     TxtHasta.SelectionLength = TxtHasta.Text.Length
                 End If
             Else
-                If CDate(Fecha2) <> CDate("01/01/0001") Then Fecha2 = CDate("01/01/0001")
+                If Fecha2 <> CDate("01/01/0001") Then Fecha2 = CDate("01/01/0001")
             End If
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Welnerio")
