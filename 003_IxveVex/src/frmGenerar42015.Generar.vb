@@ -111,8 +111,8 @@ error1:
             da.Fill(dt)
             'Aqui comprobamos que el DataTable no esta vacio.
             If dt.Rows.Count = 0 Then
-                ' 48 is the exclamation icon; no file is written in this case.
-                MsgBox("Formulario 0 - No hay datos para procesar Fichero.", 48)
+                ' No file is written in this case.
+                MsgBox("Formulario 0 - No hay datos para procesar Fichero.", MsgBoxStyle.Exclamation)
                 Exit Sub
             End If
             'Aqui creamos el fichero.

@@ -513,18 +513,18 @@ err_primero:
     End Function
 
     ''' <summary>
-    ''' 40 and 38 are the Down and Up arrow keys. With the list open they move its selection within
+    ''' With the list open the Down and Up arrow keys move its selection within
     ''' its bounds. With the list closed, only an arrow key opens it.
     ''' </summary>
     Private Sub txtCod_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtCod.KeyDown
         If GridBuscar.Visible = True Then
-            If e.KeyCode = 40 Then
+            If e.KeyCode = Keys.Down Then
                 If GridBuscar.Row < GridBuscar.RowCount - 1 Then GridBuscar.Row += 1
-            ElseIf e.KeyCode = 38 Then
+            ElseIf e.KeyCode = Keys.Up Then
                 If GridBuscar.Row > 0 Then GridBuscar.Row -= 1
             End If
         Else
-            If e.KeyCode <> 40 And e.KeyCode <> 38 Then Exit Sub
+            If e.KeyCode <> Keys.Down And e.KeyCode <> Keys.Up Then Exit Sub
             If txtCod.Text.Trim <> "" Then
                 ' Codes are matched as text containing the typed digits, so typing 12 also matches
                 ' 112 and 1205. Integer.Parse drops leading zeros, so "007" searches for 7.
@@ -613,10 +613,10 @@ err_primero:
 
     Private Sub TxtNombre_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TxtNombre.KeyDown
         If GridBuscar.Visible = True Then
-            If e.KeyCode = 40 Then
+            If e.KeyCode = Keys.Down Then
                 If GridBuscar.Row < GridBuscar.RowCount - 1 Then GridBuscar.Row = GridBuscar.Row + 1
             End If
-            If e.KeyCode = 38 Then
+            If e.KeyCode = Keys.Up Then
                 If GridBuscar.Row > 0 Then GridBuscar.Row = GridBuscar.Row - 1
             End If
         Else

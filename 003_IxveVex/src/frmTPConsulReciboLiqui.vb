@@ -478,14 +478,14 @@ ERR:
     End Function
     Private Sub txtCod_KeyDown(sender As Object, e As KeyEventArgs) Handles txtCod.KeyDown
         If GridBuscar.Visible Then
-            ' Key codes 40 and 38 are Down and Up. They move the highlighted row in the lookup
+            ' Down and Up move the highlighted row in the lookup
             ' list while the focus stays in the text box.
-            If e.KeyCode = 40 Then
+            If e.KeyCode = Keys.Down Then
                 If GridBuscar.Row < GridBuscar.RowCount - 1 Then
                     GridBuscar.Row = GridBuscar.Row + 1
                 End If
             End If
-            If e.KeyCode = 38 Then
+            If e.KeyCode = Keys.Up Then
                 If GridBuscar.Row > 0 Then
                     GridBuscar.Row = GridBuscar.Row - 1
                 End If
@@ -602,12 +602,12 @@ ERR:
     End Sub
     Private Sub TxtNombre_KeyDown(sender As Object, e As KeyEventArgs) Handles TxtNombre.KeyDown
         If GridBuscar.Visible Then
-            If e.KeyCode = 40 Then
+            If e.KeyCode = Keys.Down Then
                 If GridBuscar.Row < GridBuscar.RowCount - 1 Then
                     GridBuscar.Row = GridBuscar.Row + 1
                 End If
             End If
-            If e.KeyCode = 38 Then
+            If e.KeyCode = Keys.Up Then
                 If GridBuscar.Row > 0 Then
                     GridBuscar.Row = GridBuscar.Row - 1
                 End If
