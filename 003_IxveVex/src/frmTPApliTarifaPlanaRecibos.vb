@@ -162,7 +162,7 @@ Public Class frmTPApliTarifaPlanaRecibos
                 End If
             Else
                 ' An empty box resets Fecha1 to the default DateTime value.
-                If CDate(Fecha1) <> CDate("01/01/0001") Then Fecha1 = CDate("01/01/0001")
+                If Fecha1 <> CDate("01/01/0001") Then Fecha1 = CDate("01/01/0001")
             End If
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Welnerio")
@@ -184,7 +184,7 @@ Public Class frmTPApliTarifaPlanaRecibos
                     TxtHasta.SelectionLength = TxtHasta.Text.Length
                 End If
             Else
-                If CDate(Fecha2) <> CDate("01/01/0001") Then Fecha2 = CDate("01/01/0001")
+                If Fecha2 <> CDate("01/01/0001") Then Fecha2 = CDate("01/01/0001")
             End If
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Welnerio")
@@ -650,8 +650,7 @@ Public Class frmTPApliTarifaPlanaRecibos
     Private Function ParseBD(ByVal entrada As Object) As Integer
         Try
             If (Not entrada Is Nothing) AndAlso (Not entrada Is DBNull.Value) Then
-                Dim valor As Integer = Convert.ToInt32(entrada)
-                Return valor
+                Return Convert.ToInt32(entrada)
             Else
                 Return 0
             End If
@@ -663,8 +662,7 @@ Public Class frmTPApliTarifaPlanaRecibos
     Private Function ParseBD(ByVal entrada As Object, ByVal muestra As Double) As Double
         Try
             If (Not entrada Is Nothing) AndAlso (Not entrada Is DBNull.Value) Then
-                Dim valor As Double = Convert.ToDouble(entrada)
-                Return valor
+                Return Convert.ToDouble(entrada)
             Else
                 Return 0.0
             End If
@@ -675,8 +673,7 @@ Public Class frmTPApliTarifaPlanaRecibos
     Private Function ParseBD(ByVal entrada As Object, ByVal muestra As String) As String
         Try
             If (Not entrada Is Nothing) AndAlso (Not entrada Is DBNull.Value) Then
-                Dim valor As String = Convert.ToString(entrada)
-                Return valor
+                Return Convert.ToString(entrada)
             Else
                 Return ""
             End If

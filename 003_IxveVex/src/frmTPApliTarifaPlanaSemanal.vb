@@ -416,7 +416,6 @@ err_primero:
     ''' 3145 - 3140 = 5 and the result is 3.15.
     ''' </summary>
     Private Function RedondeoLegal(Numero As Double) As Double
-        Dim rtn As Double
         Dim Sep As String
         Dim A1 As Double
         Dim A2 As Integer
@@ -430,9 +429,7 @@ err_primero:
             A1 = A1 + 0.01
         End If
 
-        rtn = A1
-
-        Return rtn
+        Return A1
     End Function
 
     ''' <summary>
@@ -506,28 +503,28 @@ err_primero:
             End If
         End If
 
-        Dim asdf As String = ""
-        If T1 Then asdf &= " OR Periodo = '1T'"
-        If T2 Then asdf &= " OR Periodo = '2T'"
-        If T3 Then asdf &= " OR Periodo = '3T'"
-        If T4 Then asdf &= " OR Periodo = '4T'"
+        Dim condicionTrimestres As String = ""
+        If T1 Then condicionTrimestres &= " OR Periodo = '1T'"
+        If T2 Then condicionTrimestres &= " OR Periodo = '2T'"
+        If T3 Then condicionTrimestres &= " OR Periodo = '3T'"
+        If T4 Then condicionTrimestres &= " OR Periodo = '4T'"
 
-        Return asdf
+        Return condicionTrimestres
     End Function
 
     ''' <summary>
-    ''' 40 and 38 are the Down and Up arrow keys. With the list open they move its selection within
+    ''' With the list open the Down and Up arrow keys move its selection within
     ''' its bounds. With the list closed, only an arrow key opens it.
     ''' </summary>
     Private Sub txtCod_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtCod.KeyDown
         If GridBuscar.Visible = True Then
-            If e.KeyCode = 40 Then
+            If e.KeyCode = Keys.Down Then
                 If GridBuscar.Row < GridBuscar.RowCount - 1 Then GridBuscar.Row += 1
-            ElseIf e.KeyCode = 38 Then
+            ElseIf e.KeyCode = Keys.Up Then
                 If GridBuscar.Row > 0 Then GridBuscar.Row -= 1
             End If
         Else
-            If e.KeyCode <> 40 And e.KeyCode <> 38 Then Exit Sub
+            If e.KeyCode <> Keys.Down And e.KeyCode <> Keys.Up Then Exit Sub
             If txtCod.Text.Trim <> "" Then
                 ' Codes are matched as text containing the typed digits, so typing 12 also matches
                 ' 112 and 1205. Integer.Parse drops leading zeros, so "007" searches for 7.
@@ -616,10 +613,10 @@ err_primero:
 
     Private Sub TxtNombre_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TxtNombre.KeyDown
         If GridBuscar.Visible = True Then
-            If e.KeyCode = 40 Then
+            If e.KeyCode = Keys.Down Then
                 If GridBuscar.Row < GridBuscar.RowCount - 1 Then GridBuscar.Row = GridBuscar.Row + 1
             End If
-            If e.KeyCode = 38 Then
+            If e.KeyCode = Keys.Up Then
                 If GridBuscar.Row > 0 Then GridBuscar.Row = GridBuscar.Row - 1
             End If
         Else
@@ -780,8 +777,7 @@ err_primero:
     Private Function ParseBD(ByVal entrada As Object) As Integer
         Try
             If entrada IsNot Nothing AndAlso entrada IsNot DBNull.Value Then
-                Dim salida As Integer = Convert.ToInt32(entrada)
-                Return salida
+                Return Convert.ToInt32(entrada)
             End If
             Return 0
         Catch ex As Exception
@@ -796,8 +792,7 @@ err_primero:
     Private Function ParseBD(ByVal entrada As Object, ByVal muestra As Double) As Double
         Try
             If entrada IsNot Nothing AndAlso entrada IsNot DBNull.Value Then
-                Dim salida As Double = Convert.ToDouble(entrada)
-                Return salida
+                Return Convert.ToDouble(entrada)
             End If
             Return 0
         Catch ex As Exception
@@ -811,8 +806,7 @@ err_primero:
     Private Function ParseBD(ByVal entrada As Object, ByVal muestra As String) As String
         Try
             If entrada IsNot Nothing AndAlso entrada IsNot DBNull.Value Then
-                Dim salida As String = Convert.ToString(entrada)
-                Return salida
+                Return Convert.ToString(entrada)
             End If
             Return ""
         Catch ex As Exception
