@@ -9,7 +9,7 @@ Imports IxveVex.FacturacionV3
 Partial Public Class FacturasXmlV3
     Inherits System.Windows.Forms.Form
 
-    Private Sub GrabarLecturasIniciales(dV3atos As System.Data.DataTable, NombreFichero As String, ByVal CUPS As String)
+    Private Sub GrabarLecturasIniciales(dtDatos As System.Data.DataTable, NombreFichero As String, ByVal CUPS As String)
         ' Any failing statement is reported through Error1 and then skipped by Resume Next, so the
         ' remaining steps still run and a partly filled row can still be inserted.
         On Error GoTo Error1
@@ -20,14 +20,14 @@ Partial Public Class FacturasXmlV3
                                                " and codabonado=@codabonado", db)
         ' Only the first row of the table is read. An empty table ends in the error handler rather
         ' than an insert.
-        comando.Parameters.AddWithValue("@codabonado", dV3atos(0)("CodAbonado"))
+        comando.Parameters.AddWithValue("@codabonado", dtDatos(0)("CodAbonado"))
         comando.ExecuteNonQuery()
 
         ' After the delete this select returns no rows. It is used for its schema, so the command
         ' builder can produce the insert that adaptador.Update runs.
         Dim Comando2 = New SqlClient.SqlCommand("select * from [lecturas iniciales] where empresa=" & CodigoEmpresa &
                                                 " and codabonado=@codabonado", db)
-        Comando2.Parameters.AddWithValue("@codabonado", dV3atos(0)("CodAbonado"))
+        Comando2.Parameters.AddWithValue("@codabonado", dtDatos(0)("CodAbonado"))
         Dim adaptador As New SqlClient.SqlDataAdapter(Comando2)
         Dim cb As New SqlClient.SqlCommandBuilder(adaptador)
         Dim dt As New DataTable
@@ -35,10 +35,10 @@ Partial Public Class FacturasXmlV3
         Dim fila As DataRow
         fila = dt.NewRow
         fila("Empresa") = CodigoEmpresa
-        fila("codabonado") = dV3atos(0)("CodAbonado")
+        fila("codabonado") = dtDatos(0)("CodAbonado")
 
-        If Not dV3atos(0)("FechaLecturaAnt") Is Nothing Then
-            fila("FechaLectura") = dV3atos(0)("FechaLecturaAnt")
+        If Not dtDatos(0)("FechaLecturaAnt") Is Nothing Then
+            fila("FechaLectura") = dtDatos(0)("FechaLecturaAnt")
         End If
 
         ' Every period column starts at 0, so any reading missing from the input is saved as 0.
@@ -50,18 +50,18 @@ Partial Public Class FacturasXmlV3
         Next
         fila("ReactivaCapacitivaP6") = 0
         For a = 1 To 6
-            If Not dV3atos(0)("P" & a & "ActivaAnterior") Is Nothing Then
-                fila("ActivaP" & a & "") = dV3atos(0)("P" & a & "ActivaAnterior")
+            If Not dtDatos(0)("P" & a & "ActivaAnterior") Is Nothing Then
+                fila("ActivaP" & a & "") = dtDatos(0)("P" & a & "ActivaAnterior")
             End If
 
-            If Not dV3atos(0)("P" & a & "ReactivaAnterior") Is Nothing Then
-                fila("ReactivaP" & a & "") = dV3atos(0)("P" & a & "ReactivaAnterior")
+            If Not dtDatos(0)("P" & a & "ReactivaAnterior") Is Nothing Then
+                fila("ReactivaP" & a & "") = dtDatos(0)("P" & a & "ReactivaAnterior")
             End If
         Next
 
 
-        If Not dV3atos(0)("P6ReActivaCapacitivaAnterior") Is Nothing Then
-            fila("ReactivaCapacitivaP6") = dV3atos(0)("P6ReActivaCapacitivaAnterior")
+        If Not dtDatos(0)("P6ReActivaCapacitivaAnterior") Is Nothing Then
+            fila("ReactivaCapacitivaP6") = dtDatos(0)("P6ReActivaCapacitivaAnterior")
         End If
 
         dt.Rows.Add(fila)
@@ -78,19 +78,19 @@ Error1:
         Resume Next
     End Sub
 
-    Private Sub GrabarLecturasIniciales2Lecturas(dV3atos As System.Data.DataTable, NombreFichero As String, ByVal CUPS As String, ByVal Lectura As Long)
+    Private Sub GrabarLecturasIniciales2Lecturas(dtDatos As System.Data.DataTable, NombreFichero As String, ByVal CUPS As String, ByVal Lectura As Long)
         On Error GoTo Error1
         Dim a As Long
         Dim comando = New SqlClient.SqlCommand("delete from [lecturas iniciales] where empresa=" & CodigoEmpresa &
                                                " and codabonado=@codabonado", db)
         ' Same as GrabarLecturasIniciales, but the row is chosen by Lectura, a zero-based index
         ' into the table.
-        comando.Parameters.AddWithValue("@codabonado", dV3atos(Lectura)("CodAbonado"))
+        comando.Parameters.AddWithValue("@codabonado", dtDatos(Lectura)("CodAbonado"))
         comando.ExecuteNonQuery()
 
         Dim Comando2 = New SqlClient.SqlCommand("select * from [lecturas iniciales] where empresa=" & CodigoEmpresa &
                                                 " and codabonado=@codabonado", db)
-        Comando2.Parameters.AddWithValue("@codabonado", dV3atos(Lectura)("CodAbonado"))
+        Comando2.Parameters.AddWithValue("@codabonado", dtDatos(Lectura)("CodAbonado"))
         Dim adaptador As New SqlClient.SqlDataAdapter(Comando2)
         Dim cb As New SqlClient.SqlCommandBuilder(adaptador)
         Dim dt As New DataTable
@@ -98,10 +98,10 @@ Error1:
         Dim fila As DataRow
         fila = dt.NewRow
         fila("Empresa") = CodigoEmpresa
-        fila("codabonado") = dV3atos(Lectura)("CodAbonado")
+        fila("codabonado") = dtDatos(Lectura)("CodAbonado")
 
-        If Not dV3atos(Lectura)("FechaLecturaAnt") Is Nothing Then
-            fila("FechaLectura") = dV3atos(Lectura)("FechaLecturaAnt")
+        If Not dtDatos(Lectura)("FechaLecturaAnt") Is Nothing Then
+            fila("FechaLectura") = dtDatos(Lectura)("FechaLecturaAnt")
         End If
 
         For a = 1 To 6
@@ -113,16 +113,16 @@ Error1:
 
 
         For a = 1 To 6
-            If Not dV3atos(Lectura)("P" & a & "ActivaAnterior") Is Nothing Then
-                fila("ActivaP" & a & "") = dV3atos(Lectura)("P" & a & "ActivaAnterior")
+            If Not dtDatos(Lectura)("P" & a & "ActivaAnterior") Is Nothing Then
+                fila("ActivaP" & a & "") = dtDatos(Lectura)("P" & a & "ActivaAnterior")
             End If
 
-            If Not dV3atos(Lectura)("P" & a & "ReactivaAnterior") Is Nothing Then
-                fila("ReactivaP" & a & "") = dV3atos(Lectura)("P" & a & "ReactivaAnterior")
+            If Not dtDatos(Lectura)("P" & a & "ReactivaAnterior") Is Nothing Then
+                fila("ReactivaP" & a & "") = dtDatos(Lectura)("P" & a & "ReactivaAnterior")
             End If
         Next
-        If Not dV3atos(Lectura)("P6ReActivaCapacitivaAnterior") Is Nothing Then
-            fila("ReactivaCapacitivaP6") = dV3atos(Lectura)("P6ReActivaCapacitivaAnterior")
+        If Not dtDatos(Lectura)("P6ReActivaCapacitivaAnterior") Is Nothing Then
+            fila("ReactivaCapacitivaP6") = dtDatos(Lectura)("P6ReActivaCapacitivaAnterior")
         End If
 
         dt.Rows.Add(fila)
