@@ -402,8 +402,7 @@ Err_:
         End Select
 
         ' Convertir el hash a una cadena hexadecimal en mayúsculas
-        Dim hexString As String = BitConverter.ToString(hashBytes).Replace("-", "").ToUpper()
-        Return hexString
+        Return BitConverter.ToString(hashBytes).Replace("-", "").ToUpper()
     End Function
     Public Sub EnvioVeriFactu(ByVal Ruta As String, ByVal aliasCErt As String, ByVal URL As String)
 

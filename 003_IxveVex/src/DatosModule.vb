@@ -204,8 +204,7 @@ rowDeF5D("NumFactura").ToString & ";")
             Dim dtD As New DataTable
             da.Fill(dtD)
             If dtD.Rows.Count > 0 Then
-                Dim num As String = Format(Integer.Parse(dtD.Rows(0)(0).ToString), "0000")
-                Return num
+                Return Format(Integer.Parse(dtD.Rows(0)(0).ToString), "0000")
             Else
                 Return "ERROR_DISTRIBUIDORA_NO_ENCONTRADA"
             End If

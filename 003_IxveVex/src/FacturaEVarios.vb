@@ -128,9 +128,9 @@ Public Class FacturaEVarios
             ' Only 1 selects UTF-8; 0 and any other value fall back to ASCII. The chosen encoding
             ' is also named in the XML declaration that WriteStartDocument writes.
             Select Case codificacion
-                Case CInt(0)
+                Case 0
                     myEnc = System.Text.Encoding.ASCII
-                Case CInt(1)
+                Case 1
                     myEnc = System.Text.Encoding.UTF8
                 Case Else
                     myEnc = System.Text.Encoding.ASCII
