@@ -52,9 +52,9 @@ Public Class Utilidades
                 Dim xmlLeft As String = xml.Substring(0, posIniConAwark)
                 Dim xmlRight As String = xml.Substring(posFinConAwark)
 
-                Dim xmlConSignature As String = xmlLeft + xmlRight
+                Dim xmlSinSignature As String = xmlLeft + xmlRight
 
-                Dim xmlReader As XmlTextReader = New XmlTextReader(New StringReader(xmlConSignature))
+                Dim xmlReader As XmlTextReader = New XmlTextReader(New StringReader(xmlSinSignature))
                 xmlReader.XmlResolver = Nothing
                 ds.ReadXml(xmlReader)
             Catch ex2 As Exception
@@ -88,9 +88,9 @@ Public Class Utilidades
                 Dim xmlLeft As String = texto.Substring(0, posIniConAwark)
                 Dim xmlRight As String = texto.Substring(posFinConAwark)
 
-                Dim xmlConSignature As String = xmlLeft + xmlRight
+                Dim xmlSinSignature As String = xmlLeft + xmlRight
 
-                Dim xmlReader As XmlTextReader = New XmlTextReader(New StringReader(xmlConSignature))
+                Dim xmlReader As XmlTextReader = New XmlTextReader(New StringReader(xmlSinSignature))
                 xmlReader.XmlResolver = Nothing
                 ds.ReadXml(xmlReader)
             Catch ex2 As Exception
