@@ -43,14 +43,14 @@ Public Class Utilidades
                 ' receives this new DataSet.
                 ds = New DataSet
                 Dim xml As String = File.ReadAllText(path)
-                Dim posIniConAwark As Integer = xml.IndexOf("<ds:Signature ")
-                Dim posFinConAwark As Integer = xml.IndexOf("</facturasctd>")
+                Dim posIniSignature As Integer = xml.IndexOf("<ds:Signature ")
+                Dim posFinSignature As Integer = xml.IndexOf("</facturasctd>")
 
                 ' Keeps the text before the signature and from the closing facturasctd tag on,
                 ' dropping the block between. If either marker is absent, IndexOf gives -1,
                 ' Substring throws, and the method returns False.
-                Dim xmlLeft As String = xml.Substring(0, posIniConAwark)
-                Dim xmlRight As String = xml.Substring(posFinConAwark)
+                Dim xmlLeft As String = xml.Substring(0, posIniSignature)
+                Dim xmlRight As String = xml.Substring(posFinSignature)
 
                 Dim xmlSinSignature As String = xmlLeft + xmlRight
 
@@ -81,12 +81,12 @@ Public Class Utilidades
         Catch ex As Exception
             Try
                 ds = New DataSet
-                Dim posIniConAwark As Integer = texto.IndexOf("<ds:Signature ")
-                Dim posFinConAwark As Integer = texto.IndexOf("</facturasctd>")
+                Dim posIniSignature As Integer = texto.IndexOf("<ds:Signature ")
+                Dim posFinSignature As Integer = texto.IndexOf("</facturasctd>")
 
                 ' Same cut as in ReadXMLFromPath.
-                Dim xmlLeft As String = texto.Substring(0, posIniConAwark)
-                Dim xmlRight As String = texto.Substring(posFinConAwark)
+                Dim xmlLeft As String = texto.Substring(0, posIniSignature)
+                Dim xmlRight As String = texto.Substring(posFinSignature)
 
                 Dim xmlSinSignature As String = xmlLeft + xmlRight
 
