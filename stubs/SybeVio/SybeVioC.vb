@@ -1,5 +1,5 @@
 ' Stand-in for the SybeVioC client library of the invoice platform (not served by any registry),
-' written from its callers in 003 (FacturaE.7.vb): a SOAP 1.1 (BasicHttpBinding) client of the
+' written from its callers in 003 (FacturaE.IESAEmpresa.vb): a SOAP 1.1 (BasicHttpBinding) client of the
 ' platform's web service at the URL it is given. The operation names and the contract namespace
 ' are this stand-in's own; a local server for it implements IServerWebServices.
 Namespace SybeVio
