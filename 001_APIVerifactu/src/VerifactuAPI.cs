@@ -245,18 +245,26 @@ namespace APIVerifactu
             catch (Exception ex)
             {
                 // Any failure, including a non-2xx reply that GetResponse raises as a
-                // WebException, is rethrown wrapping the original exception. The body of an error
-                // reply is read into Result; when Result is empty the original message is used.
-                if (ex is WebException we && we.Response != null)
-                {
-                    using (var errReader = new StreamReader(we.Response.GetResponseStream()))
-                    {
-                        Result = errReader.ReadToEnd();
-                    }
-                }
-                throw new Exception(string.IsNullOrEmpty(Result) ? ex.Message : Result, ex);
+                // WebException, is rethrown wrapping the original exception.
+                throw ErrorPeticion(ex, Result);
             }
             return Result;
+        }
+
+        /// <summary>
+        /// The exception the hand-built senders throw: its message is the body of an error reply,
+        /// else the reply already read, else the original message.
+        /// </summary>
+        private static Exception ErrorPeticion(Exception ex, string result)
+        {
+            if (ex is WebException we && we.Response != null)
+            {
+                using (var errReader = new StreamReader(we.Response.GetResponseStream()))
+                {
+                    result = errReader.ReadToEnd();
+                }
+            }
+            return new Exception(string.IsNullOrEmpty(result) ? ex.Message : result, ex);
         }
 
         /// <summary>
@@ -318,14 +326,7 @@ namespace APIVerifactu
             }
             catch (Exception ex)
             {
-                if (ex is WebException we && we.Response != null)
-                {
-                    using (var errReader = new StreamReader(we.Response.GetResponseStream()))
-                    {
-                        Result = errReader.ReadToEnd();
-                    }
-                }
-                throw new Exception(string.IsNullOrEmpty(Result) ? ex.Message : Result, ex);
+                throw ErrorPeticion(ex, Result);
             }
             return Result;
         }
