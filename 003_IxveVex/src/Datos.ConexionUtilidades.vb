@@ -208,7 +208,7 @@ Err_:
         ImageFile = AppPath(True) & "tmp"
 
         'save the file temporary
-        oFile = New FileStream(ImageFile, FileMode.OpenOrCreate, FileAccess.ReadWrite)
+        oFile = New FileStream(ImageFile, FileMode.Create, FileAccess.ReadWrite)
         img.Save(oFile, System.Drawing.Imaging.ImageFormat.Png)
 
         ' Saving leaves the position at the end of the stream, so it must be rewound before
