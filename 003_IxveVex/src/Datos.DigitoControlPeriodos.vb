@@ -84,7 +84,7 @@ Partial Module Datos
 ' This point is reached only through On Error, because the normal path returns earlier.
 Error1:
         MessageBox.Show(Err.Description, "Welnerio")
-        Resume Next
+        Return ""
     End Function
 
     ''' <summary>
@@ -107,7 +107,7 @@ Error1:
             cal.Parameters.AddWithValue("@mes", Fecha.Month)
             cal.Parameters.AddWithValue("@dia", Fecha.Day)
             If db.State <> ConnectionState.Open Then db.Open()
-            If cal.ExecuteScalar.ToString.ToUpper = "F" Then
+            If Convert.ToString(cal.ExecuteScalar).ToUpper = "F" Then
                 esFestivo = True
             End If
         End If
