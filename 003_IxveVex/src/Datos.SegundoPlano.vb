@@ -73,7 +73,7 @@ Partial Module Datos
             doc.LoadXml(xmlString)
 
             Dim archivoSalida As String
-            ' Database errors in this block are swallowed and never reach the error log. The Excel
+            ' Database errors in this block are added to the error log. The Excel
             ' export below runs whether or not the XML was saved.
             Try
                 '1. Grabamos la liquidación en la tabla FACTURASCLIENTESLIQUIDACIONES
@@ -97,7 +97,7 @@ Partial Module Datos
                 End If
                 Dim ErrorXML As Boolean = False
                 ' Any insert failure leads to the update attempt, not only a duplicate row. If the
-                ' update also fails, the error is ignored.
+                ' update also fails, the error is added to the error log.
                 Try
                     CmdXml.ExecuteNonQuery()
                 Catch ex As Exception
@@ -115,9 +115,11 @@ Partial Module Datos
                         CmdXml.ExecuteNonQuery()
                     Catch ex As Exception
                         Dim ErrorXML2 As Boolean = False
+                        logErroresExportaLiqui += ex.Message & vbCrLf
                     End Try
                 End If
             Catch ex As Exception
+                logErroresExportaLiqui += ex.Message & vbCrLf
             End Try
 
             ' Se carga el nombre del archivo según los parámetros pasados
@@ -165,7 +167,7 @@ Partial Module Datos
             ' Retorna la cadena serializada
             Return serializedString
         Catch ex As Exception
-            ' The error is rethrown to the caller, whose surrounding Try swallows it.
+            ' The error is rethrown to the caller, whose surrounding Try logs it.
             Throw
         End Try
     End Function
@@ -374,6 +376,7 @@ Partial Module Datos
                 Fichero = New StreamWriter(strArchivo, System.Text.Encoding.ASCII)
                 Fichero.AutoFlush = True
                 'Recorre las facturas
+                Try
 
                 For Each ReciboGrafico As DatosF5D In Comer.Group
                     ' Asignamos variables cliente y factura
@@ -414,9 +417,11 @@ Partial Module Datos
                         Next
                     End If
                 Next
+                Finally
                 Fichero.Close()
                 Fichero.Dispose()
                 Fichero = Nothing
+                End Try
 
             Next
 
