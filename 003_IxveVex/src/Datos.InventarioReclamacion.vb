@@ -238,6 +238,7 @@ Partial Module Datos
             Dim SQLCMD As New SqlClient.SqlCommand("SELECT CORTE FROM ABONADOS WHERE EMPRESA=@EMPRESA AND CODABONADO=@CODABONADO", db)
             SQLCMD.Parameters.Add("@EMPRESA", SqlDbType.Int).Value = CodigoEmpresa
             SQLCMD.Parameters.Add("@CODABONADO", SqlDbType.Int).Value = ClienteReclamacion
+            If db.State <> ConnectionState.Open Then db.Open()
             IdiomaCliente = SQLCMD.ExecuteScalar.ToString
             ' The language code comes from the CORTE column, and an empty value falls back to "E".
             ' A language with no text row leaves only the signature in the body.
@@ -309,6 +310,7 @@ Partial Module Datos
             ' then reported as failed and no row goes to LOGENVIORECLAMACION.
             SmtpBushido.Send(Mail)
 
+            Mail.Dispose()
             Mail = Nothing
 
             If bEnviado Then
@@ -328,6 +330,9 @@ Partial Module Datos
             End If
 
         End If
+
+        If SmtpBushido IsNot Nothing Then SmtpBushido.Dispose()
+        SmtpBushido = Nothing
 
         ' The file is overwritten on every call, so it holds only this run's errors. After a clean
         ' send it contains an empty line.
