@@ -113,7 +113,9 @@ Partial Module Datos
             " from FacturasPDFClientesErrores " &
             "left join Abonados on FacturasPDFClientesErrores.empresa=Abonados.empresa and FacturasPDFClientesErrores.Cliente=Abonados.CodAbonado" &
             " left join usuarios ug on FacturasPDFClientesErrores.empresa=ug.empresa and FacturasPDFClientesErrores.gestorgenerado=ug.codusuario" &
-            " left join usuarios ue on FacturasPDFClientesErrores.empresa=ue.empresa and FacturasPDFClientesErrores.gestorgenerado=ue.codusuario "
+            " left join usuarios ue on FacturasPDFClientesErrores.empresa=ue.empresa and FacturasPDFClientesErrores.gestorgenerado=ue.codusuario " &
+            " where FacturasPDFClientesErrores.empresa=@EMPRESA "
+        cm11.Parameters.Add("@EMPRESA", SqlDbType.Int).Value = CodigoEmpresa
         da11 = New SqlDataAdapter(cm11)
         d = New DataTable
         da11.Fill(d)
@@ -250,8 +252,7 @@ Partial Module Datos
                         mensajeemail.To.Add(correosarray(j11par))
                     Next
                     Dim correosarrayCCO() As String = Nothing
-                    ' The last branch also runs when an A, B or C type has an empty CCO of its
-                    ' own. Such a message then gets the D account's blind copies, and it needs a D
+                    ' The last branch runs only for types other than A, B or C, and it needs a D
                     ' row to exist.
                     If tipor = "A" And a.Rows(0).Item("CCO").ToString.Trim <> "" Then
                         correosarrayCCO = a.Rows(0).Item("CCO").ToString.Split(";")
@@ -271,7 +272,7 @@ Partial Module Datos
                                     mensajeemail.Bcc.Add(correosarrayCCO(j11parCCO))
                                 Next
                             Else
-                                If a3mbd.Rows(0).Item("CCO").ToString.Trim <> "" Then
+                                If tipor <> "A" AndAlso tipor <> "B" AndAlso tipor <> "C" AndAlso a3mbd.Rows(0).Item("CCO").ToString.Trim <> "" Then
                                     correosarrayCCO = a3mbd.Rows(0).Item("CCO").ToString.Split(";")
                                     For j11parCCO As Integer = 0 To correosarrayCCO.Length - 1
                                         mensajeemail.Bcc.Add(correosarrayCCO(j11parCCO))
@@ -314,6 +315,7 @@ Partial Module Datos
                         mensajeemail.Attachments.Add(AttachmentSignadj)
                     End If
 
+                    If gestrepresent Then
                     Select Case tipor
                         Case "A"
                             SmtpClienta.Send(mensajeemail)
@@ -323,11 +325,15 @@ Partial Module Datos
                             SmtpClientc.Send(mensajeemail)
                         Case "D", "E", "F", "G", "H", "I", "J", "K", "L", "M", "N", "O", "P", "Q", "R", "S", "T", "U", "V"
                             SmtpClientd.Send(mensajeemail)
+                        Case Else
+                            gestrepresent = False
                     End Select
+                    End If
+                    mensajeemail.Dispose()
                     mensajeemail = Nothing
 
-                    ' False only if the error handler ran since this row started, for example when
-                    ' Send failed.
+                    ' False if the error handler ran since this row started, for example when
+                    ' Send failed, or when no SMTP client matched the type.
                     If gestrepresent = True Then
                         'registrar envio de email y actualizar registro de tabla resumen
                         cominsert.Parameters.Item("@FECHA").Value = Now
@@ -372,8 +378,8 @@ Partial Module Datos
                             db.Open()
                         End If
                         cm14.ExecuteNonQuery()
+                        error_Renamed = error_Renamed & "Cliente " & d.Rows(i11par).Item("Cliente") & ". Factura: " & d.Rows(i11par).Item("Factura") & " Enviada. Al E-Mail: " & maila & " ." & vbCrLf
                     End If
-                    error_Renamed = error_Renamed & "Cliente " & d.Rows(i11par).Item("Cliente") & ". Factura: " & d.Rows(i11par).Item("Factura") & " Enviada. Al E-Mail: " & maila & " ." & vbCrLf
                 End If
             End If
         Next
