@@ -113,6 +113,7 @@ Partial Module Datos
 
 
         Catch ex As Exception
+            SmtpMail = Nothing
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
 
@@ -215,14 +216,14 @@ Err_:
             Dim Fila As DataRow = dtMensajesF1.NewRow
             Fila("Empresa") = CodigoEmpresa
             Fila("Fecha") = Format(Now, "dd/MM/yyyy")
-            Fila("Hora") = Format(Now, "hh:mm:ss")
+            Fila("Hora") = Format(Now, "HH:mm:ss")
             Dim dtOrden As New DataTable
             ' Orden numbers the messages logged for the same company, date and time. With a
             ' current maximum of 3 the new row gets 4.
             Dim cm As New SqlClient.SqlCommand("Select max(Orden) as Orden from FacturacionMensajesf1 where empresa=@Empresa and Fecha=@Fecha and Hora=@hora", db)
             cm.Parameters.AddWithValue("@Empresa", CodigoEmpresa)
             cm.Parameters.Add("@Fecha", SqlDbType.DateTime).Value = Format(Now, "dd/MM/yyyy")
-            cm.Parameters.Add("@Hora", SqlDbType.DateTime).Value = Format(Now, "hh:mm:ss")
+            cm.Parameters.Add("@Hora", SqlDbType.DateTime).Value = Format(Now, "HH:mm:ss")
             Dim daOrden As New SqlClient.SqlDataAdapter(cm)
             daOrden.Fill(dtOrden)
             ' MAX always returns one row, so the first message in that second arrives as a null
@@ -285,6 +286,7 @@ Err_:
         End Try
     End Function
     Public Sub FirmarF1(ByVal Ruta As String, ByVal aliasCErt As String)
+        Dim Movido As Boolean = False
         Try
             Dim filename As String
             filename = Path.GetFileName(Ruta)
@@ -302,6 +304,7 @@ Err_:
                 End If
                 'Movemos el fichero a esa carpeta.
                 File.Move(Ruta, RutaNoFirmado)
+                Movido = True
 
 
                 Dim xmlDoc As New XmlDocument()
@@ -357,7 +360,12 @@ Err_:
 
 
         Catch ex As Exception
-
+            Dim RutaOriginal As String = Path.GetDirectoryName(Ruta) & "\NoFirmado\" & Path.GetFileName(Ruta)
+            If Movido AndAlso File.Exists(RutaOriginal) Then
+                File.Copy(RutaOriginal, Ruta, True)
+                File.Delete(RutaOriginal)
+            End If
+            MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
     ''' <summary>
