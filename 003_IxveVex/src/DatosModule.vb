@@ -104,6 +104,7 @@ Partial Module Datos
                 writerF5D = New IO.StreamWriter(Fstream, Encoding.ASCII)
                 writerF5D.AutoFlush = True
 
+                Try
                 For Each Cups In Comercializadora.Group
 
                     cmdFacturas.Parameters("@NumeroFactura").Value = Cups.NumeroFactura
@@ -167,6 +168,10 @@ rowDeF5D("NumFactura").ToString & ";")
                         Next
                     End If
                 Next
+                Catch
+                    writerF5D.Close()
+                    Throw
+                End Try
 
                 ' The writer must be closed before compression, because ComprimeFicheroBZ2 reopens
                 ' the file for reading.
@@ -393,7 +398,7 @@ rowDeF5D("NumFactura").ToString & ";")
                         ' En este caso consistirá en el código del cliente completado con ceros a la izquierda hasta los 10 dígitos seguido de la fecha en que se firma el mandato
                         Dim fechafirma As String
                         If Not DatosSEPA.Rows(0)("FechaModificacionBanco") Is DBNull.Value Then
-                            fechafirma = Format(DatosSEPA.Rows(0)("FechaModificacionBanco"), "ddmmyyyy")
+                            fechafirma = Format(DatosSEPA.Rows(0)("FechaModificacionBanco"), "ddMMyyyy")
                         Else
                             fechafirma = "01072009" 'fecha de inicio de la SEPA
                         End If
@@ -408,7 +413,7 @@ rowDeF5D("NumFactura").ToString & ";")
                         ide = Mid(DatosSEPA.Rows(0)("Cups"), 3, 4)
                         ide = Trim(ide) & Right(Mid(DatosSEPA.Rows(0)("Cups"), 7, 12), 8)
                         If Not DatosSEPA.Rows(0)("FechaModificacionBanco") Is DBNull.Value Then
-                            fechafirma = Format(DatosSEPA.Rows(0)("FechaModificacionBanco"), "ddmmyyyy")
+                            fechafirma = Format(DatosSEPA.Rows(0)("FechaModificacionBanco"), "ddMMyyyy")
                         Else
                             fechafirma = "00000000"
                         End If
