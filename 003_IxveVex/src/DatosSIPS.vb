@@ -30,8 +30,8 @@ Public Class DatosSIPS
     ''' </summary>
     Private Function ObtenerAgregacionREE(EmpDistribuidora As Integer, NivelTension As Integer, NombreTarifa As String,
                     Potencia As Double) As String
-        ' Any failing statement is skipped and the next one runs. If the company has no own
-        ' retailer, the code is built without the retailer part.
+        ' Any failing statement other than the retailer query is skipped and the next one runs. If the company has no own
+        ' retailer, the retailer part is "0000".
         On Error GoTo fallo
         Dim res As String = ""
         Dim CodigoPais As String
@@ -53,9 +53,15 @@ Public Class DatosSIPS
                         Datos.db)
         ComandoGeneral.Parameters.Add("@EMPRESA", SqlDbType.Int).Value = Datos.CodigoEmpresa
         Dim adaptador As New SqlDataAdapter(ComandoGeneral)
+        On Error GoTo 0
         adaptador.Fill(Tabla)
+        On Error GoTo fallo
         ' With several own retailers, the lowest code is used.
-        ComercializadoraREE = Format(Tabla.Rows(0).Item("CODIGO"), "0000")
+        If Tabla.Rows.Count <> 0 Then
+            ComercializadoraREE = Format(Tabla.Rows(0).Item("CODIGO"), "0000")
+        Else
+            ComercializadoraREE = "0000"
+        End If
         Tabla = Nothing
         adaptador = Nothing
         ComandoGeneral = Nothing
