@@ -57,8 +57,9 @@ Module EfectoReductorBoe2022
     End Sub
     Public Sub RellenaTablaEfectoReductor()
         Try
-            'Primero borro la tabla y la relleno desde el 15/06/2022 hasta este mes
-            Dim mandsql As New SqlCommand("DELETE FROM EFECTOREDUCTORBOE2022", db)
+            'Primero borro los datos de la empresa y los relleno desde el 15/06/2022 hasta este mes
+            Dim mandsql As New SqlCommand("DELETE FROM EFECTOREDUCTORBOE2022 WHERE EMPRESA=@EMPRESA", db)
+            mandsql.Parameters.AddWithValue("@EMPRESA", CodigoEmpresa)
             mandsql.ExecuteNonQuery()
             Dim mando As New SqlCommand("INSERT INTO EFECTOREDUCTORBOE2022 (EMPRESA, AÑO, MES, TECHOGAS, DIVISORGAS) VALUES (@EMPRESA,@AÑO, @MES, @TECHOGAS, 0.55)", db)
             mando.Parameters.AddWithValue("@EMPRESA", CodigoEmpresa)
@@ -161,7 +162,7 @@ order by concepto, year(Fecha),month(fecha)", db)
 
             End Try
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
     ''' <summary>
