@@ -141,7 +141,7 @@ Partial Public Class FacturaE
             'Parte TAXES
             Dim OpcImp As String
             ' Tax type is 01 when the invoice has no second rate, meaning Base2, IVA2 and Cuota2
-            ' are all null. Otherwise it is 02 for Ceuta or Melilla and 03 for any other city.
+            ' are all null. Otherwise it is 02 for Ceuta or Melilla and 01 for any other city.
             ' This test checks DBNull only, while writing the second Tax element below depends on
             ' Base2 being nonzero.
             If IsDBNull(dtFact(0).Item("Base2")) AndAlso IsDBNull(dtFact(0).Item("IVA2")) AndAlso IsDBNull(dtFact(0).Item("Cuota2")) Then
@@ -152,7 +152,7 @@ Partial Public Class FacturaE
                 If dtFact(0).Item("texto-ciudad").ToString.ToUpper = "CEUTA" Or dtFact(0).Item("texto-ciudad").ToString.ToUpper = "MELILLA" Then
                     OpcImp = "02"
                 Else
-                    OpcImp = "03"
+                    OpcImp = "01"
                 End If
             End If
 
@@ -647,9 +647,9 @@ Partial Public Class FacturaE
 
                 XMLW.WriteEndElement()
                 XMLW.WriteStartElement("TaxRate")
-                ' Parsed for every line, so Impuesto and Coeficiente must be numeric or the whole
-                ' invoice fails through the outer Catch.
-                Dim TaxRateImp As Double = Double.Parse(dtFact(0).Item("Impuesto")) * Double.Parse(dtFact(0).Item("Coeficiente"))
+                ' Parsed only when Impuestos is set, so Impuesto and Coeficiente must then be numeric
+                ' or the whole invoice fails through the outer Catch.
+                Dim TaxRateImp As Double = If(Impuestos, Double.Parse(dtFact(0).Item("Impuesto")) * Double.Parse(dtFact(0).Item("Coeficiente")), 0)
                 Dim TaxRateIva As Double = 0
                 If Impuestos = True Then
                     XMLW.WriteString(TaxRateImp.ToString("F").Replace(",", "."))
@@ -699,6 +699,7 @@ Partial Public Class FacturaE
                 XMLW.WriteEndElement()
 
                 XMLW.WriteEndElement()
+                XMLW.WriteEndElement() '--Tax
                 XMLW.WriteEndElement() '--TaxOutputs
 
                 If True Then
