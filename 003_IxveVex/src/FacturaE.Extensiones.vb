@@ -94,7 +94,7 @@ Partial Public Class FacturaE
             Dim resC As Object = cmd.ExecuteScalar
             ' Ciudades is consulted first and the subscriber's own Ciudad field second. If both
             ' are empty, generation aborts with errorGen.
-            If resC IsNot DBNull.Value Then
+            If resC IsNot Nothing AndAlso resC IsNot DBNull.Value Then
                 XMLW.WriteString(cmd.ExecuteScalar)
             Else
                 If dtAbonados(0)("Ciudad") IsNot DBNull.Value Then
@@ -115,7 +115,7 @@ Partial Public Class FacturaE
             Dim resL As Object = cmd.ExecuteScalar
             ' A missing province mapping does not abort. A modal message blocks until it is
             ' dismissed, and a placeholder text is written so the invoice can still be produced.
-            If resL IsNot DBNull.Value Then
+            If resL IsNot Nothing AndAlso resL IsNot DBNull.Value Then
                 XMLW.WriteString(resL)
             Else
                 MessageBox.Show("La correlación entre la dirección de facturación y la provincia" & _
@@ -204,9 +204,9 @@ Partial Public Class FacturaE
             For x As Integer = 1 To 6
                 Dim lecturaPA As Double, lecturaPF As Double
 
-                lecturaPA = IIf(dtPeaje(0)("LecturaP" & x & "Ant") Is DBNull.Value, 0, _
+                lecturaPA = If(dtPeaje(0)("LecturaP" & x & "Ant") Is DBNull.Value, 0, _
                                 Double.Parse(dtPeaje(0)("LecturaP" & x & "Ant")))
-                lecturaPF = IIf(dtPeaje(0)("LecturaP" & x & "Act") Is DBNull.Value, 0, _
+                lecturaPF = If(dtPeaje(0)("LecturaP" & x & "Act") Is DBNull.Value, 0, _
                                 Double.Parse(dtPeaje(0)("LecturaP" & x & "Act")))
 
                 XMLW.WriteStartElement("MedidaSobreEquipo")
@@ -252,11 +252,11 @@ Partial Public Class FacturaE
                     XMLW.WriteEndElement() 'TipoLectura
                 End If
                 XMLW.WriteStartElement("ConsumoCalculado")
-                ' The consumption is the current reading minus the previous one, read again from
-                ' dtPeaje rather than from lecturaPA and lecturaPF. For example, 1520.5 - 1300
+                ' The consumption is the current reading minus the previous one, taken from
+                ' lecturaPF and lecturaPA. For example, 1520.5 - 1300
                 ' gives "220.50" with a two-decimal "F".
-                Dim consumoC As Double = Double.Parse(dtPeaje(0)("LecturaP" & x & "Act")) - _
-                   Double.Parse(dtPeaje(0)("LecturaP" & x & "Ant"))
+                Dim consumoC As Double = lecturaPF - _
+                   lecturaPA
                 XMLW.WriteString(consumoC.ToString("F").Replace(",", "."))
                 XMLW.WriteEndElement() 'Consumo Calculado
 
