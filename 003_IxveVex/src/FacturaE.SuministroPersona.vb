@@ -70,11 +70,10 @@ Partial Public Class FacturaE
             cmd = New SqlCommand(sql, Datos.db)
             cmd.CommandTimeout = 0
             cmd.Parameters.Add("@Codigo", SqlDbType.Int).Value = dtFact(0)("Ciudad")
-            ' ExecuteScalar returns Nothing, not DBNull, when no Ciudades row matches. That case
-            ' passes this test and appends only spaces, so the dtAbonados fallback runs only when
-            ' the stored city text is NULL. Datos.db must be open here: Fill opens a closed
+            ' ExecuteScalar returns Nothing, not DBNull, when no Ciudades row matches; both take
+            ' the dtAbonados fallback. Datos.db must be open here: Fill opens a closed
             ' connection by itself, but ExecuteScalar does not.
-            If cmd.ExecuteScalar() IsNot DBNull.Value Then
+            If cmd.ExecuteScalar() IsNot Nothing AndAlso cmd.ExecuteScalar() IsNot DBNull.Value Then
                 DireccionSuministro &= " "
                 DireccionSuministro &= cmd.ExecuteScalar() & " "
             ElseIf dtAbonados(0)("Ciudad") IsNot DBNull.Value Then
@@ -131,7 +130,7 @@ Partial Public Class FacturaE
                 ' "F" formats with two decimals and no group separators in the current culture,
                 ' and the Replace turns a decimal comma into a dot. For example, 1234.5 under a
                 ' Spanish culture becomes "1234,50" and then "1234.50".
-                Lecturas &= "Periodo" & i & " Lect. anterior " & LecturaAnt.ToString("F").Replace(",", ".") & " " & dtFact(0)("SeñalAnterior") & " Lect. actual " & LecturaAct.ToString("F").Replace(",", ".") & " " & dtFact(0)("SeñalAnterior") & vbCrLf
+                Lecturas &= "Periodo" & i & " Lect. anterior " & LecturaAnt.ToString("F").Replace(",", ".") & " " & dtFact(0)("SeñalAnterior") & " Lect. actual " & LecturaAct.ToString("F").Replace(",", ".") & " " & dtFact(0)("SeñalActual") & vbCrLf
             Next
             Lecturas &= " REACTIVA " & vbCrLf
             'Lecturas Reactivas
@@ -148,7 +147,7 @@ Partial Public Class FacturaE
                 Else
                     LecturaReacAct = Double.Parse(dtPeaje(0)("LecturaReacP" & i & "Act"))
                 End If
-                Lecturas &= "Periodo" & i & " Lect. anterior " & LecturaReacAnt.ToString("F").Replace(",", ".") & " " & dtFact(0)("SeñalAnterior") & " Lect. actual " & LecturaReacAct.ToString("F").Replace(",", ".") & " " & dtFact(0)("SeñalAnterior") & vbCrLf
+                Lecturas &= "Periodo" & i & " Lect. anterior " & LecturaReacAnt.ToString("F").Replace(",", ".") & " " & dtFact(0)("SeñalAnterior") & " Lect. actual " & LecturaReacAct.ToString("F").Replace(",", ".") & " " & dtFact(0)("SeñalActual") & vbCrLf
             Next
             Lecturas &= " MAXIMETRO " & vbCrLf
             'Lecturas Maximetro
@@ -204,7 +203,7 @@ Partial Public Class FacturaE
                     CorpName = cmd.ExecuteScalar()
                 Else
                     dtPersona = New DataTable
-                    sql = "SELECT A.NombreAbonado, A.Nombre, A.Apellido1, A.Apellido2 FROM Abonados A INNER JOIN ReciboGrafico R ON A.CodAbonado=R.CodAbonado WHERE R.NumFactura = @Factura"
+                    sql = "SELECT A.NombreAbonado, A.Nombre, A.Apellido1, A.Apellido2 FROM Abonados A INNER JOIN ReciboGrafico R ON A.Empresa=R.Empresa AND A.CodAbonado=R.CodAbonado WHERE R.NumFactura = @Factura"
                     cmd = New SqlCommand(sql, Datos.db)
                     cmd.CommandTimeout = 0
                     cmd.Parameters.Add("@Factura", SqlDbType.NVarChar).Value = NumFactura
