@@ -33,8 +33,8 @@ Partial Public Class FacturaE
                     ' A short post code gets a leading "0", so "8001" becomes "08001". The same
                     ' padding is repeated for database post codes and again when the value is
                     ' written.
-                    For i = 0 To 5 - Emp.CP.Length
-                        CodPostal5 = "0" & Emp.CP
+                    For i = 1 To 5 - Emp.CP.Length
+                        CodPostal5 = "0" & CodPostal5
                     Next
                 Else
                     CodPostal5 = Emp.CP
@@ -51,7 +51,7 @@ Partial Public Class FacturaE
                     sql = "select (RG.nombrecalle + ' ' + isnull(RG.numdomicilio, '') + ' ' + isnull(RG.extnumerodomici1, '') + isnull(RG.ampextension1, '')) as Direccion, RG.[texto-ciudad1] as Ciudad, RG.CodPostal1 as CodPostal, TP.[prov-nom] as Provincia from recibografico RG inner join ciudades C on RG.ciudad = C.Codigo left join tablaprovincias TP on C.Provincia=TP.[prov-cod] WHERE RG.NumFactura = @Factura"
                 Else
                     'abonado
-                    sql = "select (RG.domicilio2 + isnull(RG.num2domicilio, '') + ' ' +  isnull(RG.extnumerodomici2,'') + isnull(RG.ampextension2,'')) as direccion, RG.[Texto-Ciudad] as ciudad, RG.codpostal2 as CodPostal, TP.[prov-nom] as Provincia from recibografico RG left join ciudades C on RG.[texto-ciudad] = C.[texto-ciudad] left join tablaprovincias TP on C.Provincia=TP.[prov-cod] WHERE RG.NumFactura = @Factura"
+                    sql = "select (RG.domicilio2 + ' ' + isnull(RG.num2domicilio, '') + ' ' +  isnull(RG.extnumerodomici2,'') + isnull(RG.ampextension2,'')) as direccion, RG.[Texto-Ciudad] as ciudad, RG.codpostal2 as CodPostal, TP.[prov-nom] as Provincia from recibografico RG left join ciudades C on RG.[texto-ciudad] = C.[texto-ciudad] left join tablaprovincias TP on C.Provincia=TP.[prov-cod] WHERE RG.NumFactura = @Factura"
                 End If
                 cmd = New SqlCommand(sql, db)
                 ' A CommandTimeout of 0 makes the query wait with no time limit.
@@ -70,15 +70,15 @@ Partial Public Class FacturaE
                     CP = dtDir(0)("CodPostal").ToString
                     If CP.Length < 5 Then
                         CodPostal5 = CP
-                        For i = 0 To 5 - CP.Length
-                            CodPostal5 = "0" & CP
+                        For i = 1 To 5 - CP.Length
+                            CodPostal5 = "0" & CodPostal5
                         Next
                     Else
                         CodPostal5 = CP
                     End If
                     CP = CodPostal5
                     Cd = dtDir(0)("Ciudad").ToString
-                    If dtDir(0)("Provincia").ToString Is DBNull.Value Then
+                    If dtDir(0)("Provincia") Is DBNull.Value Then
                         Prov = "No definido"
                         MessageBox.Show("La correlación entre " & IIf(suministro, "el punto de suministro", "la dirección de facturación").ToString & " y la provincia a la que pertenece es incorrecta. Revise los mantenimientos de las tablas ciudades y provincias.", "Welnerio")
                     Else
@@ -138,6 +138,7 @@ Partial Public Class FacturaE
                 XMLW.WriteEndElement()
             End If
         Catch ex As Exception
+            errorGen = True
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
@@ -272,12 +273,12 @@ Partial Public Class FacturaE
                         DiasVto = Integer.Parse(dtEmp(0)("DiasVencimiento"))
                     End If
                 End If
-                If dtFact(0)("Fecha") IsNot DBNull.Value Then
-                    If IsDate(dtFact(0)("Fecha")) Then
-                        FVto = Date.Parse(dtFact(0)("Fecha"))
-                        FVto = FVto.AddDays(DiasVto)
-                    End If
+                If dtFact(0)("Fecha") Is DBNull.Value OrElse IsDate(dtFact(0)("Fecha")) = False Then
+                    MessageBox.Show("La fecha de la factura " & NumFactura & " no está especificada. La factura se va a emitir sin detalles de pago.", "Welnerio")
+                    Exit Sub
                 End If
+                FVto = Date.Parse(dtFact(0)("Fecha"))
+                FVto = FVto.AddDays(DiasVto)
             Else
                 ' Or evaluates both sides. IsDate returns False for DBNull, so a null value is
                 ' still rejected here.
@@ -357,7 +358,7 @@ Partial Public Class FacturaE
             End If
             If RequiereAccountToBeDebited Then
                 XMLW.WriteStartElement("AccountToBeDebited")
-                If dtAbonados(0)("IBAN") IsNot DBNull.Value Then
+                If dtAbonados(0)("IBAN") IsNot DBNull.Value AndAlso dtAbonados(0)("IBAN").ToString.Trim <> "" Then
                     XMLW.WriteStartElement("IBAN")
                     XMLW.WriteString(dtAbonados(0)("IBAN"))
                     XMLW.WriteEndElement()
