@@ -118,7 +118,7 @@ Partial Public Class FacturaE
                 ' The quantity is fixed at 1, so the price equals the summed amount of the six
                 ' periods.
                 potFact = 1
-                importeLinea = Convert.ToDouble(Decimal.Round(CDec(Double.Parse(CObj(dtAux(0)("ImportePotInfAñoP1"))) + Double.Parse(CObj(dtAux(0)("ImportePotInfAñoP2"))) + Double.Parse(CObj(dtAux(0)("ImportePotInfAñoP3"))) + Double.Parse(CObj(dtAux(0)("ImportePotInfAñoP4"))) + Double.Parse(CObj(dtAux(0)("ImportePotInfAñoP5"))) + Double.Parse(CObj(dtAux(0)("ImportePotInfAñoP6")))), 6, MidpointRounding.AwayFromZero))
+                importeLinea = Convert.ToDouble(Decimal.Round(CDec(Double.Parse(CObj(IIf(dtAux(0)("ImportePotInfAñoP1") Is DBNull.Value, 0, dtAux(0)("ImportePotInfAñoP1")))) + Double.Parse(CObj(IIf(dtAux(0)("ImportePotInfAñoP2") Is DBNull.Value, 0, dtAux(0)("ImportePotInfAñoP2")))) + Double.Parse(CObj(IIf(dtAux(0)("ImportePotInfAñoP3") Is DBNull.Value, 0, dtAux(0)("ImportePotInfAñoP3")))) + Double.Parse(CObj(IIf(dtAux(0)("ImportePotInfAñoP4") Is DBNull.Value, 0, dtAux(0)("ImportePotInfAñoP4")))) + Double.Parse(CObj(IIf(dtAux(0)("ImportePotInfAñoP5") Is DBNull.Value, 0, dtAux(0)("ImportePotInfAñoP5")))) + Double.Parse(CObj(IIf(dtAux(0)("ImportePotInfAñoP6") Is DBNull.Value, 0, dtAux(0)("ImportePotInfAñoP6"))))), 6, MidpointRounding.AwayFromZero))
                 precioPotenciaLinea = importeLinea / potFact
                 ' A surcharge that sums to zero produces no row even though its fields are
                 ' present.
@@ -141,7 +141,7 @@ Partial Public Class FacturaE
             'INTRODUCIMOS EN IMPORTE REGULADOR
             If Not IsDBNull(dtAux(0)("ImportePotInfAñoRegulaP1")) Or Not IsDBNull(dtAux(0)("ImportePotInfAñoRegulaP2")) Or Not IsDBNull(dtAux(0)("ImportePotInfAñoRegulaP3")) Or Not IsDBNull(dtAux(0)("ImportePotInfAñoRegulaP4")) Or Not IsDBNull(dtAux(0)("ImportePotInfAñoRegulaP5")) Or Not IsDBNull(dtAux(0)("ImportePotInfAñoRegulaP6")) Then
                 potFact = 1
-                importeLinea = Convert.ToDouble(Decimal.Round(CDec(Double.Parse(CObj(dtAux(0)("ImportePotInfAñoRegulaP1"))) + Double.Parse(CObj(dtAux(0)("ImportePotInfAñoRegulaP2"))) + Double.Parse(CObj(dtAux(0)("ImportePotInfAñoRegulaP3"))) + Double.Parse(CObj(dtAux(0)("ImportePotInfAñoRegulaP4"))) + Double.Parse(CObj(dtAux(0)("ImportePotInfAñoRegulaP5"))) + Double.Parse(CObj(dtAux(0)("ImportePotInfAñoRegulaP6")))), 6, MidpointRounding.AwayFromZero))
+                importeLinea = Convert.ToDouble(Decimal.Round(CDec(Double.Parse(CObj(IIf(dtAux(0)("ImportePotInfAñoRegulaP1") Is DBNull.Value, 0, dtAux(0)("ImportePotInfAñoRegulaP1")))) + Double.Parse(CObj(IIf(dtAux(0)("ImportePotInfAñoRegulaP2") Is DBNull.Value, 0, dtAux(0)("ImportePotInfAñoRegulaP2")))) + Double.Parse(CObj(IIf(dtAux(0)("ImportePotInfAñoRegulaP3") Is DBNull.Value, 0, dtAux(0)("ImportePotInfAñoRegulaP3")))) + Double.Parse(CObj(IIf(dtAux(0)("ImportePotInfAñoRegulaP4") Is DBNull.Value, 0, dtAux(0)("ImportePotInfAñoRegulaP4")))) + Double.Parse(CObj(IIf(dtAux(0)("ImportePotInfAñoRegulaP5") Is DBNull.Value, 0, dtAux(0)("ImportePotInfAñoRegulaP5")))) + Double.Parse(CObj(IIf(dtAux(0)("ImportePotInfAñoRegulaP6") Is DBNull.Value, 0, dtAux(0)("ImportePotInfAñoRegulaP6"))))), 6, MidpointRounding.AwayFromZero))
                 precioPotenciaLinea = importeLinea / potFact
                 If importeLinea <> 0 Then 'No generamos fila si el importe de la línea es 0
                     precioPotenciaLinea = Convert.ToDouble(Decimal.Round(CDec(precioPotenciaLinea), 6, MidpointRounding.AwayFromZero))
@@ -200,7 +200,7 @@ Partial Public Class FacturaE
                             Else
                                 dr("DtoText") = DBNull.Value
                                 dr("DtoImp") = DBNull.Value
-                                dr("ImporteBruto") = dtAux(0)("ImporteEnerP" & potencia)
+                                dr("ImporteBruto") = dtAux(0)("ImporteEnerAccesoP" & potencia)
                             End If
                             ImporteBruto += dr("ImporteBruto")
                             dtLineas.Rows.Add(dr)
@@ -528,7 +528,7 @@ Partial Public Class FacturaE
             End If
             ' Meter rental appears only when non-null and non-zero. This row and the extra lines
             ' are the only ones that set Iva, and the others leave it null.
-            If Not IsDBNull(dtFact(0)("talqreac")) And dtFact(0)("talqreac") <> 0 Then
+            If Not IsDBNull(dtFact(0)("talqreac")) AndAlso dtFact(0)("talqreac") <> 0 Then
                 dr = dtLineas.NewRow
                 dr("Concepto") = "Alquiler Equipo de Medida"
                 dr("Unidad") = "kWh"
@@ -546,7 +546,7 @@ Partial Public Class FacturaE
                 ' Only an additional concept whose first 21 characters are exactly "Honorarios de
                 ' Gestión" produces a fee row. The row is printed without the accent.
                 If Left(dtFact(0)("ConceptoAdicional"), 21) = "Honorarios de Gestión" Then
-                    If Not IsDBNull(dtFact(0)("ImporteAdicional")) And dtFact(0)("ImporteAdicional") <> 0 Then
+                    If Not IsDBNull(dtFact(0)("ImporteAdicional")) AndAlso dtFact(0)("ImporteAdicional") <> 0 Then
                         dr = dtLineas.NewRow
                         dr("Concepto") = "Honorarios Gestion"
                         dr("Unidad") = DBNull.Value
