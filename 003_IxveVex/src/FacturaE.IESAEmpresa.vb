@@ -151,8 +151,8 @@ Partial Public Class FacturaE
             sqlComm.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa
             sqlComm.Parameters.Add("@Ciudad", SqlDbType.NVarChar).Value = strCiudad
 
-            ' The placeholder is used when the matched province name is NULL.
-            If sqlComm.ExecuteScalar() Is DBNull.Value Then
+            ' The placeholder is used when no province matches or its name is NULL.
+            If sqlComm.ExecuteScalar() Is Nothing OrElse sqlComm.ExecuteScalar() Is DBNull.Value Then
                 strProvincia = "Pendiente determinar"
             Else
                 strProvincia = sqlComm.ExecuteScalar()
@@ -345,7 +345,7 @@ Public Class FacturaDistribuidora
         Dim Tension As Integer
         Dim PotenciaFormateada As Double
         'AAAACCCCTTNTCTNPTNTNNNCI
-        Comer = Format(Integer.Parse(EmpComercializadora), "0000")
+        If EmpComercializadora < 0 Then Comer = "0000" Else Comer = Format(Integer.Parse(EmpComercializadora), "0000")
 
 #Region "buscamos el codigo de la empresa "
         Dim cmd As New SqlClient.SqlCommand
