@@ -59,6 +59,7 @@ Partial Public Class FacturaE
     ''' </summary>
     Public Sub New(Factura As String, ByRef check As Boolean, Optional codificacion As Integer = 0)
         '************************************************
+        Dim XMLW As XmlTextWriter = Nothing
         Try
             '---------------------------------------------
             NumFactura = Factura
@@ -93,9 +94,10 @@ Partial Public Class FacturaE
             ' A null CodAbonado throws on conversion and is reported by the outer catch.
             Dim abonado As Integer = CInt(dtFact(0)("CodAbonado"))
 
-            sql = "SELECT * FROM Abonados WHERE CodAbonado=@CodAbonado"
+            sql = "SELECT * FROM Abonados WHERE Empresa=@Empresa AND CodAbonado=@CodAbonado"
             cmd = New SqlCommand(sql, db)
             cmd.CommandTimeout = 0
+            cmd.Parameters.AddWithValue("@Empresa", dtFact(0)("Empresa"))
             cmd.Parameters.Add("@CodAbonado", SqlDbType.Int).Value = abonado
 
             da = New SqlDataAdapter(cmd)
@@ -108,8 +110,6 @@ Partial Public Class FacturaE
             End If
 
             Llenalineas()
-
-            Dim XMLW As XmlTextWriter = Nothing
 
             Dim StringXML As String
             Dim sw As New StringWriter
@@ -235,8 +235,11 @@ Partial Public Class FacturaE
             If EVREVIA(abonado) Then
                 ' This reads the saved file from disk, which is why the writer must already be
                 ' closed above.
-                Dim xmlData As New SqlXml(New XmlTextReader(RutaName))
-                Dim Deta As String = xmlData.Value
+                Dim Deta As String
+                Using lector As New XmlTextReader(RutaName)
+                    Dim xmlData As New SqlXml(lector)
+                    Deta = xmlData.Value
+                End Using
                 ContinuarEVREVIA(Deta)
             End If
 
@@ -258,6 +261,7 @@ Partial Public Class FacturaE
             ' only through this message box and check.
             MessageBox.Show(ex.Message, "Welnerio")
             check = False
+            If XMLW IsNot Nothing AndAlso XMLW.WriteState <> WriteState.Closed Then XMLW.Close()
         End Try
 
 
