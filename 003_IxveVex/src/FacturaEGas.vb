@@ -50,6 +50,7 @@ Public Class FacturaEGas
     ''' </summary>
     Public Sub New(ByVal Factura As String, ByRef check As Boolean, Optional ByVal codificacion As Integer = 0)
 
+        Dim XMLW As XmlTextWriter = Nothing
         Try
             NumFactura = Factura
             ' Left join so the invoice is still found when the subscriber row is missing.
@@ -67,9 +68,10 @@ Public Class FacturaEGas
             Importe = Double.Parse(dtFact(0).Item("Importe").ToString)
             Dim CodAbonado As Integer = dtFact(0)("CodAbonado")
 
-            ' Looked up by CodAbonado alone; the first row returned is the one used.
-            sql = "SELECT * FROM Abonados WHERE CodAbonado=@CodAbonado"
+            ' Looked up by the invoice's company and CodAbonado.
+            sql = "SELECT * FROM Abonados WHERE Empresa=@Empresa AND CodAbonado=@CodAbonado"
             cmd = New SqlCommand(sql, db)
+            cmd.Parameters.Add("@Empresa", SqlDbType.Int).Value = dtFact(0)("Empresa")
             cmd.Parameters.Add("@CodAbonado", SqlDbType.Int).Value = CodAbonado
             da = New SqlDataAdapter(cmd)
             da.Fill(dtAbonados)
@@ -82,7 +84,6 @@ Public Class FacturaEGas
             ' the header.
             Llenalineas()
 
-            Dim XMLW As XmlTextWriter = Nothing
             Dim xmlWString As New StringWriter
             Dim xmlWTexto As New XmlTextWriter(xmlWString)
 
@@ -100,7 +101,7 @@ Public Class FacturaEGas
             Dim numerofactura As String
             If NumFactura.Length < 10 Then
                 numerofactura = NumFactura
-                For Facturas As Integer = 0 To 10 - NumFactura.Length
+                For Facturas As Integer = 0 To 9 - NumFactura.Length
                     numerofactura = "0" + numerofactura
                 Next
             Else
@@ -197,6 +198,7 @@ Public Class FacturaEGas
             ' Reached only when no section set errorGen.
             check = True
         Catch ex As Exception
+            If XMLW IsNot Nothing AndAlso XMLW.WriteState <> WriteState.Closed Then XMLW.Close()
             MessageBox.Show(ex.Message, "Welnerio")
             check = False
         End Try
@@ -747,7 +749,7 @@ Public Class FacturaEGas
 
 
             ' With no second tax group (Base2, IVA2 and Cuota2 all NULL) the code is 01, IVA.
-            ' Otherwise it is 02 (IPSI) for Ceuta or Melilla and 03 (IGIC) elsewhere. The city
+            ' Otherwise it is 02 (IPSI) for Ceuta or Melilla and 01 (IVA) elsewhere. The city
             ' test ignores case.
             If IsDBNull(dtFact(0)("Base2")) AndAlso IsDBNull(dtFact(0)("IVA2")) AndAlso IsDBNull(dtFact(0)("Cuota2")) Then
                 TipoImpuestoAplicado = "01"
@@ -756,7 +758,7 @@ Public Class FacturaEGas
                 If dtFact(0)("texto-ciudad").ToString.ToUpper = "CEUTA" Or dtFact(0)("texto-ciudad").ToString.ToUpper = "MELILLA" Then
                     TipoImpuestoAplicado = "02"
                 Else
-                    TipoImpuestoAplicado = "03"
+                    TipoImpuestoAplicado = "01"
                 End If
             End If
 
@@ -985,7 +987,7 @@ Public Class FacturaEGas
 
             Dim IsTotalGeneralSurcharges As Boolean = False
 
-            If IsDBNull(dtFact(0)("talqreac")) Then
+            If IsDBNull(dtFact(0)("talqreac")) OrElse Me.IHIndependiente = 1 Then
                 XMLW.WriteStartElement("TotalGeneralSurcharges")
                 XMLW.WriteString("0.00")
                 XMLW.WriteEndElement()
@@ -997,8 +999,8 @@ Public Class FacturaEGas
 
             XMLW.WriteStartElement("TotalGrossAmountBeforeTaxes")
             ' Gross before taxes = line total + meter rental, e.g. 100.00 + 3.50 = 103.50; a NULL
-            ' rental adds 0.
-            XMLW.WriteString((totalimporteBruto + If(IsDBNull(dtFact(0)("talqreac")), 0, Double.Parse(dtFact(0)("talqreac")))).ToString("F").Replace(",", "."))
+            ' rental, or one already written as an invoice line, adds 0.
+            XMLW.WriteString((totalimporteBruto + If(IsDBNull(dtFact(0)("talqreac")) OrElse Me.IHIndependiente = 1, 0, Double.Parse(dtFact(0)("talqreac")))).ToString("F").Replace(",", "."))
             XMLW.WriteEndElement()
 
             XMLW.WriteStartElement("TotalTaxOutputs")
@@ -1540,10 +1542,10 @@ Public Class FacturaEGas
             XMLW.WriteEndElement()
 
             XMLW.WriteStartElement("Poblacion")
-            ' ExecuteScalar runs twice, once to test and once to write. A city code with no row
-            ' returns Nothing, which is not DBNull, so CStr writes an empty town.
-            If Not cmd.ExecuteScalar Is DBNull.Value Then
-                XMLW.WriteString(CStr(cmd.ExecuteScalar))
+            ' A city code with no row returns Nothing and is handled like a NULL town.
+            Dim poblacion As Object = cmd.ExecuteScalar
+            If poblacion IsNot Nothing AndAlso Not poblacion Is DBNull.Value Then
+                XMLW.WriteString(CStr(poblacion))
             ElseIf Not dtAbonados(0)("Ciudad") Is DBNull.Value Then
                 XMLW.WriteString(CStr(dtAbonados(0)("Ciudad")))
             Else
@@ -1559,7 +1561,7 @@ Public Class FacturaEGas
             cmd.Parameters.Add("@Codigo", SqlDbType.Int).Value = dtFact(0)("Ciudad")
             ' An unknown province only warns and writes "No determinado", while a missing town
             ' stops the file.
-            If Not cmd.ExecuteScalar Is DBNull.Value Then
+            If cmd.ExecuteScalar IsNot Nothing AndAlso Not cmd.ExecuteScalar Is DBNull.Value Then
                 XMLW.WriteString(cmd.ExecuteScalar)
             Else
                 MessageBox.Show("La correlación entre la dirección de facturación y la provincia a la que pertenece es incorrecta. Revise los mantenimientos de las tablas ciudades y provincias.", "Welnerio")
@@ -1796,7 +1798,7 @@ Public Class FacturaEGas
                     'Crear para guardarse también el Nombre y Apellidos
                     dtPersona = New DataTable()
 
-                    sql = "SELECT A.NombreAbonado, A.Nombre, A.Apellido1, A.Apellido2 FROM Abonados A INNER JOIN ReciboGrafico R ON A.CodAbonado=R.CodAbonado WHERE R.NumFactura = @Factura"
+                    sql = "SELECT A.NombreAbonado, A.Nombre, A.Apellido1, A.Apellido2 FROM Abonados A INNER JOIN ReciboGrafico R ON A.Empresa=R.Empresa AND A.CodAbonado=R.CodAbonado WHERE R.NumFactura = @Factura"
                     cmd = New SqlCommand(sql, db)
                     cmd.Parameters.Add("@Factura", SqlDbType.NVarChar).Value = NumFactura
                     da = New SqlDataAdapter(cmd)
@@ -1934,7 +1936,7 @@ Public Class FacturaEGas
     ''' <summary>
     ''' Writes AddressInSpain or OverseasAddress. Seller data come from Empresa. Buyer data come
     ''' from ReciboGrafico: suministro True uses the supply fields (…1), False the billing fields
-    ''' (…2). Errors are shown in a message box but do not set errorGen.
+    ''' (…2). Errors are shown in a message box and set errorGen.
     ''' </summary>
     Private Sub CrearDireccion(ByVal seller As Boolean, ByVal spain As Boolean, ByRef XMLW As XmlTextWriter, Optional ByVal suministro As Boolean = False)
         Try
@@ -1964,7 +1966,7 @@ Public Class FacturaEGas
                 Else
                     ' Billing address: the city is matched by name through a left join, so the row
                     ' is still found when the city is unknown; Provincia is then NULL.
-                    sql = "select (RG.domicilio2 + isnull(RG.num2domicilio, '') + ' ' +  isnull(RG.extnumerodomici2,'') + isnull(RG.ampextension2,''))" & _
+                    sql = "select (RG.domicilio2 + ' ' + isnull(RG.num2domicilio, '') + ' ' +  isnull(RG.extnumerodomici2,'') + isnull(RG.ampextension2,''))" & _
                        " as direccion, RG.[Texto-Ciudad] as ciudad, RG.codpostal2 as CodPostal, TP.[prov-nom] as Provincia from recibografico RG" & _
                        " left join ciudades C on RG.[texto-ciudad] = C.[texto-ciudad]" & _
                        " left join tablaprovincias TP on C.Provincia=TP.[prov-cod] WHERE RG.NumFactura = @Factura"
@@ -1986,7 +1988,7 @@ Public Class FacturaEGas
                 CodPostal = dtdirecciones(0)("CodPostal").ToString
                 Poblac = dtdirecciones(0)("Ciudad").ToString
 
-                If dtdirecciones(0)("Provincia").ToString Is DBNull.Value Then
+                If dtdirecciones(0)("Provincia") Is DBNull.Value Then
                     Provincia = "No definido"
                     MessageBox.Show("La correlación entre " & IIf(suministro, "el punto de suministro", "la dirección de facturación").ToString & " y la provincia a la que pertenece es incorrecta. Revise los mantenimientos de las tablas ciudades y provincias.", "Welnerio")
                 ElseIf dtdirecciones(0)("Provincia").ToString.Trim = "" Then
@@ -2041,6 +2043,7 @@ Public Class FacturaEGas
                 XMLW.WriteEndElement()
             End If
         Catch ex As Exception
+            errorGen = True
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
 
@@ -2204,7 +2207,7 @@ Public Class FacturaEGas
             XMLW.WriteEndElement()
 
             XMLW.WriteStartElement("InstallmentAmount")
-            XMLW.WriteString(Importe.ToString().Replace(",", "."))
+            XMLW.WriteString(Importe.ToString("F").Replace(",", "."))
             XMLW.WriteEndElement()
 
             XMLW.WriteStartElement("PaymentMeans")
@@ -2213,7 +2216,7 @@ Public Class FacturaEGas
             XMLW.WriteEndElement()
 
             'Creacion de las diferentes formas de pago.
-            If Not dtAbonados(0)("IBAN") Is DBNull.Value AndAlso dtAbonados(0)("IBAN").ToString.Trim <> "" Then
+            If (Not dtAbonados(0)("IBAN") Is DBNull.Value AndAlso dtAbonados(0)("IBAN").ToString.Trim <> "") OrElse ((formapago = 2 Or formapago = 4) AndAlso Not dtAbonados(0)("NumCuenta") Is DBNull.Value AndAlso dtAbonados(0)("NumCuenta").ToString.Trim <> "") Then
                 queentregoanyopago = True
             Else
                 queentregoanyopago = False
@@ -2563,7 +2566,7 @@ Handler:
             For x As Integer = 1 To 1
                 Dim lecturaant As Double = If(dtPeaje(0)("LecturaP" & CStr(x) & "Ant") Is DBNull.Value, 0, Double.Parse(dtPeaje(0)("LecturaP" & CStr(x) & "Ant")))
                 Dim lecturaact As Double = If(dtPeaje(0)("LecturaP" & CStr(x) & "Act") Is DBNull.Value, 0, Double.Parse(dtPeaje(0)("LecturaP" & CStr(x) & "Act")))
-                Lecturas = Lecturas & " Lect. anterior " & lecturaant.ToString("F").Replace(",", ".") & " " & dtFact(0)("SeñalAnterior") & " Lect. actual " & lecturaact.ToString("F").Replace(",", ".") & " " & dtFact(0)("SeñalAnterior") & vbNewLine
+                Lecturas = Lecturas & " Lect. anterior " & lecturaant.ToString("F").Replace(",", ".") & " " & dtFact(0)("SeñalAnterior") & " Lect. actual " & lecturaact.ToString("F").Replace(",", ".") & " " & dtFact(0)("SeñalActual") & vbNewLine
             Next
 
         Catch ex As Exception
@@ -2623,9 +2626,9 @@ Handler:
             cmd = New SqlCommand(sql, db)
             cmd.CommandTimeout = 0
             cmd.Parameters.Add("@Codigo", SqlDbType.Int).Value = dtFact(0)("Ciudad")
-            ' ExecuteScalar runs twice. A city code with no row returns Nothing, so only spaces
-            ' are added.
-            If Not cmd.ExecuteScalar Is DBNull.Value Then
+            ' ExecuteScalar runs twice. A city code with no row returns Nothing, which like NULL
+            ' takes the subscriber's city.
+            If cmd.ExecuteScalar IsNot Nothing AndAlso Not cmd.ExecuteScalar Is DBNull.Value Then
                 DireccionSuministro += " "
                 DireccionSuministro &= cmd.ExecuteScalar & " "
             ElseIf Not dtAbonados(0)("Ciudad") Is DBNull.Value Then
@@ -2700,9 +2703,8 @@ Handler:
             cmd.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa
             cmd.Parameters.Add("@Ciudad", SqlDbType.NVarChar).Value = strCiudad
 
-            ' No match returns Nothing, not DBNull, so strProvincia is then left as Nothing rather
-            ' than the fallback text.
-            If cmd.ExecuteScalar Is DBNull.Value Then
+            ' No match returns Nothing, which like DBNull gets the fallback text.
+            If cmd.ExecuteScalar Is Nothing OrElse cmd.ExecuteScalar Is DBNull.Value Then
                 strProvincia = "Pendiente determinar"
             Else
                 strProvincia = cmd.ExecuteScalar
