@@ -49,6 +49,7 @@ Public Class FacturaEVarios
     ''' </summary>
     Public Sub New(Factura As String, ByRef check As Boolean, Optional codificacion As Integer = 0)
 
+        Dim xw As System.Xml.XmlTextWriter = Nothing
         Try
             NumFactura = Factura
             sql = "SELECT * FROM FACTURAS_CABECERA WHERE FAC_NUMERO=@Factura AND FAC_EMPRESA=@Empresa"
@@ -85,8 +86,9 @@ Public Class FacturaEVarios
             Importe = Double.Parse(dtFAC(0)("FAC_IMVTO1").ToString)
 
             Dim cliente As Integer = dtFAC(0)("FAC_CLIENTE")
-            sql = "SELECT * FROM Abonados WHERE CodAbonado=@CodAbonado"
+            sql = "SELECT * FROM Abonados WHERE Empresa=@Empresa AND CodAbonado=@CodAbonado"
             cmd = New SqlClient.SqlCommand(sql, db)
+            cmd.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa
             cmd.Parameters.Add("@CodAbonado", SqlDbType.Int).Value = cliente
             da = New SqlClient.SqlDataAdapter(cmd)
             da.Fill(dtAbonados)
@@ -99,7 +101,6 @@ Public Class FacturaEVarios
             ' dtLineas again, and DataColumnCollection throws on a duplicate name.
             LlenalineasVarios()
 
-            Dim xw As System.Xml.XmlTextWriter = Nothing
             Dim strXML As String
 
             Dim sw As System.IO.StringWriter = New System.IO.StringWriter
@@ -115,7 +116,7 @@ Public Class FacturaEVarios
 
             If NumFactura.Length() < 10 Then
                 strNumFactura = NumFactura
-                For i = 0 To 10 - NumFactura.Length Step 1
+                For i = 1 To 10 - NumFactura.Length Step 1
                     strNumFactura = "0" & strNumFactura
                 Next
             Else
@@ -204,6 +205,7 @@ Public Class FacturaEVarios
             ' Every failure inside the Try ends here. The constructor never rethrows, so callers
             ' must read check to know whether the file was produced.
             MessageBox.Show(ex.Message, "Welnerio")
+            If xw IsNot Nothing Then xw.Close()
             check = False
         End Try
 
@@ -398,8 +400,8 @@ Public Class FacturaEVarios
         If seller = True Then
             strNIF = Emp.NIF
         Else
-            strNIF = dtAbonados(0)("NIF")
-            If strNIF Is Nothing Then
+            strNIF = dtAbonados(0)("NIF").ToString
+            If strNIF = "" Then
                 errorGen = True
                 MessageBox.Show("Falta el NIF del cliente en la factura " & NumFactura)
                 Exit Sub
@@ -866,7 +868,7 @@ Public Class FacturaEVarios
             End If
 
             'Si falta algún tipo de IVA en la factura, rellenamos con el tipo de no sujeto (Están exentos los servicios sociales, vivienda subvencionada)
-            If Not (IsDBNull(dtFAP(0)("FAP_BASE4")) AndAlso dtFAP(0)("FAP_BASE4") <> 0) OrElse ZeroIvaIteration Then
+            If (Not IsDBNull(dtFAP(0)("FAP_BASE4")) AndAlso dtFAP(0)("FAP_BASE4") <> 0) OrElse ZeroIvaIteration Then
                 ' Slot 4 is also written, with code 05, while ZeroIvaIteration is still True, that
                 ' is, when slots 1 to 3 wrote nothing. In that case TaxesOutputs is not left
                 ' without a Tax.
@@ -970,7 +972,7 @@ Public Class FacturaEVarios
             XMLW.WriteStartElement("InvoiceTotals")
 
             XMLW.WriteStartElement("TotalGrossAmount") 'Total costes parciales
-            XMLW.WriteString(totalimporteBruto.ToString("F").Replace(",", "."))
+            XMLW.WriteString(ImporteBruto.ToString("F").Replace(",", "."))
             XMLW.WriteEndElement()
 
             Dim GeneralDiscounts As Boolean = False
@@ -1428,9 +1430,9 @@ Public Class FacturaEVarios
 
             ' The town name is looked up by city code alone. When it is null, the numeric Ciudad
             ' code itself is written. When both are missing, the file is cancelled. ExecuteScalar
-            ' runs the query a second time to read the value.
+            ' runs the query again to read the value.
             XMLW.WriteStartElement("Poblacion")
-            If cmd.ExecuteScalar IsNot DBNull.Value Then
+            If cmd.ExecuteScalar IsNot Nothing AndAlso cmd.ExecuteScalar IsNot DBNull.Value Then
                 XMLW.WriteString(cmd.ExecuteScalar)
             ElseIf dtAbonados(0)("Ciudad") Is DBNull.Value = False Then
                 XMLW.WriteString(dtAbonados(0)("Ciudad"))
@@ -1446,7 +1448,7 @@ Public Class FacturaEVarios
             cmd.Parameters.Add("@Codigo", SqlDbType.Int).Value = dtAbonados(0)("Ciudad")
             ' A missing province only warns and writes "No determinado". It does not cancel the
             ' file.
-            If cmd.ExecuteScalar IsNot DBNull.Value Then
+            If cmd.ExecuteScalar IsNot Nothing AndAlso cmd.ExecuteScalar IsNot DBNull.Value Then
                 XMLW.WriteString(cmd.ExecuteScalar)
             Else
                 MessageBox.Show("La correlación entre la dirección de facturación y la provincia a la que pertenece es incorrecta. Revise los mantenimientos de las tablas ciudades y provincias.", "Welnerio")
@@ -1805,10 +1807,10 @@ Public Class FacturaEVarios
                 XMLW.WriteEndElement()
             End If
         Catch ex As Exception
-            ' Unlike the other builders, this handler only shows the message and leaves errorGen
-            ' alone. Generation carries on with whatever part of the address block was already
-            ' written.
+            ' This handler shows the message and raises errorGen, so the constructor cancels the
+            ' file.
             MessageBox.Show(ex.Message, "Welnerio")
+            errorGen = True
         End Try
     End Sub
 
@@ -2223,7 +2225,7 @@ Public Class FacturaEVarios
             cmd = New SqlClient.SqlCommand(sql, db)
             cmd.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa
             cmd.Parameters.Add("@Ciudad", SqlDbType.NVarChar).Value = strCiudad
-            If cmd.ExecuteScalar Is DBNull.Value Then
+            If cmd.ExecuteScalar Is Nothing OrElse cmd.ExecuteScalar Is DBNull.Value Then
                 strProvincia = "Pendiente determinar"
             Else
                 strProvincia = cmd.ExecuteScalar
