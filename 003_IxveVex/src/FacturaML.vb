@@ -107,7 +107,9 @@ Public Class FacturaML
         Me.NombreCliente = dt.Rows(0)("NombreAbonado").ToString
         Me.CodTarifa = dt.Rows(0)("Tarifa").ToString
         Me.NombreTarifa = dt.Rows(0)("NombreTarifa").ToString
-        Me.CodCalendario = dt.Rows(0)("Calendario").ToString
+        If Not dt.Rows(0)("Calendario") Is DBNull.Value Then
+            Me.CodCalendario = dt.Rows(0)("Calendario").ToString
+        End If
         Me.NombreCalendario = dt.Rows(0)("NombreCalendario").ToString
         If Not dt.Rows(0)("Potencia") Is DBNull.Value Then
             Me.Potencia = dt.Rows(0)("potencia").ToString
@@ -158,7 +160,9 @@ Public Class FacturaML
         Me.NombreCliente = drRegistro("NombreAbonado").ToString
         Me.CodTarifa = drRegistro("Tarifa").ToString
         Me.NombreTarifa = drRegistro("NombreTarifa").ToString
-        Me.CodCalendario = drRegistro("Calendario").ToString
+        If Not drRegistro("Calendario") Is DBNull.Value Then
+            Me.CodCalendario = drRegistro("Calendario").ToString
+        End If
         Me.NombreCalendario = drRegistro("NombreCalendario").ToString
         If Not drRegistro("Potencia") Is DBNull.Value Then
             Me.Potencia = drRegistro("potencia").ToString
@@ -199,8 +203,7 @@ Public Class FacturaML
     ''' "002101230E12AE105".
     ''' </summary>
     Private Function ObtenerAgregacionREE(ByVal EmpDistribuidora As Integer, ByVal NivelTension As Integer, ByVal NombreTarifa As String, ByVal Potencia As Double) As String
-        ' Any runtime error is shown in a message box and execution resumes at the next statement,
-        ' so a code is still returned, built from whatever values were set.
+        ' Any runtime error is shown in a message box and Nothing is returned instead of a code.
         On Error GoTo L52
 
         Dim s1 As String
@@ -219,7 +222,7 @@ Public Class FacturaML
 
         Dim V As Double
 
-        Inst = Format(Integer.Parse(EmpDistribuidora), "0000")
+        If EmpDistribuidora < 0 Then Inst = "0000" Else Inst = Format(Integer.Parse(EmpDistribuidora), "0000")
 
 
 
@@ -334,7 +337,7 @@ Public Class FacturaML
         Return ObtenerAgregacionREE
 
 L52:    MessageBox.Show(Err.Description, "Welnerio")
-        Resume Next
+        Return Nothing
     End Function
 
     ''' <summary>
