@@ -85,10 +85,10 @@ Public Class FacturaPeaje
         NombreCliente = Lector.Rows(0).Item("NombreAbonado").ToString
         '/////////////////////////////////////////////////////////
         '/////TARIFA
-        CodTarifa = Lector.Rows(0).Item("Tarifa").ToString
+        If Not IsDBNull(Lector.Rows(0).Item("Tarifa")) Then CodTarifa = Lector.Rows(0).Item("Tarifa").ToString
         NombreTarifa = Lector.Rows(0).Item("NombreTarifa").ToString
         '/////Calendario
-        CodCalendario = Lector.Rows(0).Item("Calendario").ToString
+        If Not IsDBNull(Lector.Rows(0).Item("Calendario")) Then CodCalendario = Lector.Rows(0).Item("Calendario").ToString
         NombreCalendario = Lector.Rows(0).Item("NombreCalendario").ToString
         ' This must run after CodigoCliente is set, because it uses the code read from the row.
         Agregacion = PerfiladoTarificador.ObtenerAgregacionPassPool(CodigoCliente)
