@@ -163,9 +163,17 @@ Partial Public Class FacturasXml_GAS
                         ' @fichero column.
                         Dim lectorXml As New XmlTextReader(fInfo.FullName)
                         lectorXml.XmlResolver = Nothing
-                        Dim Xml As New SqlXml(lectorXml)
+                        Dim Xml As SqlXml
                         Dim ficheroSerializado As String
-                        ficheroSerializado = Xml.Value
+                        Try
+                            Xml = New SqlXml(lectorXml)
+                            ficheroSerializado = Xml.Value
+                        Catch ex As XmlException
+                            MessageBox.Show("El fichero " & fInfo.Name & " no es el tipo de fichero esperado.", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
+                            Continue For
+                        Finally
+                            lectorXml.Close()
+                        End Try
                         Xml = Nothing
 
 
@@ -188,18 +196,17 @@ Partial Public Class FacturasXml_GAS
                             'No comprobamos que todos los campos estén rellenos para poder importar ficheros con información incompleta
                             If Not file.Tables.Contains("datosempresaemisora") Then
                                 MessageBox.Show("El fichero no contiene información acerca de la empresa emisora.", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
-                                Exit Sub
+                                Continue For
                             End If
                             If Not file.Tables.Contains("factura") Then
                                 MessageBox.Show("El fichero no contiene facturas.", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
-                                Exit Sub
+                                Continue For
                             End If
 
-                            ' Exit Sub here and at the two checks above stops the whole batch.
-                            ' Later files are not processed and the grid is not reloaded.
+                            ' Here and at the two checks above only this file is skipped.
                             If file.Tables("cabecera")(0)("CodProceso") = "33" Then
                                 MessageBox.Show("Opción no permitida para Facturas Tipo 33.", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
-                                Exit Sub
+                                Continue For
                             End If
 
                             Dim codEmisora As Integer
@@ -301,15 +308,17 @@ Partial Public Class FacturasXml_GAS
 
                                             ' A subscriber with condAbo 'Alta' is preferred, with
                                             ' 'Baja' as the fallback.
-                                            Dim consultaCliente As New SqlCommand("Select CodAbonado from Abonados where CUPS like @cups and condAbo='Alta'", db)
+                                            Dim consultaCliente As New SqlCommand("Select CodAbonado from Abonados where empresa=@empresa and CUPS like @cups and condAbo='Alta'", db)
                                             consultaCliente.Parameters.Add("@cups", SqlDbType.NVarChar).Value = cupsi + "%"
+                                            consultaCliente.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
                                             codCliente = consultaCliente.ExecuteScalar()
                                             ' ExecuteScalar returning Nothing leaves the Integer
                                             ' at 0, so this tests for 0. A CUPS with no match is
                                             ' stored with codCliente 0.
                                             If codCliente = Nothing Then
-                                                consultaCliente = New SqlCommand("Select CodAbonado from Abonados where CUPS like @cups and condAbo='Baja'", db)
+                                                consultaCliente = New SqlCommand("Select CodAbonado from Abonados where empresa=@empresa and CUPS like @cups and condAbo='Baja'", db)
                                                 consultaCliente.Parameters.Add("@cups", SqlDbType.NVarChar).Value = cupsi + "%"
+                                                consultaCliente.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
                                                 codCliente = consultaCliente.ExecuteScalar()
                                             End If
 
