@@ -333,7 +333,7 @@ Partial Public Class FacturasXml_GAS
                             clase_fact = dsObj_Factura("tipofactura")
 
                             If Factura.Length > 20 Then
-                                Factura.Substring(0, (Factura.Length - 20))
+                                Factura = Factura.Substring(0, (Factura.Length - 20))
                             Else
                                 Factura = ""
                             End If
@@ -353,7 +353,7 @@ Partial Public Class FacturasXml_GAS
                             ' ConPseudo set to "S".
                             If pseudoFactura > "" Then
                                 If pseudoFactura.Length > 20 Then
-                                    Factura = pseudoFactura.Substring(0, (Factura.Length - 20))
+                                    Factura = pseudoFactura.Substring(0, (pseudoFactura.Length - 20))
                                 Else
                                     Factura = pseudoFactura
                                 End If
@@ -608,7 +608,7 @@ Partial Public Class FacturasXml_GAS
                                 Dim mayor1 As Integer = 0
                                 Dim mayor2 As Integer = 0
                                 Dim igual As Boolean = True
-                                Dim encontrado As Boolean
+                                Dim encontrado As Boolean = False
 
                                 ' ns holds the list-1 numerator rows of the whole document,
                                 ' not only those of the first meter. It is searched when
@@ -941,9 +941,9 @@ Partial Public Class FacturasXml_GAS
                                 Next
                                 For Each row2 As DataRow In ds_numerador
                                     If row2("listanumeradores_Id") = 2 Then
-                                        Numconsumo2 += row2("consumo").ToString.Replace(".", ",")
-                                        Numlectant2 += row2("lectant").ToString.Replace(".", ",")
-                                        Numlectact2 += row2("lecact").ToString.Replace(".", ",")
+                                        Numconsumo3 += row2("consumo").ToString.Replace(".", ",")
+                                        Numlectant3 += row2("lectant").ToString.Replace(".", ",")
+                                        Numlectact3 += row2("lecact").ToString.Replace(".", ",")
                                     End If
                                 Next
 
@@ -1231,7 +1231,7 @@ Partial Public Class FacturasXml_GAS
                                             consumoT1 = row2("consumo").ToString.Replace(".", ",")
                                             contadorActiva += consumoT1
                                             Try
-                                                factor_conversion = medidor(2).Item("factorconver").ToString.Replace(".", ",")
+                                                factor_conversion = medidor(1).Item("factorconver").ToString.Replace(".", ",")
                                             Catch ex As Exception
                                             End Try
                                             Try
@@ -1732,6 +1732,7 @@ Partial Public Class FacturasXml_GAS
                                         ' Rows(0) throws.
                                         If Trim(dtae1.Rows(0)("ModoFact")) = "B" Then modofacturacion = "B"
                                         If modofacturacion = "B" And dtae1.Rows(0)("FacturarDias") = 1 Then dias = dias + 1
+                                        If dias = 0 Then dias = 1
                                         ImporteCanonIRC = Math.Round(importe_canon / dias, 6)
 
                                         ' CanonFinca is matched by exact equality on the
@@ -1758,7 +1759,8 @@ Partial Public Class FacturasXml_GAS
                                             ' common-installation rental with period "D".
                                             selacanon = New SqlCommand("Select max(Codigo) as Codigo from CanonFinca where Empresa= @Empresa ", db)
                                             selacanon.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa.Trim
-                                            Dim maxcanon As Long = selacanon.ExecuteScalar()
+                                            Dim maximo As Object = selacanon.ExecuteScalar()
+                                            Dim maxcanon As Long = If(IsDBNull(maximo), 0, maximo)
                                             maxcanon = maxcanon + 1
 
                                             selacanon = New SqlCommand("insert into Canonfinca(Empresa,codigo,Descripcion,Importe,Periodo) values(@Empresa,@Canon,@Descripcion,@Importe,@Periodo)", db)
@@ -2399,7 +2401,7 @@ Partial Public Class FacturasXml_GAS
                                                 If dtcoLin1.Rows.Count = 0 Then
                                                     numeroLinea = 1
                                                 Else
-                                                    numeroLinea = dtcoLin1.Rows(0)("Linea") + 1
+                                                    numeroLinea = dtcoLin1.Rows(dtcoLin1.Rows.Count - 1)("Linea") + 1
                                                 End If
                                                 For Each row2 As DataRow In ds_conceptos
 
