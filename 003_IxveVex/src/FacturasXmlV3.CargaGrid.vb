@@ -49,12 +49,12 @@ Partial Public Class FacturasXmlV3
             ' Unlike the import range, the invoice-date bounds keep the picker's time of day.
             Dim dD2 As Date = dtDesde.Value
             Dim dH2 As Date
-            ' An empty txtFechaHasta means no upper limit on the invoice date, so Date.MaxValue is
-            ' used as the bound.
+            ' An empty txtFechaHasta means no upper limit on the invoice date, so the largest SQL
+            ' datetime value is used as the bound.
             If txtFechaHasta.Text <> "" Then
                 dH2 = dtHasta.Value
             Else
-                dH2 = Date.MaxValue
+                dH2 = System.Data.SqlTypes.SqlDateTime.MaxValue.Value
             End If
 
             Dim tipo As String
