@@ -74,7 +74,17 @@ Partial Public Class FacturasXml
                     ' With no resolver, external DTDs and entities referenced by the file are not
                     ' fetched.
                     lectorXml.XmlResolver = Nothing
-                    xmlContents = New SqlTypes.SqlXml(lectorXml)
+                    ' A file that is not well-formed XML is reported and skipped, like one that
+                    ' does not deserialize below.
+                    Try
+                        xmlContents = New SqlTypes.SqlXml(lectorXml)
+                    Catch ex As XmlException
+                        MessageBox.Show("El fichero " & unFichero.Name & " no es el tipo de fichero esperado.", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
+                        erroresImportacion = True
+                        Continue For
+                    Finally
+                        lectorXml.Close()
+                    End Try
 
                     ' Despite its name, textoIncidencia holds the whole XML text of the file. The
                     ' same text is later stored in the @fichero column.
@@ -170,15 +180,17 @@ Partial Public Class FacturasXml
                                 cups6 = cupsXml
                             End If
 
-                            cmd6 = New SqlCommand("Select CodAbonado from Abonados where CUPS like @cups and condAbo='Alta'", db)
+                            cmd6 = New SqlCommand("Select CodAbonado from Abonados where empresa=@empresa and CUPS like @cups and condAbo='Alta'", db)
                             cmd6.Parameters.Add("@cups", SqlDbType.NVarChar).Value = cups6 + "%"
+                            cmd6.Parameters.Add("@empresa", SqlDbType.Int).Value = Datos.CodigoEmpresa
                             ' CInt of Nothing is 0, so 0 means no match. Active ("Alta")
                             ' subscribers are tried first, then those with condAbo 'Baja'. If both
                             ' miss, 0 is stored as the client code.
                             codigoCliente = CInt(cmd6.ExecuteScalar)
                             If codigoCliente = 0 Then
-                                cmd6 = New SqlCommand("Select CodAbonado from Abonados where CUPS like @cups and condAbo='Baja'", db)
+                                cmd6 = New SqlCommand("Select CodAbonado from Abonados where empresa=@empresa and CUPS like @cups and condAbo='Baja'", db)
                                 cmd6.Parameters.Add("@cups", SqlDbType.NVarChar).Value = cups6 + "%"
+                                cmd6.Parameters.Add("@empresa", SqlDbType.Int).Value = Datos.CodigoEmpresa
 
                                 codigoCliente = CInt(cmd6.ExecuteScalar)
 
