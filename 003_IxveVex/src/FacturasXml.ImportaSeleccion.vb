@@ -58,7 +58,14 @@ Partial Public Class FacturasXml
                     ' stored as the @fichero value.
                     Dim lector As New XmlTextReader(f.FullName)
                     lector.XmlResolver = Nothing
-                    sqlSerial = New System.Data.SqlTypes.SqlXml(lector)
+                    Try
+                        sqlSerial = New System.Data.SqlTypes.SqlXml(lector)
+                    Catch ex As XmlException
+                        MessageBox.Show("El fichero " & f.Name & " no es el tipo de fichero esperado.", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
+                        Continue For
+                    Finally
+                        lector.Close()
+                    End Try
                     c = sqlSerial.Value
                     sqlSerial = Nothing
 
@@ -167,16 +174,18 @@ Partial Public Class FacturasXml
                             ' An active subscriber ('Alta') is preferred. ExecuteScalar returns
                             ' Nothing when no row matches, which converts to 0 and triggers the
                             ' lookup among 'Baja' subscribers.
-                            Dim cmdIn As New SqlCommand("Select CodAbonado from Abonados where CUPS like @cups and condAbo='Alta'", db)
+                            Dim cmdIn As New SqlCommand("Select CodAbonado from Abonados where empresa=@empresa and CUPS like @cups and condAbo='Alta'", db)
                             cmdIn.Parameters.Add("@cups", SqlDbType.NVarChar).Value = objetoCups + "%"
+                            cmdIn.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
 
                             codCliente = cmdIn.ExecuteScalar
                             If codCliente = 0 Then
                                 ' Among subscribers who have left, the one with the latest
                                 ' FechaBaja is taken. If none is found, codCliente stays 0 and is
                                 ' stored as 0.
-                                cmdIn = New SqlCommand("Select CodAbonado from Abonados where CUPS like @cups and condAbo='Baja' order by Abonados.FechaBaja desc ", db)
+                                cmdIn = New SqlCommand("Select CodAbonado from Abonados where empresa=@empresa and CUPS like @cups and condAbo='Baja' order by Abonados.FechaBaja desc ", db)
                                 cmdIn.Parameters.Add("@cups", SqlDbType.NVarChar).Value = objetoCups + "%"
+                                cmdIn.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
 
                                 codCliente = cmdIn.ExecuteScalar
                             End If
@@ -228,9 +237,8 @@ Partial Public Class FacturasXml
                                 textoIncidencias += dv(0).Item("Texto") & ". "
                             End If
 
-                            ' This check is limited to the current company, unlike the subscriber
-                            ' lookup above. Its failure (code 3) rejects the invoice even when a
-                            ' codCliente was found.
+                            ' This check is limited to the current company, like the subscriber
+                            ' lookup above. Its failure (code 3) rejects the invoice.
                             Dim cmdCups As New SqlCommand("select cups from abonados where empresa=@empresa and cups like @cups", db)
                             cmdCups.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
                             cmdCups.Parameters.Add("@cups", SqlDbType.NVarChar).Value = objetoCups & "%"
