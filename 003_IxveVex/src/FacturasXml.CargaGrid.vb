@@ -41,7 +41,7 @@ Partial Public Class FacturasXml
             If txtFechaHasta.Text <> "" Then
                 hastaF = dtHasta.Value
             Else
-                hastaF = Date.MaxValue
+                hastaF = System.Data.SqlTypes.SqlDateTime.MaxValue.Value
             End If
 
             Dim tipoF As String
