@@ -132,11 +132,12 @@ Partial Public Class FacturasXml
 
 
             ' Starting a document path relies on the shell's file association for .xml.
-            Dim Abrir As New Process
-            With Abrir
-                .StartInfo.FileName = carpetaTemporal & "\Factura.xml"
-                .Start()
-            End With
+            Using Abrir As New Process
+                With Abrir
+                    .StartInfo.FileName = carpetaTemporal & "\Factura.xml"
+                    .Start()
+                End With
+            End Using
 
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Welnerio")
@@ -219,8 +220,8 @@ Partial Public Class FacturasXml
 
     ''' <summary>
     ''' Returns the access tariff code for a customer of the current company. An empty string means
-    ''' no customer, no matching tariff (the left join yields DBNull), or a query error; callers
-    ''' cannot tell these apart.
+    ''' no customer, no matching tariff (the left join yields DBNull), or a query error, which is
+    ''' shown first.
     ''' </summary>
     Function getTarifaXML(ByVal abonado As String) As String
         Try
@@ -238,6 +239,7 @@ Partial Public Class FacturasXml
                 getTarifaXML = ""
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "Welnerio")
             getTarifaXML = ""
         End Try
     End Function
@@ -258,9 +260,9 @@ Partial Public Class FacturasXml
 
         NoGrabarLectura = 0
         If dt.Rows.Count <> 0 Then
-            ' A database null is not Nothing. It fails the integer conversion, which is reported
-            ' and leaves the result at 0.
-            If Not dt(0)("NoGRabarLectura") Is Nothing Then
+            ' A database null is not Nothing, so it is tested for separately and leaves the
+            ' result at 0.
+            If Not dt(0)("NoGRabarLectura") Is Nothing AndAlso dt(0)("NoGRabarLectura") IsNot DBNull.Value Then
                 NoGrabarLectura = dt(0)("NoGRabarLectura")
             End If
         End If
@@ -320,7 +322,7 @@ L0:
 
         AltasDirectas = 0
         If dt.Rows.Count <> 0 Then
-            If Not dt(0)("AltasDirectas") Is Nothing Then
+            If Not dt(0)("AltasDirectas") Is Nothing AndAlso dt(0)("AltasDirectas") IsNot DBNull.Value Then
                 AltasDirectas = dt(0)("AltasDirectas")
             End If
         End If
@@ -350,7 +352,7 @@ L0:
 
         NoCompararFecha = 0
         If dt.Rows.Count <> 0 Then
-            If Not dt(0)("NoCompararFecha") Is Nothing Then
+            If Not dt(0)("NoCompararFecha") Is Nothing AndAlso dt(0)("NoCompararFecha") IsNot DBNull.Value Then
                 NoCompararFecha = dt(0)("NoCompararFecha")
             End If
         End If
