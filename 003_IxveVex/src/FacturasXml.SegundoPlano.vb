@@ -16,7 +16,7 @@ Partial Public Class FacturasXml
         Dim dt As New DataTable
         da.Fill(dt)
         If dt.Rows.Count <> 0 Then
-            If dt(0)("NoCompararLectura") IsNot Nothing Then NoCompararLectura = dt(0)("NoCompararLectura")
+            If dt(0)("NoCompararLectura") IsNot Nothing AndAlso dt(0)("NoCompararLectura") IsNot DBNull.Value Then NoCompararLectura = dt(0)("NoCompararLectura")
         End If
         dt.Dispose()
 
@@ -337,8 +337,14 @@ Err_:
 
     Private Sub btnCodigo_Click(sender As Object, e As EventArgs) Handles btnCodigo.Click
         If tbCodigo.Text <> "" Then
-            ' The text must convert to an Integer. Non-numeric input raises an exception here.
-            Dim codabonado As Integer = tbCodigo.Text
+            ' The text must convert to an Integer. Non-numeric input shows a warning and nothing is looked up.
+            Dim codabonado As Integer
+            Try
+                codabonado = tbCodigo.Text
+            Catch ex As InvalidCastException
+                MessageBox.Show("Introduce un código de cliente.", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
+                Exit Sub
+            End Try
             Dim sql As New SqlClient.SqlCommand("Select NombreAbonado from Abonados where empresa=" & CodigoEmpresa & " and CodAbonado=" & codabonado & "", db)
             Dim da As New SqlClient.SqlDataAdapter(sql)
             Dim cb As SqlClient.SqlCommandBuilder = New SqlClient.SqlCommandBuilder(da)
@@ -388,8 +394,9 @@ Err_:
             ' the focus and is fully selected so the user can retype it.
             If txtFechaDesde.Text <> "" Then
                 If IsDate(txtFechaDesde.Text) = True Then
-                    txtFechaDesde.Text = Format(DateTime.Parse(txtFechaDesde.Text), "dd/MM/yyyy")
-                    dtDesde.Value = DateTime.Parse(txtFechaDesde.Text)
+                    Dim fecha As Date = DateTime.Parse(txtFechaDesde.Text)
+                    txtFechaDesde.Text = Format(fecha, "dd/MM/yyyy")
+                    dtDesde.Value = fecha
                 Else
                     MessageBox.Show("Introduzca una fecha valida", "Welnerio")
                     txtFechaDesde.Focus()
@@ -421,8 +428,9 @@ Err_:
         Try
             If txtFechaHasta.Text <> "" Then
                 If IsDate(txtFechaHasta.Text) = True Then
-                    txtFechaHasta.Text = Format(DateTime.Parse(txtFechaHasta.Text), "dd/MM/yyyy")
-                    dtHasta.Value = DateTime.Parse(txtFechaHasta.Text)
+                    Dim fecha As Date = DateTime.Parse(txtFechaHasta.Text)
+                    txtFechaHasta.Text = Format(fecha, "dd/MM/yyyy")
+                    dtHasta.Value = fecha
                 Else
                     MessageBox.Show("Introduzca una fecha valida", "Welnerio")
                     txtFechaHasta.Focus()
@@ -455,8 +463,9 @@ Err_:
         Try
             If tbHasta.Text <> "" Then
                 If IsDate(tbHasta.Text) = True Then
-                    tbHasta.Text = Format(DateTime.Parse(tbHasta.Text), "dd/MM/yyyy")
-                    tpHasta.Value = DateTime.Parse(tbHasta.Text)
+                    Dim fecha As Date = DateTime.Parse(tbHasta.Text)
+                    tbHasta.Text = Format(fecha, "dd/MM/yyyy")
+                    tpHasta.Value = fecha
                 Else
                     MessageBox.Show("Introduzca una fecha valida", "Welnerio")
                     tbHasta.Focus()
