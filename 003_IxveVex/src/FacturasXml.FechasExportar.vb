@@ -26,11 +26,12 @@ Partial Public Class FacturasXml
         Try
             If tbDesde.Text <> "" Then
                 If IsDate(tbDesde.Text) Then
-                    ' Typed text is reformatted to dd/MM/yyyy and then parsed again into the
-                    ' picker. Both steps use the current culture, so an entry accepted by IsDate
-                    ' is read the same way twice.
-                    tbDesde.Text = Format(Date.Parse(tbDesde.Text), "dd/MM/yyyy")
-                    tpDesde.Value = Date.Parse(tbDesde.Text)
+                    ' Typed text is parsed once with the current culture; the box shows that
+                    ' date as dd/MM/yyyy and the picker takes the same parsed value, so an entry
+                    ' accepted by IsDate is read only once.
+                    Dim fecha As Date = Date.Parse(tbDesde.Text)
+                    tbDesde.Text = Format(fecha, "dd/MM/yyyy")
+                    tpDesde.Value = fecha
                 Else
                     MessageBox.Show("Introduzca una fecha valida", "Welnerio")
                     ' The invalid text is left selected with the focus back in the box, so the
