@@ -4,7 +4,7 @@ Partial Public Class FacturasXml2017
 
     ''' <summary>
     ''' Reactive energy is billed by default. Only an explicit "N" setting for the tariff turns it
-    ''' off. Any exception is caught and leaves True in place.
+    ''' off. Any exception is passed on to the caller.
     ''' </summary>
     Function FacturarReactiva(Tarifa As String, Fecha As Date) As Boolean
         FacturarReactiva = True
@@ -47,7 +47,7 @@ Partial Public Class FacturasXml2017
                 End If
             End If
         Catch ex As Exception
-
+            Throw
         End Try
 
 
@@ -55,7 +55,7 @@ Partial Public Class FacturasXml2017
 
     ''' <summary>
     ''' The closure history flag is read from the Empresa row of the current company. Only a stored
-    ''' value of 1 returns True. No row, a NULL, or an exception returns False.
+    ''' value of 1 returns True. No row or a NULL returns False; an exception is passed on to the caller.
     ''' </summary>
     Function HistoricoCierresFacturacion() As Boolean
         HistoricoCierresFacturacion = False
@@ -78,7 +78,7 @@ Partial Public Class FacturasXml2017
                 End If
             End If
         Catch ex As Exception
-
+            Throw
         End Try
     End Function
 
