@@ -70,16 +70,22 @@ Partial Public Class FacturasXml2017
                         ' With no resolver, no external DTD or entity is fetched while reading the
                         ' invoice file.
                         lectorXml.XmlResolver = Nothing
-                        ' The whole file is read into xmlData here. The same text is stored in the
-                        ' fichero column.
-                        sqlXML = New SqlXml(lectorXml)
-                        Dim xmlData As String = sqlXML.Value()
-                        sqlXML = Nothing
+                        Dim xmlData As String = Nothing
 
                         Dim xmlContent As New Facturacion2017.MensajeFacturacion
                         Dim xmlHelper As New XmlHelper
 
                         Try
+                            ' The whole file is read into xmlData here. The same text is stored in
+                            ' the fichero column. A file that is not well-formed XML is reported
+                            ' and skipped below like one that does not deserialize.
+                            Try
+                                sqlXML = New SqlXml(lectorXml)
+                                xmlData = sqlXML.Value()
+                            Finally
+                                lectorXml.Close()
+                            End Try
+                            sqlXML = Nothing
                             xmlContent = xmlHelper.Deserialize(New XmlSerializer(New Facturacion2017.MensajeFacturacion().GetType), xmlData)
                         Catch ex As Exception
                             MessageBox.Show("El fichero " & fich.Name & " no es el tipo de fichero esperado.", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
@@ -196,7 +202,8 @@ Partial Public Class FacturasXml2017
                                 End If
 
                                 Dim codAbo As Integer
-                                cmd = New SqlCommand("Select CodAbonado from Abonados where CUPS like @cups and condAbo='Alta'", db)
+                                cmd = New SqlCommand("Select CodAbonado from Abonados where empresa=@empresa and CUPS like @cups and condAbo='Alta'", db)
+                                cmd.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
                                 cmd.Parameters.Add("@cups", SqlDbType.NVarChar).Value = cupsReducido + "%"
                                 codAbo = cmd.ExecuteScalar()
 
@@ -206,7 +213,8 @@ Partial Public Class FacturasXml2017
                                 ' ('Baja') one is used by FechaBaja. If neither exists, 0 is
                                 ' stored as the client code.
                                 If codAbo = Nothing Then
-                                    cmd = New SqlCommand("Select CodAbonado from Abonados where CUPS like @cups and condAbo='Baja' order by Abonados.FechaBaja desc", db)
+                                    cmd = New SqlCommand("Select CodAbonado from Abonados where empresa=@empresa and CUPS like @cups and condAbo='Baja' order by Abonados.FechaBaja desc", db)
+                                    cmd.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
                                     cmd.Parameters.Add("@cups", SqlDbType.NVarChar).Value = cupsReducido + "%"
                                     codAbo = cmd.ExecuteScalar()
                                 End If
