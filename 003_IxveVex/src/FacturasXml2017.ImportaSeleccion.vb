@@ -55,14 +55,17 @@ Partial Public Class FacturasXml2017
                     ' textoIncidencias is shared at form level and must be cleared for each file,
                     ' or one invoice's texts would be stored with the next.
                     textoIncidencias = ""
-                    srX = New SqlTypes.SqlXml(New System.Xml.XmlTextReader(fi.FullName))
-                    Dim valorXML As String = srX.Value
-                    srX = Nothing
+                    Dim valorXML As String = Nothing
                     Dim objetoDeserializado As New Facturacion2017.MensajeFacturacion
                     Dim xmlutil As New XmlHelper
                     ' A file that does not deserialize as MensajeFacturacion is reported and
                     ' skipped. It is not inserted, not counted in i and not copied to any folder.
                     Try
+                        Using lectorXml As New System.Xml.XmlTextReader(fi.FullName)
+                            srX = New SqlTypes.SqlXml(lectorXml)
+                            valorXML = srX.Value
+                        End Using
+                        srX = Nothing
 
                         objetoDeserializado = xmlutil.Deserialize(New XmlSerializer((New Facturacion2017.MensajeFacturacion).GetType), valorXML)
 
@@ -157,7 +160,8 @@ Partial Public Class FacturasXml2017
                             Else
                                 cupsCod = cups
                             End If
-                            Dim selectAbonado As New SqlCommand("Select CodAbonado from Abonados where CUPS like @cups and condAbo='Alta'", db)
+                            Dim selectAbonado As New SqlCommand("Select CodAbonado from Abonados where empresa=@empresa and CUPS like @cups and condAbo='Alta'", db)
+                            selectAbonado.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
                             selectAbonado.Parameters.Add("@cups", SqlDbType.NVarChar).Value = cupsCod + "%"
                             ' A query with no rows gives Nothing, which converts to 0 here. So 0
                             ' means no subscriber in "Alta", and the lookup then takes the
@@ -165,7 +169,8 @@ Partial Public Class FacturasXml2017
                             ' neither exists, 0 is stored as codCliente.
                             Dim codAbo As Integer = selectAbonado.ExecuteScalar()
                             If codAbo = 0 Then
-                                selectAbonado = New SqlCommand("Select CodAbonado from Abonados where CUPS like @cups and condAbo='Baja' order by Abonados.FechaBaja desc ", db)
+                                selectAbonado = New SqlCommand("Select CodAbonado from Abonados where empresa=@empresa and CUPS like @cups and condAbo='Baja' order by Abonados.FechaBaja desc ", db)
+                                selectAbonado.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
                                 selectAbonado.Parameters.Add("@cups", SqlDbType.NVarChar).Value = cupsCod + "%"
                                 codAbo = selectAbonado.ExecuteScalar()
                             End If
