@@ -32,8 +32,8 @@ Partial Public Class FacturasXml2017
 
             Dim desde As Date
             Dim hasta As Date
-            ' Both bounds are truncated to midnight. With the <= below, imports timed later on the
-            ' "hasta" day fall outside the range.
+            ' Both bounds are truncated to midnight. Imports are stamped with the import day at
+            ' midnight, so the <= below keeps the imports of the "hasta" day.
             desde = tpDesde.Value.Date
             hasta = tpHasta.Value.Date
 
@@ -45,7 +45,7 @@ Partial Public Class FacturasXml2017
             If txtFechaHasta.Text <> "" Then
                 hastaF = dtHasta.Value
             Else
-                hastaF = Date.MaxValue
+                hastaF = System.Data.SqlTypes.SqlDateTime.MaxValue.Value
             End If
 
             Dim tipo As String
