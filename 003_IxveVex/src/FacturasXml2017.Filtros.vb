@@ -221,6 +221,8 @@ Partial Public Class FacturasXml2017
                     codIncidencia = 18
                 Case "Inspección-Lectura Adicional Existente"
                     codIncidencia = 19
+                Case "Fichero sin Medidas"
+                    codIncidencia = 20
                 Case "Regularizadora"
                     codIncidencia = 21
                 Case "Complementaria"
@@ -258,11 +260,10 @@ Partial Public Class FacturasXml2017
             ' The left join still returns a row when the subscriber's TarifaPeaje has no tariff
             ' match; its null TarifaXML becomes "" through ToString. Only the first row is used.
             If DtSql.Rows.Count > 0 Then Return DtSql.Rows(0).Item("TarifaXML").ToString
-            ' "" means no subscriber, no tariff or a failed query alike; callers cannot tell these
-            ' apart.
+            ' "" means no subscriber or no tariff. A failed query is passed on to the caller.
             Return ""
         Catch ex As Exception
-            Return ""
+            Throw
         End Try
     End Function
 
@@ -288,7 +289,7 @@ Partial Public Class FacturasXml2017
         If DtSql.Rows.Count <> 0 Then
             ' DataTable column lookup ignores case, so "NoGRabarLectura" finds the NoGrabarLectura
             ' column.
-            If DtSql(0).Item("NoGRabarLectura") IsNot Nothing Then
+            If DtSql(0).Item("NoGRabarLectura") IsNot DBNull.Value Then
                 NoGrabarLectura = DtSql(0).Item("NoGRabarLectura")
             End If
         End If
