@@ -50,7 +50,7 @@ ERR:
         Dim cmb As New SqlCommandBuilder(da)
         da.Fill(DT)
         If DT.Rows.Count <> 0 Then
-            If DT.Rows(0).Item("AltasDirectas") IsNot Nothing Then
+            If DT.Rows(0).Item("AltasDirectas") IsNot DBNull.Value Then
                 AltasDirectas = DT.Rows(0).Item("AltasDirectas")
             End If
         End If
@@ -73,7 +73,7 @@ ERR:
         Dim cmb As New SqlCommandBuilder(da)
         da.Fill(DT)
         If DT.Rows.Count <> 0 Then
-            If DT.Rows(0).Item("NoCompararFecha") IsNot Nothing Then
+            If DT.Rows(0).Item("NoCompararFecha") IsNot DBNull.Value Then
                 NoCompararFecha = DT.Rows(0).Item("NoCompararFecha")
             End If
         End If
@@ -122,7 +122,7 @@ ERR:
         If DT.Rows.Count <> 0 Then
 
 
-            If DT.Rows(0).Item("NoCompararLectura") IsNot Nothing Then
+            If DT.Rows(0).Item("NoCompararLectura") IsNot DBNull.Value Then
                 NoCompararLectura = DT.Rows(0).Item("NoCompararLectura")
             End If
         End If
@@ -253,10 +253,10 @@ ERR:
             row("MaximetroP" & i & "") = 0
         Next
         For i = 1 To 6
-            If dtDatos(0).Item("P" & i & "ActivaAnterior") IsNot Nothing Then
+            If dtDatos(0).Item("P" & i & "ActivaAnterior") IsNot DBNull.Value Then
                 row("ActivaP" & i & "") = dtDatos(0).Item("P" & i & "ActivaAnterior")
             End If
-            If dtDatos(0).Item("P" & i & "ReactivaAnterior") IsNot Nothing Then
+            If dtDatos(0).Item("P" & i & "ReactivaAnterior") IsNot DBNull.Value Then
                 row("ReactivaP" & i & "") = dtDatos(0).Item("P" & i & "ReactivaAnterior")
             End If
         Next
@@ -388,8 +388,6 @@ ERR:
                     contadorLineasSeleccionadas += 1
                 Next
                 If MessageBox.Show("¿Desea eliminar " & contadorLineasSeleccionadas & " ficheros?", "Welnerio", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1) = Windows.Forms.DialogResult.Yes Then
-                    contadorImportadas += 1
-                    Me.lbCargando.Text = "Borrando: " & contadorImportadas & " de " & contadorLineasSeleccionadas & ""
                     ' An invoice row is identified by company, fiscal invoice code and the
                     ' emitting company's REE code. The parameters are created once and refilled
                     ' for each selected row.
@@ -398,6 +396,8 @@ ERR:
                     cm.Parameters.Add("@codEmisora", SqlDbType.NVarChar)
                     cm.Parameters.Add("@empresa", SqlDbType.Int)
                     For i As Integer = 0 To gridDatos.SelectedRows.Count - 1
+                        contadorImportadas += 1
+                        Me.lbCargando.Text = "Borrando: " & contadorImportadas & " de " & contadorLineasSeleccionadas & ""
                         Dim ReadXML As XmlHelper = New XmlHelper()
                         Dim Mensaje As Facturacion2017.MensajeFacturacion = New Facturacion2017.MensajeFacturacion
                         ' SelectedRows holds row indices into DataSource. The XML stored in
