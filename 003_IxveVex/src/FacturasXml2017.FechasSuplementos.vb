@@ -5,7 +5,13 @@ Partial Public Class FacturasXml2017
 
     Private Sub btnCodigo_Click(sender As System.Object, e As System.EventArgs) Handles btnCodigo.Click
         If tbCodigo.Text <> "" Then
-            Dim codigo As Integer = CInt(tbCodigo.Text)
+            Dim codigo As Integer
+            Try
+                codigo = CInt(tbCodigo.Text)
+            Catch ex As Exception
+                MessageBox.Show("Introduce un código de cliente.", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
+                Exit Sub
+            End Try
             Dim cmd As SqlCommand = New SqlCommand("Select NombreAbonado from Abonados where empresa=@empresa and CodAbonado=@codAbonado", Datos.db)
             cmd.Parameters.Add("@empresa", SqlDbType.Int).Value = Datos.CodigoEmpresa
             cmd.Parameters.Add("@codAbonado", SqlDbType.Int).Value = codigo
@@ -54,8 +60,9 @@ Partial Public Class FacturasXml2017
                 If IsDate(txtFechaDesde.Text) Then
                     ' The next line reparses this dd/MM/yyyy text with the current culture. It
                     ' gives the same date only where that culture reads day before month.
-                    txtFechaDesde.Text = Format(Date.Parse(txtFechaDesde.Text), "dd/MM/yyyy")
-                    dtDesde.Value = Date.Parse(txtFechaDesde.Text)
+                    Dim fecha As Date = Date.Parse(txtFechaDesde.Text)
+                    txtFechaDesde.Text = Format(fecha, "dd/MM/yyyy")
+                    dtDesde.Value = fecha
                 Else
                     MessageBox.Show("Introduzca una fecha valida", "Welnerio")
                     ' Focus returns to the box with its text selected so the user can retype it.
@@ -87,8 +94,9 @@ Partial Public Class FacturasXml2017
         Try
             If txtFechaHasta.Text <> "" Then
                 If IsDate(txtFechaHasta.Text) Then
-                    txtFechaHasta.Text = Format(Date.Parse(txtFechaHasta.Text), "dd/MM/yyyy")
-                    dtHasta.Value = Date.Parse(txtFechaHasta.Text)
+                    Dim fecha As Date = Date.Parse(txtFechaHasta.Text)
+                    txtFechaHasta.Text = Format(fecha, "dd/MM/yyyy")
+                    dtHasta.Value = fecha
                 Else
                     MessageBox.Show("Introduzca una fecha valida", "Welnerio")
                     txtFechaHasta.Focus()
@@ -117,8 +125,9 @@ Partial Public Class FacturasXml2017
         Try
             If tbHasta.Text <> "" Then
                 If IsDate(tbHasta.Text) Then
-                    tbHasta.Text = Format(Date.Parse(tbHasta.Text), "dd/MM/yyyy")
-                    tpHasta.Value = Date.Parse(tbHasta.Text)
+                    Dim fecha As Date = Date.Parse(tbHasta.Text)
+                    tbHasta.Text = Format(fecha, "dd/MM/yyyy")
+                    tpHasta.Value = fecha
                 Else
                     MessageBox.Show("Introduzca una fecha valida", "Welnerio")
                     tbHasta.Focus()
@@ -147,8 +156,9 @@ Partial Public Class FacturasXml2017
         Try
             If tbDesde.Text <> "" Then
                 If IsDate(tbDesde.Text) Then
-                    tbDesde.Text = Format(Date.Parse(tbDesde.Text), "dd/MM/yyyy")
-                    tpDesde.Value = Date.Parse(tbDesde.Text)
+                    Dim fecha As Date = Date.Parse(tbDesde.Text)
+                    tbDesde.Text = Format(fecha, "dd/MM/yyyy")
+                    tpDesde.Value = fecha
                 Else
                     MessageBox.Show("Introduzca una fecha valida", "Welnerio")
                     tbDesde.Focus()
@@ -243,9 +253,9 @@ Partial Public Class FacturasXml2017
                             If num.Length > 20 Then num = num.Substring(num.Length - 20, 20)
                         End If
                         If cod.Length > 20 Then
-                            ' When the code is longer than 20 characters, cod keeps its full text
-                            ' here. Otherwise it becomes empty and is looked up as series "E".
-                            cod.Substring(0, cod.Length - 20)
+                            ' When the code is longer than 20 characters, cod keeps the text before
+                            ' the last 20. Otherwise it becomes empty and is looked up as series "E".
+                            cod = cod.Substring(0, cod.Length - 20)
                         Else
                             cod = ""
                         End If
@@ -328,7 +338,7 @@ Partial Public Class FacturasXml2017
                                         da3.Fill(dt3)
                                         If dt3.Rows.Count <> 0 Then
                                             If Not IsNothing(dt3(0)("prov-nom")) Then
-                                                dt.Rows(0)("BOE2013TextoSuplemento") = "Suplemento territorial por tributos autonómicos de la Provincia de " & dt3(0)("prov-nom") & " del año 2013"
+                                                dt.Rows(0)("BOE2013TextoSuplemento") = "Suplemento territorial por tributos autonómicos de la Provincia de " & dt3.Rows(0)("prov-nom") & " del año 2013"
                                             Else
                                                 dt.Rows(0)("BOE2013TextoSuplemento") = "Suplemento territorial por tributos autonómicos del año 2013"
                                             End If
@@ -358,14 +368,11 @@ Partial Public Class FacturasXml2017
                                             Dim cons6 As String
                                             ' The fields are cut at fixed 14-character positions.
                                             ' Substring(348, 14) needs at least 362 characters, so
-                                            ' a comment of 349 to 361 characters throws, and the
-                                            ' catch below skips the rest of this file's concepts,
-                                            ' although fields already set on the invoice row are
-                                            ' still saved.
-                                            If Len(comentario) > 348 Then
+                                            ' a shorter comment leaves every field empty.
+                                            If Len(comentario) > 361 Then
                                                 po1 = comentario.Substring(6, 14)
                                                 po2 = comentario.Substring(20, 14)
-                                                po3 = comentario.Substring(35, 14)
+                                                po3 = comentario.Substring(34, 14)
                                                 po4 = comentario.Substring(48, 14)
                                                 po5 = comentario.Substring(62, 14)
                                                 po6 = comentario.Substring(76, 14)
@@ -494,7 +501,7 @@ Partial Public Class FacturasXml2017
                                             dt.Rows(0)("BOE2013TextoNumeroFacturas") = "Nº facturas a regularizar: 1"
                                         Else
                                             ' A unit count of 0.25 prints as 4 invoices.
-                                            dt.Rows(0)("BOE2013TextoNumeroFacturas") = "Nº facturas a regularizar: " + CStr(Integer.Parse(1 / concepto.UnidadesConceptoRepercutible))
+                                            dt.Rows(0)("BOE2013TextoNumeroFacturas") = "Nº facturas a regularizar: " + CStr(CInt(1 / concepto.UnidadesConceptoRepercutible))
                                         End If
 
 
