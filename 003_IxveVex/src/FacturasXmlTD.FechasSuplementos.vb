@@ -28,8 +28,9 @@ Partial Public Class FacturasXmlTD
         Try
             If txtFechaHasta.Text <> "" Then
                 If IsDate(txtFechaHasta.Text) Then
-                    txtFechaHasta.Text = Format(DateTime.Parse(txtFechaHasta.Text), "dd/MM/yyyy")
-                    dtHasta.Value = Date.Parse(txtFechaHasta.Text)
+                    Dim fecha As Date = DateTime.Parse(txtFechaHasta.Text)
+                    txtFechaHasta.Text = Format(fecha, "dd/MM/yyyy")
+                    dtHasta.Value = fecha
                 Else
                     MessageBox.Show("Introduzca una fecha valida", "Welnerio")
                     txtFechaHasta.Focus()
@@ -59,8 +60,9 @@ Partial Public Class FacturasXmlTD
         Try
             If tbHasta.Text <> "" Then
                 If IsDate(tbHasta.Text) Then
-                    tbHasta.Text = Format(DateTime.Parse(tbHasta.Text), "dd/MM/yyyy")
-                    tpHasta.Value = Date.Parse(tbHasta.Text)
+                    Dim fecha As Date = DateTime.Parse(tbHasta.Text)
+                    tbHasta.Text = Format(fecha, "dd/MM/yyyy")
+                    tpHasta.Value = fecha
                 Else
                     MessageBox.Show("Introduzca una fecha valida", "Welnerio")
                     tbHasta.Focus()
@@ -90,8 +92,9 @@ Partial Public Class FacturasXmlTD
         Try
             If tbDesde.Text <> "" Then
                 If IsDate(tbDesde.Text) Then
-                    tbDesde.Text = Format(DateTime.Parse(tbDesde.Text), "dd/MM/yyyy")
-                    tpDesde.Value = Date.Parse(tbDesde.Text)
+                    Dim fecha As Date = DateTime.Parse(tbDesde.Text)
+                    tbDesde.Text = Format(fecha, "dd/MM/yyyy")
+                    tpDesde.Value = fecha
                 Else
                     MessageBox.Show("Introduzca una fecha valida", "Welnerio")
                     tbDesde.Focus()
@@ -196,7 +199,7 @@ Partial Public Class FacturasXmlTD
                             numero = numero.Substring(numero.Length - 20, 20)
                         End If
                     Else
-                        numero = mensaje.Facturas.FacturaATR(0).DatosGeneralesFacturaATR.DatosGeneralesFactura.CodigoFiscalFactura
+                        numero = ""
                         serie = numero
                         If numero.Length > 20 Then
                             numero = numero.Substring(numero.Length - 20, 20)
@@ -291,15 +294,15 @@ Partial Public Class FacturasXmlTD
                                         DataTable3.Rows(0).Item("BOE2013TextoSuplemento") = "Suplemento territorial por tributos autonómicos del año 2013"
                                     Else
                                         If dataTable1(0).Item("prov-nom") IsNot Nothing Then
-                                            DataTable3.Rows(0).Item("BOE2013TextoSuplemento") = "Suplemento territorial por tributos autonómicos de la Provincia de " & dataTable1(0).Item("prov-nom") & " del año 2013"
+                                            DataTable3.Rows(0).Item("BOE2013TextoSuplemento") = "Suplemento territorial por tributos autonómicos de la Provincia de " & dataTable1.Rows(0).Item("prov-nom") & " del año 2013"
                                         Else
                                             DataTable3.Rows(0).Item("BOE2013TextoSuplemento") = "Suplemento territorial por tributos autonómicos del año 2013"
                                         End If
                                     End If
-                                    Dim potencia As Double
-                                    Dim consumo As Double
+                                    Dim potencia As Double = 0
+                                    Dim consumo As Double = 0
                                     Dim Coeficiente As String = "0"
-                                    Dim Comentarios As String
+                                    Dim Comentarios As String = Nothing
                                     If datoCOncepto.Comentarios IsNot Nothing Then
                                         Comentarios = datoCOncepto.Comentarios.ToString
                                         Dim Consumo1, Consumo2, Consumo3, Consumo4, Consumo5, Consumo6 As String
@@ -310,10 +313,10 @@ Partial Public Class FacturasXmlTD
                                         ' 278, and a 2-character fraction sits at offset 4.
                                         ' Shorter text leaves every field blank and the fraction
                                         ' at 0.
-                                        If Len(Comentarios) > 348 Then
+                                        If Len(Comentarios) >= 362 Then
                                             Consumo1 = Comentarios.Substring(6, 14)
                                             Consumo2 = Comentarios.Substring(20, 14)
-                                            Consumo3 = Comentarios.Substring(35, 14)
+                                            Consumo3 = Comentarios.Substring(34, 14)
                                             Consumo4 = Comentarios.Substring(48, 14)
                                             Consumo5 = Comentarios.Substring(62, 14)
                                             Consumo6 = Comentarios.Substring(76, 14)
@@ -456,7 +459,7 @@ Partial Public Class FacturasXmlTD
                                     If datoCOncepto.UnidadesConceptoRepercutible = 1 Then
                                         DataTable3.Rows(0).Item("BOE2013TextoNumeroFacturas") = "Nº facturas a regularizar: 1"
                                     Else
-                                        DataTable3.Rows(0).Item("BOE2013TextoNumeroFacturas") = "Nº facturas a regularizar: " & Integer.Parse(1 / datoCOncepto.UnidadesConceptoRepercutible).ToString
+                                        DataTable3.Rows(0).Item("BOE2013TextoNumeroFacturas") = "Nº facturas a regularizar: " & CInt(1 / datoCOncepto.UnidadesConceptoRepercutible).ToString
                                     End If
                                     ' precio1 stays 0 when ImporteTotalConceptoRepercutible does
                                     ' not parse as a Double.
