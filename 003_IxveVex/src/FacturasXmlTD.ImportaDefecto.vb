@@ -70,16 +70,20 @@ Partial Public Class FacturasXmlTD
                     ' External DTDs and entities are not resolved while the file is read into
                     ' SqlXml, so reading needs no network or file access beyond the file itself.
                     lector.XmlResolver = Nothing
-                    ficheroXml = New SqlTypes.SqlXml(lector)
-                    Dim xmlFichero As String
-                    xmlFichero = ficheroXml.Value
-                    ficheroXml = Nothing
+                    Dim xmlFichero As String = Nothing
 
                     Dim xmlSerializado = New FacturacionTD.MensajeFacturacion
                     Dim helper = New XmlHelper
                     Try
-                        ' A file that fails to deserialize is reported and skipped. It gets no
-                        ' database row and no copy in any folder.
+                        Try
+                            ficheroXml = New SqlTypes.SqlXml(lector)
+                            xmlFichero = ficheroXml.Value
+                        Finally
+                            lector.Close()
+                        End Try
+                        ficheroXml = Nothing
+                        ' A file that is not well-formed XML or fails to deserialize is reported and
+                        ' skipped. It gets no database row and no copy in any folder.
                         xmlSerializado = helper.Deserialize(New XmlSerializer(New FacturacionTD.MensajeFacturacion().GetType), xmlFichero)
                     Catch ex As Exception
                         MessageBox.Show("El fichero " & file.Name & " no es el tipo de fichero esperado.", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
@@ -193,12 +197,13 @@ Partial Public Class FacturasXmlTD
                             Dim Command1 As SqlClient.SqlCommand
                             Dim codAbo As Integer
                             If ProrratearLecturasCambioTitular() = 1 Then
-                                Command1 = New SqlClient.SqlCommand("Select CodAbonado from Abonados where CUPS like @cups and condAbo='Alta' and isnull(Abonados.ApliMax,'')='P'", db)
+                                Command1 = New SqlClient.SqlCommand("Select CodAbonado from Abonados where empresa=@empresa and CUPS like @cups and condAbo='Alta' and isnull(Abonados.ApliMax,'')='P'", db)
                             Else
-                                Command1 = New SqlClient.SqlCommand("Select CodAbonado from Abonados where CUPS like @cups and condAbo='Alta' and isnull(Abonados.ApliMax,'')<>'T' ", db)
+                                Command1 = New SqlClient.SqlCommand("Select CodAbonado from Abonados where empresa=@empresa and CUPS like @cups and condAbo='Alta' and isnull(Abonados.ApliMax,'')<>'T' ", db)
                             End If
 
                             Command1.Parameters.Add("@cups", SqlDbType.NVarChar).Value = CUPS_Cliente + "%"
+                            Command1.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
 
                             ' ExecuteScalar returns Nothing when no subscriber matches, and
                             ' assigning that to an Integer gives 0. So 0 is what triggers the
@@ -210,13 +215,15 @@ Partial Public Class FacturasXmlTD
                             ' is 1), then any 'Baja' subscriber. Each fallback takes the one with
                             ' the latest FechaBaja.
                             If codAbo = 0 And ProrratearLecturasCambioTitular() = 1 Then
-                                Command1 = New SqlClient.SqlCommand("Select CodAbonado from Abonados where CUPS like @cups and condAbo='Alta' order by Abonados.FechaBaja desc", db)
+                                Command1 = New SqlClient.SqlCommand("Select CodAbonado from Abonados where empresa=@empresa and CUPS like @cups and condAbo='Alta' order by Abonados.FechaBaja desc", db)
                                 Command1.Parameters.Add("@cups", SqlDbType.NVarChar).Value = CUPS_Cliente + "%"
+                                Command1.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
                                 codAbo = Command1.ExecuteScalar
                             End If
                             If codAbo = 0 Then
-                                Command1 = New SqlClient.SqlCommand("Select CodAbonado from Abonados where CUPS like @cups and condAbo='Baja'  order by Abonados.FechaBaja desc", db)
+                                Command1 = New SqlClient.SqlCommand("Select CodAbonado from Abonados where empresa=@empresa and CUPS like @cups and condAbo='Baja'  order by Abonados.FechaBaja desc", db)
                                 Command1.Parameters.Add("@cups", SqlDbType.NVarChar).Value = CUPS_Cliente + "%"
+                                Command1.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
                                 codAbo = Command1.ExecuteScalar
                             End If
 
