@@ -44,17 +44,22 @@ Partial Public Class FacturasXmlTD
                         ' With no resolver, no external DTDs or entities are fetched while
                         ' reading.
                         lectorXml.XmlResolver = Nothing
-                        ' The whole file is read into the string xml. That same text is
-                        ' deserialized and is also stored in the @fichero column.
-                        Dim xmlfile As New SqlTypes.SqlXml(lectorXml)
-                        Dim xml = xmlfile.Value
-                        xmlfile = Nothing
+                        Dim xmlfile As SqlTypes.SqlXml = Nothing
+                        Dim xml As String = Nothing
                         Dim facturas As New FacturacionTD.MensajeFacturacion
 
                         Dim reader As New XmlHelper
                         Try
-                            ' A file that does not deserialize is only reported. It is not
-                            ' inserted, not counted and not copied to any folder.
+                            ' The whole file is read into the string xml. That same text is
+                            ' deserialized and is also stored in the @fichero column.
+                            Try
+                                xmlfile = New SqlTypes.SqlXml(lectorXml)
+                                xml = xmlfile.Value
+                            Finally
+                                lectorXml.Close()
+                            End Try
+                            ' A file that is not well-formed XML or does not deserialize is only
+                            ' reported. It is not inserted, not counted and not copied to any folder.
                             facturas = reader.Deserialize(New XmlSerializer(New FacturacionTD.MensajeFacturacion().GetType), xml)
                         Catch ex As Exception
                             MessageBox.Show("El fichero " & miXML.Name & " no es el tipo de fichero esperado.", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
@@ -178,28 +183,31 @@ Partial Public Class FacturasXmlTD
                                 ' active subscriber is tried except those with 'T', and a NULL
                                 ' ApliMax counts as '' so it is included.
                                 If Me.ProrratearLecturasCambioTitular = 1 Then
-                                    cmdCliente = New SqlClient.SqlCommand("Select CodAbonado from Abonados where CUPS like @cups and condAbo='Alta' and isnull(Abonados.ApliMax,'')='P'", db)
+                                    cmdCliente = New SqlClient.SqlCommand("Select CodAbonado from Abonados where Abonados.empresa=@empresa and CUPS like @cups and condAbo='Alta' and isnull(Abonados.ApliMax,'')='P'", db)
                                 Else
-                                    cmdCliente = New SqlClient.SqlCommand("Select CodAbonado from Abonados where CUPS like @cups and condAbo='Alta' and isnull(Abonados.ApliMax,'')<>'T' ", db)
+                                    cmdCliente = New SqlClient.SqlCommand("Select CodAbonado from Abonados where Abonados.empresa=@empresa and CUPS like @cups and condAbo='Alta' and isnull(Abonados.ApliMax,'')<>'T' ", db)
                                 End If
 
                                 cmdCliente.Parameters.Add("@cups", SqlDbType.NVarChar).Value = cups20 & "%"
+                                cmdCliente.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
                                 ' ExecuteScalar returns Nothing when no row matches, and that
                                 ' becomes 0 in the Integer. The fallbacks below test for that 0.
                                 codCliente = cmdCliente.ExecuteScalar
                                 If codCliente = 0 And Me.ProrratearLecturasCambioTitular = 1 Then
                                     ' This fallback only runs in prorate mode. It takes any active
                                     ' subscriber, with the latest FechaBaja first.
-                                    cmdCliente = New SqlClient.SqlCommand("Select CodAbonado from Abonados where CUPS like @cups and condAbo='Alta'  order by Abonados.FechaBaja desc ", db)
+                                    cmdCliente = New SqlClient.SqlCommand("Select CodAbonado from Abonados where Abonados.empresa=@empresa and CUPS like @cups and condAbo='Alta'  order by Abonados.FechaBaja desc ", db)
                                     cmdCliente.Parameters.Add("@cups", SqlDbType.NVarChar).Value = cups20 & "%"
+                                    cmdCliente.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
                                     codCliente = cmdCliente.ExecuteScalar
                                 End If
                                 If codCliente = 0 Then
                                     ' This is the last resort: a subscriber already cancelled,
                                     ' with the latest FechaBaja first. If none matches, codCliente
                                     ' is stored as 0.
-                                    cmdCliente = New SqlClient.SqlCommand("Select CodAbonado from Abonados where CUPS like @cups and condAbo='Baja'  order by Abonados.FechaBaja desc ", db)
+                                    cmdCliente = New SqlClient.SqlCommand("Select CodAbonado from Abonados where Abonados.empresa=@empresa and CUPS like @cups and condAbo='Baja'  order by Abonados.FechaBaja desc ", db)
                                     cmdCliente.Parameters.Add("@cups", SqlDbType.NVarChar).Value = cups20 & "%"
+                                    cmdCliente.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
                                     codCliente = cmdCliente.ExecuteScalar
                                 End If
                                 ' codigoIncidencia keeps only the first incident found, so the
