@@ -63,7 +63,7 @@ Partial Public Class FacturasXmlTD
             If txtFechaHasta.Text <> "" Then
                 FechaFinFactura = dtHasta.Value
             Else
-                FechaFinFactura = Date.MaxValue
+                FechaFinFactura = System.Data.SqlTypes.SqlDateTime.MaxValue.Value
             End If
 
             Dim TipoAct As String
