@@ -192,7 +192,7 @@ Partial Public Class FacturasXmlTD
             lbCargando.Text = accion
             Panel10.Visible = True
             cbTipoFacturaText = cbTipoFactura.Text
-            ' This list has no case for "Fichero sin Medidas", so choosing it keeps the incidence
+            ' Text that matches no case in this list keeps the incidence
             ' code from the previous click.
             Select Case cbTipoIncidencia.Text
                 Case "Todas"
@@ -235,6 +235,8 @@ Partial Public Class FacturasXmlTD
                     codIncidencia = 18
                 Case "Inspección-Lectura Adicional Existente"
                     codIncidencia = 19
+                Case "Fichero sin Medidas"
+                    codIncidencia = 20
                 Case "Regularizadora"
                     codIncidencia = 21
                 Case "Complementaria"
