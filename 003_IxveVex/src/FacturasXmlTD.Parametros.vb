@@ -12,8 +12,9 @@ Partial Public Class FacturasXmlTD
    Inherits System.Windows.Forms.Form
 
    ''' <summary>
-   ''' Returns "" when the subscriber is not found, when the left join finds no tariff (a null
-   ''' TarifaXML becomes ""), or on any error. Callers cannot tell these cases apart.
+   ''' Returns "" when the subscriber is not found or when the left join finds no tariff (a null
+   ''' TarifaXML becomes ""). Callers cannot tell these two cases apart. A query error is raised
+   ''' to the caller.
    ''' </summary>
    Function getTarifaXML(ByVal abonado As String, ByVal Anterior As Boolean) As String
       Try
@@ -52,7 +53,7 @@ Partial Public Class FacturasXmlTD
          End If
 
       Catch ex As Exception
-         Return ""
+         Throw
       End Try
    End Function
 
@@ -68,9 +69,8 @@ Partial Public Class FacturasXmlTD
       Dim rs As New DataTable
       tabla.Fill(rs)
       If rs.Rows.Count <> 0 Then
-         ' DBNull is not Nothing, so a null column passes this check and its conversion to Integer
-         ' raises an error. The handler reports it and the function still returns 0.
-         If rs(0)!NoGRabarLectura IsNot Nothing Then
+         ' A null column gives 0 with no message.
+         If rs(0)!NoGRabarLectura IsNot DBNull.Value Then
             NoGrabarLectura = rs(0)!NoGRabarLectura
          End If
       End If
@@ -283,7 +283,7 @@ PROBLEMA:
       Dim rs As New DataTable
       tabla.Fill(rs)
       If rs.Rows.Count <> 0 Then
-         If rs(0)!AltasDirectas IsNot Nothing Then
+         If rs(0)!AltasDirectas IsNot DBNull.Value Then
             AltasDirectas = rs(0)!AltasDirectas
          End If
       End If
@@ -310,7 +310,7 @@ PROBLEMA:
       Dim rs As New DataTable
       tabla.Fill(rs)
       If rs.Rows.Count <> 0 Then
-         If rs(0)!NoCompararFecha IsNot Nothing Then
+         If rs(0)!NoCompararFecha IsNot DBNull.Value Then
             NoCompararFecha = rs(0)!NoCompararFecha
          End If
       End If
@@ -355,7 +355,7 @@ PROBLEMA:
       Dim rs As New DataTable
       tabla.Fill(rs)
       If rs.Rows.Count <> 0 Then
-         If rs(0)!NoCompararLectura IsNot Nothing Then
+         If rs(0)!NoCompararLectura IsNot DBNull.Value Then
             NoCompararLectura = rs(0)!NoCompararLectura
          End If
       End If
