@@ -350,7 +350,11 @@ ErrorGrabarAbonados:
 
     Private Sub btnCodigo_Click(sender As Object, e As EventArgs) Handles btnCodigo.Click
         If tbCodigo.Text <> "" Then
-            ' The text must convert to Integer; anything else throws here, before the query runs.
+            ' The text must convert to Integer; anything else is reported here, before the query runs.
+            If Not IsNumeric(tbCodigo.Text) Then
+                MessageBox.Show("Introduce un código de cliente.", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
+                Exit Sub
+            End If
             Dim codigo As Integer = tbCodigo.Text
             Dim valor = New SqlClient.SqlCommand("Select NombreAbonado from Abonados where empresa=@empresa and CodAbonado=@codigo", db)
             valor.Parameters.AddWithValue("@empresa", CodigoEmpresa)
@@ -401,8 +405,9 @@ ErrorGrabarAbonados:
             If txtFechaDesde.Text <> "" Then
                 If IsDate(txtFechaDesde.Text) Then
                     ' Normalises the typed date to dd/MM/yyyy before the picker takes the value.
-                    txtFechaDesde.Text = Format(Date.Parse(txtFechaDesde.Text), "dd/MM/yyyy")
-                    dtDesde.Value = Date.Parse(txtFechaDesde.Text)
+                    Dim fecha As Date = Date.Parse(txtFechaDesde.Text)
+                    txtFechaDesde.Text = Format(fecha, "dd/MM/yyyy")
+                    dtDesde.Value = fecha
                 Else
                     MessageBox.Show("Introduzca una fecha valida", "Welnerio")
                     ' Focus and a full selection let the user retype the rejected text directly.
