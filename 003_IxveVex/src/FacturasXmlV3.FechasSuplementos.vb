@@ -35,8 +35,9 @@ Partial Public Class FacturasXmlV3
                 ' IsDate and DateTime.Parse use the current culture. The text is then rewritten as
                 ' dd/MM/yyyy so every entry looks the same.
                 If IsDate(txtFechaHasta.Text) Then
-                    txtFechaHasta.Text = Format(DateTime.Parse(txtFechaHasta.Text), "dd/MM/yyyy")
-                    dtHasta.Value = DateTime.Parse(txtFechaHasta.Text)
+                    Dim fecha As Date = DateTime.Parse(txtFechaHasta.Text)
+                    txtFechaHasta.Text = Format(fecha, "dd/MM/yyyy")
+                    dtHasta.Value = fecha
                 Else
                     ' Focus returns to the box with its text selected so the user can retype the
                     ' date straight away.
@@ -68,8 +69,9 @@ Partial Public Class FacturasXmlV3
         Try
             If tbHasta.Text = "" = False Then
                 If IsDate(tbHasta.Text) Then
-                    tbHasta.Text = Format(DateTime.Parse(tbHasta.Text), "dd/MM/yyyy")
-                    tpHasta.Value = DateTime.Parse(tbHasta.Text)
+                    Dim fecha As Date = DateTime.Parse(tbHasta.Text)
+                    tbHasta.Text = Format(fecha, "dd/MM/yyyy")
+                    tpHasta.Value = fecha
                 Else
                     MessageBox.Show("Introduzca una fecha valida", "Welnerio")
                     tbHasta.Focus()
@@ -100,8 +102,9 @@ Partial Public Class FacturasXmlV3
         Try
             If tbDesde.Text = "" = False Then
                 If IsDate(tbDesde.Text) Then
-                    tbDesde.Text = Format(DateTime.Parse(tbDesde.Text), "dd/MM/yyyy")
-                    tpDesde.Value = DateTime.Parse(tbDesde.Text)
+                    Dim fecha As Date = DateTime.Parse(tbDesde.Text)
+                    tbDesde.Text = Format(fecha, "dd/MM/yyyy")
+                    tpDesde.Value = fecha
                 Else
                     MessageBox.Show("Introduzca una fecha valida", "Welnerio")
                     tbDesde.Focus()
@@ -278,7 +281,7 @@ Partial Public Class FacturasXmlV3
                                         ' The province comes from the customer's supply province.
                                         ' Without a customer row or a province name, the text
                                         ' leaves the province out.
-                                        If dts(0)("prov-nom") Is DBNull.Value = False Then dt1.Rows(0)("BOE2013TextoSuplemento") = "Suplemento territorial por tributos autonómicos de la Provincia de " & dts(0)("prov-nom") & " del año 2013" Else dt1.Rows(0)("BOE2013TextoSuplemento") = "Suplemento territorial por tributos autonómicos del año 2013"
+                                        If dts.Rows(0)("prov-nom") Is DBNull.Value = False Then dt1.Rows(0)("BOE2013TextoSuplemento") = "Suplemento territorial por tributos autonómicos de la Provincia de " & dts.Rows(0)("prov-nom") & " del año 2013" Else dt1.Rows(0)("BOE2013TextoSuplemento") = "Suplemento territorial por tributos autonómicos del año 2013"
                                     Else
                                         dt1.Rows(0)("BOE2013TextoSuplemento") = "Suplemento territorial por tributos autonómicos del año 2013"
                                     End If
@@ -307,10 +310,10 @@ Partial Public Class FacturasXmlV3
                                         ' and six consumption figures start at 278, each 14
                                         ' characters wide. Shorter text leaves every figure blank
                                         ' and the period code at 0.
-                                        If Len(Comentarios) > 348 Then
+                                        If Len(Comentarios) > 361 Then
                                             ImportePotenciaP1 = Comentarios.Substring(6, 14)
                                             ImportePotenciaP2 = Comentarios.Substring(20, 14)
-                                            ImportePotenciaP3 = Comentarios.Substring(35, 14)
+                                            ImportePotenciaP3 = Comentarios.Substring(34, 14)
                                             ImportePotenciaP4 = Comentarios.Substring(48, 14)
                                             ImportePotenciaP5 = Comentarios.Substring(62, 14)
                                             ImportePotenciaP6 = Comentarios.Substring(76, 14)
@@ -435,7 +438,7 @@ Partial Public Class FacturasXmlV3
                                     Else
                                         ' UnidadesConceptoRepercutible is taken as a fraction of
                                         ' one invoice, so 0.5 gives 2 invoices and 0.25 gives 4.
-                                        dt1.Rows(0)("BOE2013TextoNumeroFacturas") = "Nº facturas a regularizar: " & Integer.Parse(1 / ConceptoRepercutible.UnidadesConceptoRepercutible)
+                                        dt1.Rows(0)("BOE2013TextoNumeroFacturas") = "Nº facturas a regularizar: " & CInt(1 / ConceptoRepercutible.UnidadesConceptoRepercutible)
                                     End If
                                     dt1.Rows(0)("BOE2013ImporteTotal") = ImporteConceptoRepercutible
                                     dt1.Rows(0)("BOE2013Fraccion") = Integer.Parse(Fraccion)
