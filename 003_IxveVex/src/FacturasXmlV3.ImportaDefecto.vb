@@ -75,16 +75,21 @@ Partial Public Class FacturasXmlV3
                     ' With no resolver, DTDs and external entities referenced by the file are not
                     ' fetched.
                     lector.XmlResolver = Nothing
-                    sqlXml = New SqlTypes.SqlXml(lector)
-                    Dim strXml As String = sqlXml.Value
-                    sqlXml = Nothing
+                    Dim strXml As String = Nothing
 
                     Dim Mensaje As New MensajeFacturacion
                     Dim x As New XmlHelper
                     Try
-                        ' A file that does not deserialize is reported and skipped. It gets no
-                        ' row, is not copied to any folder, and sets erroresImportacion while the
-                        ' loop continues.
+                        ' A file that is not well-formed XML or does not deserialize is reported
+                        ' and skipped. It gets no row, is not copied to any folder, and sets
+                        ' erroresImportacion while the loop continues.
+                        Try
+                            sqlXml = New SqlTypes.SqlXml(lector)
+                            strXml = sqlXml.Value
+                        Finally
+                            lector.Close()
+                        End Try
+                        sqlXml = Nothing
                         Mensaje = x.Deserialize(New XmlSerializer(New MensajeFacturacion().GetType()), strXml)
                     Catch ex As Exception
                         MessageBox.Show("El fichero " & fichero.Name & " no es el tipo de fichero esperado.", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
@@ -199,24 +204,27 @@ Partial Public Class FacturasXmlV3
                             ' nothing, any active customer with the latest FechaBaja. Finally, a
                             ' customer in Baja with the latest FechaBaja.
                             If ProrratearLecturasCambioTitular() = 1 Then
-                                CodClienteBuscar = New SqlCommand("Select CodAbonado from Abonados where CUPS like @cups and condAbo='Alta' and isnull(Abonados.ApliMax,'')='P'", db)
+                                CodClienteBuscar = New SqlCommand("Select CodAbonado from Abonados where empresa=@empresa and CUPS like @cups and condAbo='Alta' and isnull(Abonados.ApliMax,'')='P'", db)
                             Else
-                                CodClienteBuscar = New SqlCommand("Select CodAbonado from Abonados where CUPS like @cups and condAbo='Alta' and isnull(Abonados.ApliMax,'')<>'T' ", db)
+                                CodClienteBuscar = New SqlCommand("Select CodAbonado from Abonados where empresa=@empresa and CUPS like @cups and condAbo='Alta' and isnull(Abonados.ApliMax,'')<>'T' ", db)
                             End If
 
                             CodClienteBuscar.Parameters.Add("@cups", SqlDbType.NVarChar).Value = ultimo + "%"
+                            CodClienteBuscar.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
                             ' CInt of an empty result gives 0. That is the "not found" value
                             ' tested below, and it is stored as codCliente if every search fails.
                             CodClienteFactura = CInt(CodClienteBuscar.ExecuteScalar)
 
                             If CodClienteFactura = 0 And ProrratearLecturasCambioTitular() = 1 Then
-                                CodClienteBuscar = New SqlCommand("Select CodAbonado from Abonados where CUPS like @cups and condAbo='Alta' order by Abonados.FechaBaja desc", db)
+                                CodClienteBuscar = New SqlCommand("Select CodAbonado from Abonados where empresa=@empresa and CUPS like @cups and condAbo='Alta' order by Abonados.FechaBaja desc", db)
                                 CodClienteBuscar.Parameters.Add("@cups", SqlDbType.NVarChar).Value = ultimo + "%"
+                                CodClienteBuscar.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
                                 CodClienteFactura = CInt(CodClienteBuscar.ExecuteScalar)
                             End If
                             If CodClienteFactura = 0 Then
-                                CodClienteBuscar = New SqlCommand("Select CodAbonado from Abonados where CUPS like @cups and condAbo='Baja'  order by Abonados.FechaBaja desc", db)
+                                CodClienteBuscar = New SqlCommand("Select CodAbonado from Abonados where empresa=@empresa and CUPS like @cups and condAbo='Baja'  order by Abonados.FechaBaja desc", db)
                                 CodClienteBuscar.Parameters.Add("@cups", SqlDbType.NVarChar).Value = ultimo + "%"
+                                CodClienteBuscar.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
                                 CodClienteFactura = CInt(CodClienteBuscar.ExecuteScalar)
 
                             End If
