@@ -83,17 +83,23 @@ Partial Public Class FacturasXmlV3
                     lectorXML.XmlResolver = Nothing
                     ' SqlXml reads the whole document, and its Value is the XML text that is both
                     ' deserialized and stored in FacturasXML.@fichero.
-                    Dim dataXML As SqlTypes.SqlXml = New SqlTypes.SqlXml(lectorXML)
-                    DatosFichero = dataXML.Value
-                    dataXML = Nothing
+                    Dim dataXML As SqlTypes.SqlXml = Nothing
                     Dim MensajeFacturacionTemp As New FacturacionV3.MensajeFacturacion
                     Dim objHelper As New XmlHelper()
                     Dim fac As FacturacionV3.Factura
 
 
                     Try
-                        ' A file that does not deserialize as MensajeFacturacion is only reported:
-                        ' it is not inserted, not counted and not copied to any folder.
+                        ' A file that is not well-formed XML or does not deserialize as
+                        ' MensajeFacturacion is only reported: it is not inserted, not counted and
+                        ' not copied to any folder.
+                        Try
+                            dataXML = New SqlTypes.SqlXml(lectorXML)
+                            DatosFichero = dataXML.Value
+                        Finally
+                            lectorXML.Close()
+                        End Try
+                        dataXML = Nothing
                         MensajeFacturacionTemp = objHelper.Deserialize(New System.Xml.Serialization.XmlSerializer(New FacturacionV3.MensajeFacturacion().GetType), DatosFichero)
 
                     Catch ex As Exception
@@ -206,27 +212,30 @@ Partial Public Class FacturasXmlV3
                             ' With that setting, any active subscriber is tried next, latest
                             ' FechaBaja first. Finally the most recently cancelled one is tried.
                             If ProrratearLecturasCambioTitular() = 1 Then
-                                comandoConsulta = New SqlClient.SqlCommand("Select CodAbonado from Abonados where CUPS like @cups and condAbo='Alta' and isnull(Abonados.ApliMax,'')='P'", db)
+                                comandoConsulta = New SqlClient.SqlCommand("Select CodAbonado from Abonados where empresa=@empresa and CUPS like @cups and condAbo='Alta' and isnull(Abonados.ApliMax,'')='P'", db)
                             Else
-                                comandoConsulta = New SqlClient.SqlCommand("Select CodAbonado from Abonados where CUPS like @cups and condAbo='Alta' and isnull(Abonados.ApliMax,'')<>'T' ", db)
+                                comandoConsulta = New SqlClient.SqlCommand("Select CodAbonado from Abonados where empresa=@empresa and CUPS like @cups and condAbo='Alta' and isnull(Abonados.ApliMax,'')<>'T' ", db)
                             End If
 
                             comandoConsulta.Parameters.Add("@cups", SqlDbType.NVarChar).Value = aliasClienteTemp & "%"
+                            comandoConsulta.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
 
                             ' When no row is found, ExecuteScalar returns Nothing, which converts
                             ' to 0. So 0 means "not found", and 0 is what gets stored in
                             ' codCliente if every lookup fails.
                             codigoAbonado = comandoConsulta.ExecuteScalar
                             If codigoAbonado = 0 And ProrratearLecturasCambioTitular() = 1 Then
-                                comandoConsulta = New SqlClient.SqlCommand("Select CodAbonado from Abonados where CUPS like @cups and condAbo='Alta'  order by Abonados.FechaBaja desc ", db)
+                                comandoConsulta = New SqlClient.SqlCommand("Select CodAbonado from Abonados where empresa=@empresa and CUPS like @cups and condAbo='Alta'  order by Abonados.FechaBaja desc ", db)
 
                                 comandoConsulta.Parameters.Add("@cups", SqlDbType.NVarChar).Value = aliasClienteTemp & "%"
+                                comandoConsulta.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
                                 codigoAbonado = comandoConsulta.ExecuteScalar
                             End If
                             If codigoAbonado = 0 Then
-                                comandoConsulta = New SqlClient.SqlCommand("Select CodAbonado from Abonados where CUPS like @cups and condAbo='Baja'  order by Abonados.FechaBaja desc ", db)
+                                comandoConsulta = New SqlClient.SqlCommand("Select CodAbonado from Abonados where empresa=@empresa and CUPS like @cups and condAbo='Baja'  order by Abonados.FechaBaja desc ", db)
 
                                 comandoConsulta.Parameters.Add("@cups", SqlDbType.NVarChar).Value = aliasClienteTemp & "%"
+                                comandoConsulta.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
                                 codigoAbonado = comandoConsulta.ExecuteScalar
                             End If
 
