@@ -227,6 +227,8 @@ Partial Public Class FacturasXmlV3
                     codIncidencia = 18
                 Case "Inspección-Lectura Adicional Existente"
                     codIncidencia = 19
+                Case "Fichero sin Medidas"
+                    codIncidencia = 20
                 Case "Regularizadora"
                     codIncidencia = 21
                 Case "Complementaria"
