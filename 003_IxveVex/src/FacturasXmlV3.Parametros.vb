@@ -10,7 +10,7 @@ Partial Public Class FacturasXmlV3
 
     Public Function getTarifaXML(ByVal abonado As String, ByVal Anterior As Boolean) As String
 
-        ' Any exception gives "", the same result as a customer with no tariff.
+        ' A failed read is passed on to the caller. A customer with no tariff gives "".
         Try
             Dim sqlCom As New SqlClient.SqlCommand
             ' With Anterior, only history rows marked cambioV3 = 1 are read.
@@ -44,7 +44,7 @@ Partial Public Class FacturasXmlV3
             End If
 
         Catch ex As Exception
-            Return ""
+            Throw
         End Try
 
     End Function
@@ -66,10 +66,8 @@ Partial Public Class FacturasXmlV3
         sqlDA.Fill(sqlDS)
 
         If sqlDS.Rows.Count = 0 Then Exit Function
-        ' A DataRow item is never Nothing, so this check always passes. A NULL column makes the
-        ' Integer assignment raise. The handler reports it and Resume Next continues, so the
-        ' function returns 0.
-        If sqlDS(0)("NoGRabarLectura") Is Nothing = False Then devuelve = sqlDS(0)("NoGRabarLectura")
+        ' A NULL column gives 0 with no message.
+        If sqlDS(0)("NoGRabarLectura") Is DBNull.Value = False Then devuelve = sqlDS(0)("NoGRabarLectura")
 
         sqlDS.Dispose()
 
@@ -103,8 +101,7 @@ Err_P:
         sqlDA.Fill(sqlDS)
 
         If sqlDS.Rows.Count = 0 Then Exit Function
-        ' Unlike its neighbours, this lookup checks DBNull, so a NULL setting gives 0 with no
-        ' message.
+        ' This lookup checks DBNull, so a NULL setting gives 0 with no message.
         If sqlDS(0)("FechaLecturaAnteriorF1") Is DBNull.Value = False Then devuelve = sqlDS(0)("FechaLecturaAnteriorF1")
 
         sqlDS.Dispose()
@@ -321,7 +318,7 @@ Err_P:
         sqlDA.Fill(sqlDS)
 
         If sqlDS.Rows.Count = 0 Then Exit Function
-        If sqlDS(0)("AltasDirectas") Is Nothing = False Then devuelve = sqlDS(0)("AltasDirectas")
+        If sqlDS(0)("AltasDirectas") Is DBNull.Value = False Then devuelve = sqlDS(0)("AltasDirectas")
         sqlDS.Dispose()
 
         Return devuelve
@@ -348,7 +345,7 @@ Err_P:
         sqlDA.Fill(sqlDS)
 
         If sqlDS.Rows.Count = 0 Then Exit Function
-        If sqlDS(0)("NoCompararFecha") Is Nothing = False Then devuelve = sqlDS(0)("NoCompararFecha")
+        If sqlDS(0)("NoCompararFecha") Is DBNull.Value = False Then devuelve = sqlDS(0)("NoCompararFecha")
         sqlDS.Dispose()
 
         Return devuelve
@@ -405,7 +402,7 @@ Err_P:
         sqlDA.Fill(sqlDS)
 
         If sqlDS.Rows.Count = 0 Then Exit Function
-        If sqlDS(0)("NoCompararLectura") Is Nothing = False Then devuelve = sqlDS(0)("NoCompararLectura")
+        If sqlDS(0)("NoCompararLectura") Is DBNull.Value = False Then devuelve = sqlDS(0)("NoCompararLectura")
         sqlDS.Dispose()
 
         Return devuelve
