@@ -178,8 +178,17 @@ Partial Public Class FacturasXml_2017_GAS
                     textoIncidencias = ""
 
                     ' The full file text is kept in fichero_xml for the Xml column of FacturasXML.
-                    strFichXML = New SqlXml(New XmlTextReader(fichero.FullName))
-                    fichero_xml = strFichXML.Value
+                    ' A file that is not well-formed XML is reported and skipped.
+                    Try
+                        Using lectorXML As New XmlTextReader(fichero.FullName)
+                            strFichXML = New SqlXml(lectorXML)
+                            fichero_xml = strFichXML.Value
+                        End Using
+                    Catch ex As XmlException
+                        erroresImportacion = True
+                        MessageBox.Show("El fichero " & fichero.Name & " no es el tipo de fichero esperado.", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
+                        Continue For
+                    End Try
                     strFichXML = Nothing
 
                     Dim dsXML As New DataSet
@@ -199,19 +208,22 @@ Partial Public Class FacturasXml_2017_GAS
                         'Obtengo los datos del fichero Q1
                         If Not dsXML.Tables.Contains("datosempresaemisora") Then
                             MessageBox.Show("El fichero no contiene información acerca de la empresa emisora.", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
-                            Exit Sub
+                            erroresImportacion = True
+                            Continue For
                         End If
 
                         If Not dsXML.Tables.Contains("factura") Then
                             MessageBox.Show("El fichero no contiene facturas.", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
-                            Exit Sub
+                            erroresImportacion = True
+                            Continue For
                         End If
 
                         ' This expects a cabecera table with at least one row. If it is absent,
                         ' the exception goes to the outer Catch.
                         If dsXML.Tables("cabecera")(0)("CodProceso") = "33" Then
                             MessageBox.Show("Opción no permitida para Facturas Tipo 33.", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
-                            Exit Sub
+                            erroresImportacion = True
+                            Continue For
                         End If
 
                         Dim codCliente As Integer
@@ -328,8 +340,9 @@ Partial Public Class FacturasXml_2017_GAS
                                             cupsTratado = cups
                                         End If
 
-                                        cmdCliente = New SqlCommand("Select CodAbonado from Abonados where CUPS like @cups and condAbo='Alta'", Datos.db)
+                                        cmdCliente = New SqlCommand("Select CodAbonado from Abonados where empresa=@empresa and CUPS like @cups and condAbo='Alta'", Datos.db)
                                         cmdCliente.Parameters.Add("@cups", SqlDbType.NVarChar).Value = cupsTratado & "%"
+                                        cmdCliente.Parameters.Add("@empresa", SqlDbType.Int).Value = Datos.CodigoEmpresa
 
                                         ' The active ('Alta') subscriber is tried first.
                                         ' CInt(Nothing) gives 0 when there is no match, which
@@ -337,8 +350,9 @@ Partial Public Class FacturasXml_2017_GAS
                                         ' FechaBaja. If both fail, codCliente is stored as 0.
                                         codCliente = CInt(cmdCliente.ExecuteScalar)
                                         If codCliente = 0 Then
-                                            cmdCliente = New SqlCommand("Select CodAbonado from Abonados where CUPS like @cups and condAbo='Baja' order by Abonados.FechaBaja desc", Datos.db)
+                                            cmdCliente = New SqlCommand("Select CodAbonado from Abonados where empresa=@empresa and CUPS like @cups and condAbo='Baja' order by Abonados.FechaBaja desc", Datos.db)
                                             cmdCliente.Parameters.Add("@cups", SqlDbType.NVarChar).Value = cupsTratado & "%"
+                                            cmdCliente.Parameters.Add("@empresa", SqlDbType.Int).Value = Datos.CodigoEmpresa
 
                                             codCliente = CInt(cmdCliente.ExecuteScalar)
                                         End If
@@ -504,7 +518,7 @@ Partial Public Class FacturasXml_2017_GAS
             Listado.Items.Clear()
             Listado = Nothing
             ' The grid is reloaded only when the run reaches this point. The early Exit Sub
-            ' branches skip it.
+            ' branch for an empty folder skips it.
             CargaGrid()
 
         Catch ex As Exception
