@@ -9,8 +9,8 @@ Partial Public Class FacturasXml_2017_GAS
 
     ''' <summary>
     ''' Imports every path in lbFicheros. Each invoice row in a file is checked on its own, inserted
-    ''' into FacturasXML, and the whole file is saved into a dated folder. An Exit Sub or exception
-    ''' ends the whole batch, not just the current file.
+    ''' into FacturasXML, and the whole file is saved into a dated folder. An exception ends the
+    ''' whole batch, not just the current file.
     ''' </summary>
     Private Sub ImportaSeleccion()
 
@@ -50,8 +50,17 @@ Partial Public Class FacturasXml_2017_GAS
                     ' every invoice it contains.
                     Dim lector As New XmlTextReader(fi.FullName)
                     lector.XmlResolver = Nothing
-                    sqlx = New SqlTypes.SqlXml(lector)
-                    Dim contenidoXml As String = sqlx.Value
+                    ' A file that is not well-formed XML is reported and skipped.
+                    Dim contenidoXml As String
+                    Try
+                        sqlx = New SqlTypes.SqlXml(lector)
+                        contenidoXml = sqlx.Value
+                    Catch ex As XmlException
+                        MessageBox.Show("El fichero " & fi.Name & " no es el tipo de fichero esperado.", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
+                        Continue For
+                    Finally
+                        lector.Close()
+                    End Try
 
                     sqlx = Nothing
                     Dim dts As New DataSet
@@ -70,15 +79,14 @@ Partial Public Class FacturasXml_2017_GAS
 
                         If Not dts.Tables.Contains("datosempresaemisora") Then
                             MessageBox.Show("El fichero no contiene información acerca de la empresa emisora.", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
-                            ' This Exit Sub stops all remaining files, not just this one, and
-                            ' CargaGrid is not called.
-                            Exit Sub
+                            ' Only this file is skipped, here and at the next two checks.
+                            Continue For
                         End If
 
 
                         If Not dts.Tables.Contains("factura") Then
                             MessageBox.Show("El fichero no contiene facturas.", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
-                            Exit Sub
+                            Continue For
                         End If
 
 
@@ -86,7 +94,7 @@ Partial Public Class FacturasXml_2017_GAS
                         ' none, this line throws and the outer Catch ends the batch.
                         If dts.Tables("cabecera")(0)("CodProceso") = "33" Then
                             MessageBox.Show("Opción no permitida para Facturas Tipo 33.", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
-                            Exit Sub
+                            Continue For
                         End If
 
                         Dim cups As String, fechaFactura As Date
@@ -195,11 +203,12 @@ Partial Public Class FacturasXml_2017_GAS
                                         Else
                                             CUPSMod = cups
                                         End If
-                                        Dim consulta As New SqlCommand("Select CodAbonado from Abonados where CUPS like @cups and condAbo='Alta'", db)
+                                        Dim consulta As New SqlCommand("Select CodAbonado from Abonados where empresa=@empresa and CUPS like @cups and condAbo='Alta'", db)
                                         ' A timeout of 0 means no time limit. The fallback query
                                         ' below keeps the default timeout.
                                         consulta.CommandTimeout = 0
                                         consulta.Parameters.Add("@cups", SqlDbType.NVarChar).Value = CUPSMod & "%"
+                                        consulta.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
 
                                         ' If no row is found, Nothing converts to 0, which
                                         ' triggers the lookup among 'Baja' subscribers. If both
@@ -207,8 +216,9 @@ Partial Public Class FacturasXml_2017_GAS
                                         codCliente = consulta.ExecuteScalar
 
                                         If codCliente = 0 Then
-                                            consulta = New SqlCommand("Select CodAbonado from Abonados where CUPS like @cups and condAbo='Baja'", db)
+                                            consulta = New SqlCommand("Select CodAbonado from Abonados where empresa=@empresa and CUPS like @cups and condAbo='Baja'", db)
                                             consulta.Parameters.Add("@cups", SqlDbType.NVarChar).Value = CUPSMod & "%"
+                                            consulta.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
                                             codCliente = consulta.ExecuteScalar
                                         End If
 
