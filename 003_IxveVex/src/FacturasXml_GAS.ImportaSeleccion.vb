@@ -54,10 +54,17 @@ Partial Public Class FacturasXml_GAS
                     ' No external DTD or entity is fetched while this file is read.
                     lector.XmlResolver = Nothing
                     ' This parses the whole file, so XML that is not well formed fails here and
-                    ' stops the batch. Ruta then holds the XML text that is stored in the @fichero
-                    ' column.
-                    xml1 = New System.Data.SqlTypes.SqlXml(lector)
-                    Ruta = xml1.Value
+                    ' the file is reported and skipped. Ruta then holds the XML text that is stored
+                    ' in the @fichero column.
+                    Try
+                        xml1 = New System.Data.SqlTypes.SqlXml(lector)
+                        Ruta = xml1.Value
+                    Catch ex As XmlException
+                        MessageBox.Show("El fichero " & fichero1.Name & " no es el tipo de fichero esperado.", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
+                        Continue For
+                    Finally
+                        lector.Close()
+                    End Try
                     xml1 = Nothing
                     Dim datasetFichero As New DataSet
                     Try
@@ -73,19 +80,18 @@ Partial Public Class FacturasXml_GAS
                     If valido Then
                         Dim empresaDestino = ""
                         nombre = fichero1.Name
-                        ' Exit Sub stops the whole batch here and at the next two checks. Later
-                        ' files are not read, and no summary or CargaGrid follows.
+                        ' Here and at the next two checks only this file is skipped.
                         If Not datasetFichero.Tables.Contains("datosempresaemisora") Then
                             MessageBox.Show("El fichero no contiene información acerca de la empresa emisora.", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
-                            Exit Sub
+                            Continue For
                         End If
                         If Not datasetFichero.Tables.Contains("factura") Then
                             MessageBox.Show("El fichero no contiene facturas.", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
-                            Exit Sub
+                            Continue For
                         End If
                         If datasetFichero.Tables("cabecera")(0)("CodProceso") = "33" Then
                             MessageBox.Show("Opción no permitida para Facturas Tipo 33.", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
-                            Exit Sub
+                            Continue For
                         End If
                         ' This converts to Integer, so a non-numeric issuing company raises and
                         ' ends the batch.
@@ -176,13 +182,15 @@ Partial Public Class FacturasXml_GAS
                                         ' one is the fallback. When neither exists, ExecuteScalar
                                         ' returns Nothing and codCliente becomes 0, which is
                                         ' stored as is.
-                                        Dim comandoSql3 As New SqlCommand("Select CodAbonado from Abonados where CUPS like @cups and condAbo='Alta'", db)
+                                        Dim comandoSql3 As New SqlCommand("Select CodAbonado from Abonados where empresa=@empresa and CUPS like @cups and condAbo='Alta'", db)
                                         comandoSql3.Parameters.Add("@cups", SqlDbType.NVarChar).Value = cups2 + "%"
+                                        comandoSql3.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
                                         codCliente = comandoSql3.ExecuteScalar()
 
                                         If codCliente = 0 Then
-                                            comandoSql3 = New SqlCommand("Select CodAbonado from Abonados where CUPS like @cups and condAbo='Baja'", db)
+                                            comandoSql3 = New SqlCommand("Select CodAbonado from Abonados where empresa=@empresa and CUPS like @cups and condAbo='Baja'", db)
                                             comandoSql3.Parameters.Add("@cups", SqlDbType.NVarChar).Value = cups2 + "%"
+                                            comandoSql3.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
                                             codCliente = comandoSql3.ExecuteScalar()
                                         End If
 
