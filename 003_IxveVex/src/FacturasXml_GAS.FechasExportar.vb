@@ -51,8 +51,9 @@ Partial Public Class FacturasXml_GAS
                 ' IsDate and Date.Parse both read the text with the current culture, so an
                 ' ambiguous day/month entry is read the same way by both.
                 If IsDate(txtFechaDesde.Text) = True Then
-                    txtFechaDesde.Text = Format$(Date.Parse(txtFechaDesde.Text), "dd/MM/yyyy")
-                    dtDesde.Value = Date.Parse(txtFechaDesde.Text)
+                    Dim fecha As Date = Date.Parse(txtFechaDesde.Text)
+                    txtFechaDesde.Text = Format$(fecha, "dd/MM/yyyy")
+                    dtDesde.Value = fecha
                 Else
                     MessageBox.Show("Introduzca una fecha valida", "Welnerio")
                     ' Invalid text is left in place and selected for retyping. dtDesde keeps
@@ -88,8 +89,9 @@ Partial Public Class FacturasXml_GAS
         Try
             If txtFechaHasta.Text <> "" Then
                 If IsDate(txtFechaHasta.Text) = True Then
-                    txtFechaHasta.Text = Format$(Date.Parse(txtFechaHasta.Text), "dd/MM/yyyy")
-                    dtHasta.Value = Date.Parse(txtFechaHasta.Text)
+                    Dim fecha As Date = Date.Parse(txtFechaHasta.Text)
+                    txtFechaHasta.Text = Format$(fecha, "dd/MM/yyyy")
+                    dtHasta.Value = fecha
                 Else
                     MessageBox.Show("Introduzca una fecha valida", "Welnerio")
                     txtFechaHasta.Focus()
@@ -125,8 +127,9 @@ Partial Public Class FacturasXml_GAS
         Try
             If tbHasta.Text <> "" Then
                 If IsDate(tbHasta.Text) = True Then
-                    tbHasta.Text = Format$(Date.Parse(tbHasta.Text), "dd/MM/yyyy")
-                    tpHasta.Value = Date.Parse(tbHasta.Text)
+                    Dim fecha As Date = Date.Parse(tbHasta.Text)
+                    tbHasta.Text = Format$(fecha, "dd/MM/yyyy")
+                    tpHasta.Value = fecha
                 Else
                     MessageBox.Show("Introduzca una fecha valida", "Welnerio")
                     tbHasta.Focus()
@@ -154,8 +157,9 @@ Partial Public Class FacturasXml_GAS
         Try
             If tbDesde.Text <> "" Then
                 If IsDate(tbDesde.Text) = True Then
-                    tbDesde.Text = Format$(Date.Parse(tbDesde.Text), "dd/MM/yyyy")
-                    tpDesde.Value = Date.Parse(tbDesde.Text)
+                    Dim fecha As Date = Date.Parse(tbDesde.Text)
+                    tbDesde.Text = Format$(fecha, "dd/MM/yyyy")
+                    tpDesde.Value = fecha
                 Else
                     MessageBox.Show("Introduzca una fecha valida", "Welnerio")
                     tbDesde.Focus()
@@ -297,8 +301,8 @@ Partial Public Class FacturasXml_GAS
                 getTarifaXML = ""
             End If
         Catch ex As Exception
-            ' Errors here are silent, unlike elsewhere on this form, so a caller cannot tell a
-            ' failure from a customer with no tariff.
+            ' Errors are shown to the user, as elsewhere on this form, before returning "".
+            MessageBox.Show(ex.Message, "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
             getTarifaXML = ""
         End Try
     End Function
