@@ -1,6 +1,9 @@
 Partial Public Class FrmConsulFactuCompraEnergia
     Inherits System.Windows.Forms.Form
 
+    Private FormatoBaseIVA As String = Nothing
+    Private FormatoBaseIVA1 As String = Nothing
+
     Private Sub FrmConsulFactuCompraEnergia_Load(sender As Object, e As System.EventArgs) Handles MyBase.Load
         ' Any error shows its message and Resume Next carries on with the following line, so later
         ' steps still run after a failure.
@@ -47,6 +50,7 @@ Error1:
                 gridGen.Columns(7).DataField = "HastaFecha"
                 gridGen.Columns(8).Caption = "Base IVA"
                 gridGen.Columns(8).DataField = "BaseIVA"
+                If FormatoBaseIVA IsNot Nothing Then gridGen.Columns(8).NumberFormat = FormatoBaseIVA
                 gridGen.Columns(9).Caption = "Base ISP"
                 gridGen.Columns(9).DataField = "BaseISP"
                 gridGen.Columns(10).Caption = "Base Exenta"
@@ -66,6 +70,7 @@ Error1:
                 GridGen1.Columns(6).DataField = "FechaFactura"
                 GridGen1.Columns(8).Caption = "Base IVA"
                 GridGen1.Columns(8).DataField = "BaseIVA"
+                If FormatoBaseIVA1 IsNot Nothing Then GridGen1.Columns(8).NumberFormat = FormatoBaseIVA1
                 GridGen1.Columns(9).Caption = "Base ISP"
                 GridGen1.Columns(9).DataField = "BaseISP"
 
@@ -73,10 +78,11 @@ Error1:
                 GridGen1.Splits(0).DisplayColumns(2).Width = 70
                 GridGen1.Splits(0).DisplayColumns(3).Width = 80
                 GridGen1.Splits(0).DisplayColumns(6).Width = 63
-                ' Re-shows columns 7 and 8, which the other branch hides, when switching back from
+                ' Re-shows columns 7, 8 and 9, which the other branch hides, when switching back from
                 ' that layout.
                 gridGen.Splits(0).DisplayColumns(7).Visible = True
                 gridGen.Splits(0).DisplayColumns(8).Visible = True
+                gridGen.Splits(0).DisplayColumns(9).Visible = True
                 GridGen1.Splits(0).DisplayColumns(9).Width = 67
                 GridGen1.Splits(0).DisplayColumns(10).Width = 67
                 GridGen1.Splits(0).DisplayColumns(11).Width = 67
@@ -90,6 +96,7 @@ Error1:
                 gridGen.Columns(8).DataField = "PeriodoMes"
                 ' Clears the number format because in the other layout this same column holds an
                 ' amount.
+                If FormatoBaseIVA Is Nothing Then FormatoBaseIVA = gridGen.Columns(8).NumberFormat
                 gridGen.Columns(8).NumberFormat = ""
                 gridGen.Columns(9).Caption = "Proc."
                 gridGen.Columns(9).DataField = "Proceso"
@@ -106,6 +113,7 @@ Error1:
                 GridGen1.Columns(6).DataField = "PeriodoAño"
                 GridGen1.Columns(8).Caption = "Per."
                 GridGen1.Columns(8).DataField = "PeriodoMes"
+                If FormatoBaseIVA1 Is Nothing Then FormatoBaseIVA1 = GridGen1.Columns(8).NumberFormat
                 GridGen1.Columns(8).NumberFormat = ""
                 GridGen1.Columns(9).Caption = "Proc."
                 GridGen1.Columns(9).DataField = "Proceso"
