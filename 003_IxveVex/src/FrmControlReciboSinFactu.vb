@@ -74,7 +74,7 @@ Public Class FrmControlReciboSinFactu
                         End If
                         TxtCodCli.Focus()
                         TxtCodCli.SelectionStart = 0
-                        TxtCodCli.SelectionStart = TxtCodCli.Text.Length
+                        TxtCodCli.SelectionLength = TxtCodCli.Text.Length
                         Exit Sub
                     End If
                     GridResumen.SetDataBinding(Nothing, "", True)
@@ -103,7 +103,7 @@ Public Class FrmControlReciboSinFactu
             If Asc(e.KeyChar) = 13 Then
                 TxtDesde.Focus()
                 TxtDesde.SelectionStart = 0
-                TxtDesde.SelectionStart = TxtDesde.Text.Length
+                TxtDesde.SelectionLength = TxtDesde.Text.Length
                 e.Handled = True
             End If
         Catch em As Exception
@@ -150,7 +150,7 @@ Public Class FrmControlReciboSinFactu
             If Asc(e.KeyChar) = 13 Then
                 TxtCodCli.Focus()
                 TxtCodCli.SelectionStart = 0
-                TxtCodCli.SelectionStart = TxtCodCli.Text.Length
+                TxtCodCli.SelectionLength = TxtCodCli.Text.Length
                 e.Handled = True
                 Exit Sub
             End If
