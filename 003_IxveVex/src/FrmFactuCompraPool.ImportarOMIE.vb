@@ -64,7 +64,7 @@ Partial Public Class FrmFactuCompraPool
 
             Else
                 Dim CuentaDos As Boolean = False
-                Do Until CuentaDos = True Or RegistroN >= lbFicherosLocales.Items.Count - 1
+                Do Until CuentaDos = True Or RegistroN > lbFicherosLocales.Items.Count - 1
                     If System.IO.File.Exists(lbFicherosLocales.Items.Item(RegistroN).ToString) = True Then
                         nombreArchivo = lbFicherosLocales.Items.Item(RegistroN).ToString
                         CuentaDos = True
@@ -81,7 +81,9 @@ Partial Public Class FrmFactuCompraPool
             If db.State <> ConnectionState.Open Then db.Open()
             ' ExecuteScalar returns only the first column of the first row. When several suppliers
             ' match the name filter, only one code is used.
-            CodProveedorOMIE = Integer.Parse(cmd.ExecuteScalar.ToString)
+            Dim resultadoProveedor As Object = cmd.ExecuteScalar
+            If resultadoProveedor Is Nothing OrElse resultadoProveedor Is DBNull.Value Then Continue For
+            CodProveedorOMIE = Integer.Parse(resultadoProveedor.ToString)
             EsFacturaCompra = True
 
             ' The second character of the file name, without extension, decides the type. "V"
@@ -523,7 +525,7 @@ Partial Public Class FrmFactuCompraPool
 
                     ' The exact codes EC and EV are checked first, and then the first letter V or
                     ' C. Math.Abs ignores the sign, so EC -10 plus VX 4 gives 10 bought and 4
-                    ' sold. An empty concept makes Substring(0, 1) throw.
+                    ' sold. An empty concept matches neither letter.
                     For a = 0 To dtEnergiaCompVend.Rows.Count - 1
                         If dtEnergiaCompVend.Rows(a)("Concepto").ToString.ToUpper = "EC" Then
                             If Not dtEnergiaCompVend.Rows(a)("EnergiaMWH") Is DBNull.Value Then
@@ -534,11 +536,11 @@ Partial Public Class FrmFactuCompraPool
                             If Not dtEnergiaCompVend.Rows(a)("EnergiaMWH") Is DBNull.Value Then
                                 EnergiaVendida = EnergiaVendida + Math.Abs(dtEnergiaCompVend.Rows(a)("EnergiaMWH"))
                             End If
-                        ElseIf dtEnergiaCompVend.Rows(a)("Concepto").ToString.Substring(0, 1).ToUpper = "V" Then
+                        ElseIf dtEnergiaCompVend.Rows(a)("Concepto").ToString.ToUpper.StartsWith("V") Then
                             If Not dtEnergiaCompVend.Rows(a)("EnergiaMWH") Is DBNull.Value Then
                                 EnergiaVendida = EnergiaVendida + Math.Abs(dtEnergiaCompVend.Rows(a)("EnergiaMWH"))
                             End If
-                        ElseIf dtEnergiaCompVend.Rows(a)("Concepto").ToString.Substring(0, 1).ToUpper = "C" Then
+                        ElseIf dtEnergiaCompVend.Rows(a)("Concepto").ToString.ToUpper.StartsWith("C") Then
                             If Not dtEnergiaCompVend.Rows(a)("EnergiaMWH") Is DBNull.Value Then
                                 EnergiaComprada = EnergiaComprada + Math.Abs(dtEnergiaCompVend.Rows(a)("EnergiaMWH"))
                             End If
