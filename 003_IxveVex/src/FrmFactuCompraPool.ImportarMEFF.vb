@@ -48,7 +48,7 @@ Partial Public Class FrmFactuCompraPool
             Else
                 Dim d As Boolean = False
 
-                While d = True Or i >= lbFicherosLocales.Items.Count - 1
+                While d = False AndAlso i <= lbFicherosLocales.Items.Count - 1
                     If System.IO.File.Exists(lbFicherosLocales.Items(i).ToString) = True Then
                         rutaArchivoXML = lbFicherosLocales.Items(i).ToString
                         d = True
@@ -61,12 +61,14 @@ Partial Public Class FrmFactuCompraPool
 
 
             ' These three lookups run for every file, before the empty path check. If no supplier
-            ' name matches, ExecuteScalar returns Nothing and ToString raises an error, which goes
-            ' to the handler. If several names match, the first row returned is used.
+            ' name matches, the file is skipped. If several names match, the first row returned
+            ' is used.
             Dim cmd2 As New SqlClient.SqlCommand("SELECT [pro-cod] FROM [TablaProveedores] where [pro-nom] like '%MEFF%' and [pro-emp]=@EMPRESA", db)
             cmd2.Parameters.AddWithValue("@EMPRESA", CodigoEmpresa)
             If db.State = ConnectionState.Open Then Else db.Open()
-            Dim codigoproveedor As Integer = Integer.Parse(cmd2.ExecuteScalar.ToString)
+            Dim resultadoProveedor As Object = cmd2.ExecuteScalar
+            If resultadoProveedor Is Nothing OrElse resultadoProveedor Is DBNull.Value Then Continue For
+            Dim codigoproveedor As Integer = Integer.Parse(resultadoProveedor.ToString)
 
 
             ' A supplier with no payment method is stored as -1.
@@ -88,7 +90,12 @@ Partial Public Class FrmFactuCompraPool
             fic = fic + 1
 
             Dim ds As New DataSet
-            Dim contenidoXML As String = My.Computer.FileSystem.ReadAllText(rutaArchivoXML)
+            Dim lectorXML As New System.Xml.XmlTextReader(rutaArchivoXML)
+            lectorXML.MoveToContent()
+            Dim codificacionXML As System.Text.Encoding = lectorXML.Encoding
+            lectorXML.Close()
+            If codificacionXML Is Nothing Then codificacionXML = System.Text.Encoding.UTF8
+            Dim contenidoXML As String = My.Computer.FileSystem.ReadAllText(rutaArchivoXML, codificacionXML)
 
             contenidoXML = contenidoXML.Replace("Algorithm=""http://www.w3.org/2000/09/xmldsig#sha1""", "")
             contenidoXML = contenidoXML.Replace("<SchemaVersion>3.2</SchemaVersion>", "<SchemaVersion>3.2.1</SchemaVersion>")
@@ -100,7 +107,7 @@ Partial Public Class FrmFactuCompraPool
             IO.File.Delete(rutaArchivoXML)
 
             ' Guarda Datos en nuevo fichero
-            Dim objWriter As New System.IO.StreamWriter(rutaArchivoXML)
+            Dim objWriter As New System.IO.StreamWriter(rutaArchivoXML, False, If(TypeOf codificacionXML Is System.Text.UTF8Encoding, New System.Text.UTF8Encoding(False), codificacionXML))
             ' WriteLine adds a line break after the document. The rest of the content is written
             ' exactly as adjusted above.
             objWriter.WriteLine(contenidoXML)
@@ -399,11 +406,11 @@ Partial Public Class FrmFactuCompraPool
                 If pos <> -1 AndAlso pos2 <> -1 Then
                     Concepto = Concepto.Substring(pos + 1, (pos2 - (pos + 1)))
                 End If
-                ' The concept is cut to its first 10 characters and must be at least that long.
+                ' The concept is cut to its first 10 characters; a shorter one is kept whole.
                 ' For example, "ABCDEFGHIJKL" gives "ABCDEFGHIJ". A description containing
                 ' "interés" (matched by case) becomes INTDEM instead.
                 If Concepto.IndexOf("interés") = -1 Then
-                    Concepto = Concepto.Substring(0, 10)
+                    If Concepto.Length > 10 Then Concepto = Concepto.Substring(0, 10)
                 Else
                     Concepto = "INTDEM"
                 End If
@@ -483,7 +490,7 @@ Partial Public Class FrmFactuCompraPool
             If totalcalculado = 0 Then
                 DT3.Rows(0)("TotalFactura") = dblImporteLinea
             Else
-                DT3.Rows(0)("TotalFactura") = Double.Parse(DT3.Rows(0).Item("importe1")) + Double.Parse(DT3.Rows(0).Item("importe2")) + Double.Parse(DT3.Rows(0).Item("importe3"))
+                DT3.Rows(0)("TotalFactura") = TotalFactura
             End If
 
             If Vendida = False Then
