@@ -48,7 +48,7 @@ Partial Public Class FrmFactuCompraPool
                 FileExiste = lbFicherosLocales.Items(i).ToString
             Else
                 Dim salir As Boolean = False
-                Do While salir = True Or (i < lbFicherosLocales.Items.Count - 1) = False
+                Do While salir = False AndAlso i < lbFicherosLocales.Items.Count
                     If System.IO.File.Exists(lbFicherosLocales.Items(i).ToString) Then
                         FileExiste = lbFicherosLocales.Items(i).ToString
                         salir = True
@@ -64,7 +64,9 @@ Partial Public Class FrmFactuCompraPool
             cmdProveedor.Parameters.Add("@EMPRESA", SqlDbType.Int).Value = CodigoEmpresa
             If db.State <> ConnectionState.Open Then db.Open()
             Dim ProvDefec As Integer
-            ProvDefec = Integer.Parse(cmdProveedor.ExecuteScalar.ToString)
+            Dim resultadoProveedor As Object = cmdProveedor.ExecuteScalar
+            If resultadoProveedor Is Nothing OrElse resultadoProveedor Is DBNull.Value Then Continue For
+            ProvDefec = Integer.Parse(resultadoProveedor.ToString)
 
             ' -1 is stored as the payment method when the supplier has none.
             Dim cmdFormaPago As New SqlCommand("SELECT ISNULL([pro-pag],-1) AS [PRO-PAG] FROM [TablaProveedores] where [pro-nom] like '%OMIE%' and [pro-emp]=@EMPRESA", db)
@@ -86,7 +88,12 @@ Partial Public Class FrmFactuCompraPool
                 'read xml
                 Dim XmlString As String
 
-                XmlString = My.Computer.FileSystem.ReadAllText(FileExiste)
+                Dim lectorXML As New System.Xml.XmlTextReader(FileExiste)
+                lectorXML.MoveToContent()
+                Dim codificacionXML As System.Text.Encoding = lectorXML.Encoding
+                lectorXML.Close()
+                If codificacionXML Is Nothing Then codificacionXML = System.Text.Encoding.UTF8
+                XmlString = My.Computer.FileSystem.ReadAllText(FileExiste, codificacionXML)
                 'quitando contactdetails
                 XmlString = XmlString.Replace("<RegistrationData />", "")
                 XmlString = XmlString.Replace("<ContactDetails />", "")
@@ -96,11 +103,11 @@ Partial Public Class FrmFactuCompraPool
                 ' Everything from the signature element onward is cut off, and the root closing
                 ' tag is appended so the rest still parses. This relies on the root element using
                 ' the "fe" prefix.
-                If PosFirma <> -1 Then XmlString = XmlString.Substring(0, PosFirma - 1) & "</fe:Facturae>"
+                If PosFirma <> -1 Then XmlString = XmlString.Substring(0, PosFirma) & "</fe:Facturae>"
                 ' The source file is overwritten with the cleaned text. ReadXml below reads from
                 ' disk, so this write must come before it. The original signed file is not kept.
                 System.IO.File.Delete(FileExiste)
-                Dim sw As New System.IO.StreamWriter(FileExiste)
+                Dim sw As New System.IO.StreamWriter(FileExiste, False, If(TypeOf codificacionXML Is System.Text.UTF8Encoding, New System.Text.UTF8Encoding(False), codificacionXML))
                 sw.WriteLine(XmlString)
                 sw.Flush()
                 sw.Close()
