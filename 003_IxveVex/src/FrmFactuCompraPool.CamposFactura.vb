@@ -39,7 +39,7 @@ Partial Public Class FrmFactuCompraPool
             txtImporteIVA3.Text = ""
             txtImporte3.Text = ""
             chkISP3.Checked = False
-            chkIE1.Checked = False
+            chkIE3.Checked = False
             txtTotalFactura.Text = ""
             txtEC.Text = ""
             txtEV.Text = ""
@@ -81,7 +81,7 @@ Partial Public Class FrmFactuCompraPool
             ' numeric for Integer.Parse on leave.
             If compruebaNumero(Asc(e.KeyChar)) = 0 Then e.Handled = True
         Catch ex As Exception
-            MessageBox.Show(e.KeyChar, "Welnerio")
+            MessageBox.Show(ex.Message, "Welnerio")
         End Try
 
     End Sub
