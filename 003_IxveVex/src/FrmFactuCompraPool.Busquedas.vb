@@ -109,19 +109,19 @@ Partial Public Class FrmFactuCompraPool
                 TxtCodPago_Leave(TxtCodPago, Nothing)
                 TxtCuenta1.Focus()
                 TxtCuenta1.SelectionStart = 0
-                TxtCuenta1.SelectionStart = Len(TxtCuenta1.Text)
+                TxtCuenta1.SelectionLength = Len(TxtCuenta1.Text)
             ElseIf GridBuscar.Location.Y = 194 Then
                 TxtSerie.Text = GridBuscar.Columns(0).Text
                 TxtSerie_Leave(TxtSerie, Nothing)
                 TxtFactura.Focus()
                 TxtFactura.SelectionStart = 0
-                TxtFactura.SelectionStart = Len(TxtFactura.Text)
+                TxtFactura.SelectionLength = Len(TxtFactura.Text)
             ElseIf GridBuscar.Location.Y = 219 Then
                 TxtFactura.Text = GridBuscar.Columns(0).Text
                 TxtFactura_Leave(TxtFactura, Nothing)
                 TxtFechaFac.Focus()
                 TxtFechaFac.SelectionStart = 0
-                TxtFechaFac.SelectionStart = Len(TxtFechaFac.Text)
+                TxtFechaFac.SelectionLength = Len(TxtFechaFac.Text)
             ElseIf GridBuscar.Location.Y = 218 Then
                 TxtRecibo.Text = GridBuscar.Columns(0).Text
                 TxtVto.Text = GridBuscar.Columns(1).Text.Trim
