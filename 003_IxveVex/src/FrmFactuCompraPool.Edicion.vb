@@ -107,10 +107,12 @@ Partial Public Class FrmFactuCompraPool
             If dtMover.Rows.Count = 0 Then Exit Sub
             If MessageBox.Show("¿Desea eliminar el Registro seleccionado?", "Welnerio", MessageBoxButtons.YesNo) = DialogResult.Yes Then
                 ' Lines are deleted before the header row, both matched on company, supplier,
-                ' series and invoice number. The two deletes are separate commands, so if the
-                ' second one fails, the lines are already gone and only the error message is
+                ' series and invoice number. The two deletes share one transaction, so if the
+                ' second one fails, the line delete is rolled back and only the error message is
                 ' shown.
-                Cmd = New SqlCommand("DELETE FROM PoolComprasFacturasLineas WHERE EMPRESA=@Empresa and Proveedor=@Proveedor and Serie=@Serie and NumeroFActura=@NumeroFactura", db)
+                Dim Tran As SqlTransaction = db.BeginTransaction()
+                Try
+                Cmd = New SqlCommand("DELETE FROM PoolComprasFacturasLineas WHERE EMPRESA=@Empresa and Proveedor=@Proveedor and Serie=@Serie and NumeroFActura=@NumeroFactura", db, Tran)
                 Cmd.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa
                 ' Integer.Parse throws on an empty or non-numeric supplier code. It runs before
                 ' the first ExecuteNonQuery, so in that case nothing is deleted.
@@ -121,12 +123,17 @@ Partial Public Class FrmFactuCompraPool
                 Cmd.Parameters.Add("@NumeroFactura", SqlDbType.NVarChar).Value = TxtFactura.Text.Trim
                 Cmd.ExecuteNonQuery()
 
-                Cmd = New SqlCommand("DELETE FROM PoolComprasFacturasDatos WHERE EMPRESA=@Empresa and Proveedor=@Proveedor and Serie=@Serie and NumeroFActura=@NumeroFactura", db)
+                Cmd = New SqlCommand("DELETE FROM PoolComprasFacturasDatos WHERE EMPRESA=@Empresa and Proveedor=@Proveedor and Serie=@Serie and NumeroFActura=@NumeroFactura", db, Tran)
                 Cmd.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa
                 Cmd.Parameters.Add("@Proveedor", SqlDbType.Int).Value = Integer.Parse(TxtCodProv.Text)
                 Cmd.Parameters.Add("@Serie", SqlDbType.NVarChar).Value = TxtSerie.Text.Trim
                 Cmd.Parameters.Add("@NumeroFactura", SqlDbType.NVarChar).Value = TxtFactura.Text.Trim
                 Cmd.ExecuteNonQuery()
+                Tran.Commit()
+                Catch
+                    Tran.Rollback()
+                    Throw
+                End Try
 
                 ' Reloads the navigation list so dtMover no longer holds the deleted invoice.
                 CargarNavegacion()
