@@ -85,8 +85,9 @@ Partial Public Class FrmFactuCompraPool
                     i = i + 1
                 Next
             Else
-                ' Edit mode: the old lines are deleted using the key still held in
-                ' dtDatos.Rows(0). That key is read before the assignments below overwrite it, so
+                ' Edit mode: the delete of the old lines is prepared using the key still held in
+                ' dtDatos.Rows(0), and runs once every field has been read, just before the header
+                ' is saved. That key is read before the assignments below overwrite it, so
                 ' lines stored under the previous key are removed even when the user changed the
                 ' key. In edit mode i stays 0, so Rows(0) is also the row being updated.
                 Cmd = New SqlClient.SqlCommand("Delete from PoolComprasFacturasLineas where empresa=@empresa and Proveedor=@proveedor and Serie=@serie and NumeroFactura=@NumeroFactura", db)
@@ -94,7 +95,6 @@ Partial Public Class FrmFactuCompraPool
                 Cmd.Parameters.Add("@Proveedor", SqlDbType.Int).Value = dtDatos.Rows(0)("Proveedor").ToString
                 Cmd.Parameters.Add("@Serie", SqlDbType.NVarChar).Value = dtDatos.Rows(0)("Serie").ToString
                 Cmd.Parameters.Add("@NumeroFactura", SqlDbType.NVarChar).Value = dtDatos.Rows(0)("NumeroFactura").ToString
-                Cmd.ExecuteNonQuery()
             End If
             dtDatos.Rows(i).Item("Proveedor") = TxtCodProv.Text
             dtDatos.Rows(i).Item("Serie") = TxtSerie.Text
@@ -309,9 +309,11 @@ Partial Public Class FrmFactuCompraPool
                 dtDatos.Rows(i).Item("NumeroRecibo") = 0
             End If
 
-            ' A zero sum writes nothing, so the column keeps whatever value the row already had.
+            ' A zero sum is stored as null, as on a new invoice, so no earlier sum is kept.
             If dSumaImportes <> 0 Then
                 dtDatos.Rows(i).Item("SumaImportes") = dSumaImportes
+            Else
+                dtDatos.Rows(i).Item("SumaImportes") = DBNull.Value
             End If
             If TxtVto.Text <> "" Then
                 dtDatos.Rows(i).Item("Vencimiento") = CDate(TxtVto.Text)
@@ -326,6 +328,9 @@ Partial Public Class FrmFactuCompraPool
             ' text boxes hold.
             dtDatos.Rows(i).Item("Domiciliacion") = TxtCuenta1.Text & TxtCuenta2.Text & TxtCuenta3.Text & TxtCuenta4.Text
 
+            If Not Alta Then
+                Cmd.ExecuteNonQuery()
+            End If
             daDatos.Update(dtDatos)
 
             ' Navigation is reloaded after the header is saved, and iMover is set to the saved
