@@ -200,7 +200,7 @@ Public Class FrmPDFBloque
                                 ' enviarFichero. The host, user, password and port arguments are
                                 ' not used there. The transfer goes through the sesionSFTP opened
                                 ' above.
-                                enviarFichero(UrlFTP, RutaLocal, RutaPdf, UsuarioFTP, PasswordFTP, 0)
+                                If Not enviarFichero(UrlFTP, RutaLocal, RutaPdf, UsuarioFTP, PasswordFTP, 0) Then Continue For
                                 If TipoOperacion = 1 Then
                                     If dt.Rows(f).Item("FacturaNumero") IsNot DBNull.Value Then
                                         ' The request code is "2009" plus exactly eight digits:
@@ -232,12 +232,12 @@ Public Class FrmPDFBloque
 
                                 If TipoOperacion = 1 Then
                                     If dt.Rows(f).Item("XMLGeneradoDia") IsNot DBNull.Value Then
-                                        FechaGeneracion = Format(dt.Rows(f).Item("XMLGeneradoDia"), "yyyy-MM-dd hh:mm:ss")
+                                        FechaGeneracion = Format(dt.Rows(f).Item("XMLGeneradoDia"), "yyyy-MM-dd HH:mm:ss")
                                     Else
-                                        FechaGeneracion = Format(Now, "yyyy-MM-dd hh:mm:ss")
+                                        FechaGeneracion = Format(Now, "yyyy-MM-dd HH:mm:ss")
                                     End If
                                 Else
-                                    FechaGeneracion = Format(Now, "yyyy-MM-dd hh:mm:ss")
+                                    FechaGeneracion = Format(Now, "yyyy-MM-dd HH:mm:ss")
                                 End If
                                 cmd = New SqlClient.SqlCommand("Select Cups from Abonados where empresa=@Empresa and CodAbonado=@Cliente", db)
                                 cmd.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa.Trim
@@ -261,7 +261,7 @@ Public Class FrmPDFBloque
                                 ' values, whatever the invoice.
                                 CodSituacion = "a"
                                 Situacion = "Aceptada"
-                                Actualizacion = Format(Now, "yyyy-MM-dd hh:mm:ss")
+                                Actualizacion = Format(Now, "yyyy-MM-dd HH:mm:ss")
 
                                 cmd = New SqlClient.SqlCommand("Select Codigo from EmpresasDistribuidoras where CodigoInterno=@Empresa", db)
                                 cmd.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa.Trim
@@ -354,9 +354,9 @@ Public Class FrmPDFBloque
                 ' blocks this worker until the script answers. An error status throws and ends in
                 ' the Catch below.
                 Request.Timeout = 80000000
-                Request.GetResponse()
+                Request.GetResponse().Close()
 
-                sesionSFTP.Dispose()
+                If sesionSFTP IsNot Nothing Then sesionSFTP.Dispose()
             End If
 
             da.Dispose()
@@ -367,6 +367,9 @@ Public Class FrmPDFBloque
         Catch ex As Exception
             ' Any failure here, including the SFTP connection, a bad port or the PHP call, aborts
             ' the rest of the upload. PDFs already sent stay on the server.
+            If oSWCSVStep IsNot Nothing Then oSWCSVStep.Close()
+            If oSWCSV IsNot Nothing Then oSWCSV.Close()
+            If sesionSFTP IsNot Nothing Then sesionSFTP.Dispose()
             MessageBox.Show("Error subiendo ficheros: " & ex.Message, "Welnerio")
         End Try
     End Sub
@@ -437,7 +440,7 @@ Public Class FrmPDFBloque
     End Function
     ''' <summary>
     ''' Uploads one file over the sesionSFTP that must already be open. A failed transfer shows a
-    ''' message and returns False. An exception returns False without any message.
+    ''' message and returns False. An exception also shows a message and returns False.
     ''' </summary>
     Private Function enviarFichero(ByVal host As String, ByVal rutaRemota As String, ByVal rutaLocal As String, ByVal usuario As String, ByVal pass As String, ByVal puerto As String) As Boolean
 
@@ -461,6 +464,7 @@ Public Class FrmPDFBloque
             End If
         Catch ex As Exception
             resultado = False
+            MessageBox.Show("Error subiendo Ficheros: " & ex.Message)
         End Try
 
         Return resultado
@@ -748,6 +752,7 @@ Public Class FrmPDFBloque
 
             nficherolog.WriteLine(Linea)
             nficherolog.Flush()
+            nficherolog.Close()
             MessageBox.Show("Se produjo algún error durante el proceso, puede consultar el log en: " & AppPath(True) & "logExportacionPDF.txt" & "", "Welnerio")
             Process.Start(AppPath(True) & "logExportacionPDF.txt")
         End If
@@ -811,6 +816,7 @@ L0:
             Dim Fac As Integer = dtListado.Rows(f).Item("fac_numero")
             Dim Cliente As Integer = dtListado.Rows(f).Item("fac_cliente")
             FactuActual = Fac
+            ClienteActual = Cliente
 
             BorrarVista("impfacturas")
             Dim TXTQUERYTEXTO As String = ""
@@ -915,6 +921,7 @@ L0:
 
             nficherolog.WriteLine(Linea)
             nficherolog.Flush()
+            nficherolog.Close()
             MessageBox.Show("Se produjo algún error durante el proceso, puede consultar el log en: " & AppPath(True) & "logExportacionPDF.txt" & "", "Welnerio")
             Process.Start(AppPath(True) & "logExportacionPDF.txt")
         End If
