@@ -162,7 +162,7 @@ Module PerfiladoTarificador
 
             ' Six-period tariffs keep each active period in its own slot and use the CampoC
             ' coefficients.
-            Case "30", "31", "61", "62"
+            Case "30", "31", "61", "62", "63"
                 w_Magnitud = "CampoC"
 
 
@@ -197,9 +197,9 @@ Module PerfiladoTarificador
                 Maximetro_P1_R = w_Reactiva1
                 Maximetro_P2_R = w_Reactiva2
                 Maximetro_P3_R = w_Reactiva3
-                Maximetro_P1_R = w_Reactiva4
-                Maximetro_P2_R = w_Reactiva5
-                Maximetro_P3_R = w_Reactiva6
+                Maximetro_P4_R = w_Reactiva4
+                Maximetro_P5_R = w_Reactiva5
+                Maximetro_P6_R = w_Reactiva6
 
                 w_Reactiva1 = Maximetro_P1_R
                 w_Reactiva2 = Maximetro_P2_R
@@ -549,7 +549,7 @@ ErrorHandler:
 
                     End Select
 
-                Case "30", "31", "61", "62"
+                Case "30", "31", "61", "62", "63"
                     w_Magnitud = "CoeficienteC"
 
 
@@ -584,9 +584,9 @@ ErrorHandler:
                     Maximetro_P1_R = w_Reactiva1
                     Maximetro_P2_R = w_Reactiva2
                     Maximetro_P3_R = w_Reactiva3
-                    Maximetro_P1_R = w_Reactiva4
-                    Maximetro_P2_R = w_Reactiva5
-                    Maximetro_P3_R = w_Reactiva6
+                    Maximetro_P4_R = w_Reactiva4
+                    Maximetro_P5_R = w_Reactiva5
+                    Maximetro_P6_R = w_Reactiva6
 
                     w_Reactiva1 = Maximetro_P1_R
                     w_Reactiva2 = Maximetro_P2_R
@@ -846,23 +846,30 @@ ErrorHandler:
                 Dim IndiceFilas As Integer
                 For IndiceFilas = 0 To Ta2.Rows.Count - 1
 
+                    ' Same October shift as in PerfilarFacturaNuevo, applied only to rows from
+                    ' PerfilHorarioSistema.
+                    Dim Hora As Integer = Ta2.Rows(IndiceFilas).Item("Hora")
+                    Dim fechaOperacion As Date = Ta2.Rows(IndiceFilas).Item("FechaCoeficiente")
+                    If TablaPerfiles = "PerfilHorarioSistema" AndAlso fechaOperacion.Month = 10 AndAlso fechaOperacion.Day > 24 AndAlso fechaOperacion.DayOfWeek = DayOfWeek.Sunday Then
+                        Hora = Hora + 1 - CInt(Ta2.Rows(IndiceFilas).Item("Epoca"))
+                    End If
                     ' An hour whose calendar period is not 1 to 6 adds to no sum.
-                    If dtCalendarioFiltrado.Rows(ContadorFechas).Item("Hora" & Ta2.Rows(IndiceFilas).Item("Hora") & "") = 1 Then
+                    If dtCalendarioFiltrado.Rows(ContadorFechas).Item("Hora" & Hora & "") = 1 Then
                         Coeficientes(1) = Coeficientes(1) + Ta2.Rows(IndiceFilas).Item(w_Tipo_Coeficiente)
                     End If
-                    If dtCalendarioFiltrado.Rows(ContadorFechas).Item("Hora" & Ta2.Rows(IndiceFilas).Item("Hora") & "") = 2 Then
+                    If dtCalendarioFiltrado.Rows(ContadorFechas).Item("Hora" & Hora & "") = 2 Then
                         Coeficientes(2) = Coeficientes(2) + Ta2.Rows(IndiceFilas).Item(w_Tipo_Coeficiente)
                     End If
-                    If dtCalendarioFiltrado.Rows(ContadorFechas).Item("Hora" & Ta2.Rows(IndiceFilas).Item("Hora") & "") = 3 Then
+                    If dtCalendarioFiltrado.Rows(ContadorFechas).Item("Hora" & Hora & "") = 3 Then
                         Coeficientes(3) = Coeficientes(3) + Ta2.Rows(IndiceFilas).Item(w_Tipo_Coeficiente)
                     End If
-                    If dtCalendarioFiltrado.Rows(ContadorFechas).Item("Hora" & Ta2.Rows(IndiceFilas).Item("Hora") & "") = 4 Then
+                    If dtCalendarioFiltrado.Rows(ContadorFechas).Item("Hora" & Hora & "") = 4 Then
                         Coeficientes(4) = Coeficientes(4) + Ta2.Rows(IndiceFilas).Item(w_Tipo_Coeficiente)
                     End If
-                    If dtCalendarioFiltrado.Rows(ContadorFechas).Item("Hora" & Ta2.Rows(IndiceFilas).Item("Hora") & "") = 5 Then
+                    If dtCalendarioFiltrado.Rows(ContadorFechas).Item("Hora" & Hora & "") = 5 Then
                         Coeficientes(5) = Coeficientes(5) + Ta2.Rows(IndiceFilas).Item(w_Tipo_Coeficiente)
                     End If
-                    If dtCalendarioFiltrado.Rows(ContadorFechas).Item("Hora" & Ta2.Rows(IndiceFilas).Item("Hora") & "") = 6 Then
+                    If dtCalendarioFiltrado.Rows(ContadorFechas).Item("Hora" & Hora & "") = 6 Then
                         Coeficientes(6) = Coeficientes(6) + Ta2.Rows(IndiceFilas).Item(w_Tipo_Coeficiente)
                     End If
 
@@ -1117,6 +1124,10 @@ ErrorHandler:
         Dim dtDatosCab As New DataTable
         Dim adpDatosCab As New SqlClient.SqlDataAdapter(cmdDatosCab)
         adpDatosCab.Fill(dtDatosCab)
+        If dtDatosCab.Rows.Count = 0 Then
+            ObtenerAgregacionPassPool = ""
+            Exit Function
+        End If
 
         sDto = "0"
         sAnyo = "0000"
@@ -1424,6 +1435,10 @@ ErrorHandler:
         Dim dtDatosCab As New DataTable
         Dim adpDatosCab As New SqlClient.SqlDataAdapter(cmdDatosCab)
         adpDatosCab.Fill(dtDatosCab)
+        If dtDatosCab.Rows.Count = 0 Then
+            ObtenerAgregacionPassPoolNuevo = ""
+            Exit Function
+        End If
 
         sDto = "0"
 
