@@ -126,8 +126,8 @@ Module PerfiladorEnVuelo
         ' The initial profile table is used when the interval ends in the current month. It is
         ' also used when the interval ends in the previous month and today is before the 7th; in
         ' January the previous month is December of last year. Otherwise PerfilesREE is used.
-        If hastaFecha.Month <> Now.Month Then
-            If (hastaFecha.Month = Now.Month - 1 OrElse (Now.Month = 1 AndAlso hastaFecha.Month = 12 AndAlso hastaFecha.Year = Now.Year - 1)) AndAlso Now.Day < 7 Then
+        If hastaFecha.Month <> Now.Month OrElse hastaFecha.Year <> Now.Year Then
+            If ((hastaFecha.Month = Now.Month - 1 AndAlso hastaFecha.Year = Now.Year) OrElse (Now.Month = 1 AndAlso hastaFecha.Month = 12 AndAlso hastaFecha.Year = Now.Year - 1)) AndAlso Now.Day < 7 Then
                 TablaCoeficientes = "PerfilesREEIniciales"
             Else
                 TablaCoeficientes = "PerfilesREE"
@@ -350,7 +350,7 @@ Err_Perfilar_Lectura:
                         VectorAcumuladoCoeficientes(filahora) = IIf(VectorAcumuladoCoeficientes(filahora) Is Nothing, 0, VectorAcumuladoCoeficientes(filahora)) + IIf(Periodos.Rows(indicePeriodos).Item(w_Tipo_Coeficiente) Is Nothing, 0, Periodos.Rows(indicePeriodos).Item(w_Tipo_Coeficiente))
                     Next
                 Else
-                    ObtenerCoeficientesAcumulados = Nothing
+                    Return Nothing
                 End If
             Next
         End If
@@ -555,11 +555,11 @@ Err_Guardar_Perfilado:
                     ' Fill opens and closes the connection by itself and ExecuteScalar does not,
                     ' hence the explicit Open.
                     If Datos.db.State <> ConnectionState.Open Then Datos.db.Open()
-                    FlagFECHAINI = command3.ExecuteScalar
+                    FlagFECHAINI = If(command3.ExecuteScalar, FlagFECHAINI)
                 End If
             Else
                 If Datos.db.State <> ConnectionState.Open Then Datos.db.Open()
-                FlagFECHAINI = command3.ExecuteScalar
+                FlagFECHAINI = If(command3.ExecuteScalar, FlagFECHAINI)
             End If
 
             If FlagFECHAINI <> "01/01/1901" AndAlso FlagFECHAINI <> "01/01/1902" Then
@@ -601,7 +601,8 @@ Err_Guardar_Perfilado:
                 Dim flagparametro As Boolean = False
                 Dim parametro As New SqlClient.SqlCommand("SELECT ISNULL(CONSUMOREDTERMINOENERGIA,0) AS VALOR FROM EMPRESA WHERE CODIGOEMPRESA=@EMPRESA", Datos.db)
                 parametro.Parameters.Add("@EMPRESA", SqlDbType.Int).Value = Datos.CodigoEmpresa
-                ' Runs on the connection opened above for command3.
+                ' ExecuteScalar needs an open connection, which the branch above may not have opened.
+                If Datos.db.State <> ConnectionState.Open Then Datos.db.Open()
                 flagparametro = parametro.ExecuteScalar
                 ' With the company flag off, each period's consumption is reduced by its surplus:
                 ' an output of 120 and an EXCEDENTE of 20 give 100, so 500 becomes 400. A period
@@ -774,7 +775,11 @@ Error_Asignacion_Pass:
             Dim Adap As New SqlClient.SqlDataAdapter(SqlCadenaComer)
             Adap.Fill(Tablawrk)
 
-            CodigoComercializadora_Fijo = Format(Tablawrk.Rows(0).Item("CODIGO"), "0000")
+            If Tablawrk.Rows.Count <> 0 Then
+                CodigoComercializadora_Fijo = Format(Tablawrk.Rows(0).Item("CODIGO"), "0000")
+            Else
+                CodigoComercializadora_Fijo = "0000"
+            End If
 
             Tablawrk = Nothing
             Adap = Nothing
@@ -963,5 +968,8 @@ Error_Asignacion_REE:
             w_PerfilarR0, w_PerfilarR1, w_PerfilarR2, w_PerfilarR3, w_PerfilarR4, w_PerfilarR5, RegistroLectura.CodTarifa,
             w_desdefecha, w_hastafecha, RegistroLectura.NombreTarifa, RegistroLectura.NumeroFactura,
             RegistroLectura.CodCalendario, True, RegistroLectura.UP)
+        If Err_Perfilando_Lectura <> "" Then
+            MessageBox.Show(Err_Perfilando_Lectura, "Welnerio")
+        End If
     End Sub
 End Module
