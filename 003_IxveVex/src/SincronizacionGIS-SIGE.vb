@@ -93,33 +93,33 @@ Partial Public Class frmSincronizacionGIS_SIGE
             End If
 
             If txtCUPSLog.Text <> "" Then
-                select_filtrado = select_filtrado & "and CUPS like '%" & txtCUPSLog.Text & "%' "
+                select_filtrado = select_filtrado & "and CUPS like '%" & txtCUPSLog.Text.Replace("'", "''") & "%' "
             End If
 
             If txtNombreAbonadoLog.Text <> "" Then
-                select_filtrado = select_filtrado & "and NombreAbonado like '%" & txtNombreAbonadoLog.Text & "%' "
+                select_filtrado = select_filtrado & "and NombreAbonado like '%" & txtNombreAbonadoLog.Text.Replace("'", "''") & "%' "
             End If
 
             If txtCentroAbonadoLog.Text <> "" Then
-                select_filtrado = select_filtrado & "and NomCentro like '%" & txtCentroAbonadoLog.Text & "%' "
+                select_filtrado = select_filtrado & "and NomCentro like '%" & txtCentroAbonadoLog.Text.Replace("'", "''") & "%' "
             End If
 
             If txtFechaDesdeAbonadosLog.Text <> "" Then
-                ' The two bounds cover whole days, from 00:00 on the first date to 23:59 on the
+                ' The two bounds cover whole days, from 00:00 on the first date to the end of the
                 ' last.
                 select_filtrado = select_filtrado & "and FechaEnvio >= '" & txtFechaDesdeAbonadosLog.Text & " 00:00' "
             End If
 
             If txtFechaHastaAbonadosLog.Text <> "" Then
-                select_filtrado = select_filtrado & "and FechaEnvio <= '" & txtFechaHastaAbonadosLog.Text & " 23:59' "
+                select_filtrado = select_filtrado & "and FechaEnvio < '" & CStr(DateTime.Parse(txtFechaHastaAbonadosLog.Text).Date.AddDays(1)) & " 00:00' "
             End If
 
             If txtPoblacionAbonadoLog.Text <> "" Then
-                select_filtrado = select_filtrado & "and Ciudad like '%" & txtPoblacionAbonadoLog.Text & "%' "
+                select_filtrado = select_filtrado & "and Ciudad like '%" & txtPoblacionAbonadoLog.Text.Replace("'", "''") & "%' "
             End If
 
             If txtResultadoAbonadoLog.Text <> "" Then
-                select_filtrado = select_filtrado & "and Resultado like '%" & txtResultadoAbonadoLog.Text & "%' "
+                select_filtrado = select_filtrado & "and Resultado like '%" & txtResultadoAbonadoLog.Text.Replace("'", "''") & "%' "
             End If
 
             dvDatosAbonados.RowFilter = select_filtrado
@@ -189,32 +189,32 @@ Partial Public Class frmSincronizacionGIS_SIGE
             End If
 
             If txtNombreCentroLog.Text <> "" Then
-                select_filtrado = select_filtrado & "and NomCentro like '%" & txtNombreCentroLog.Text & "%' "
+                select_filtrado = select_filtrado & "and NomCentro like '%" & txtNombreCentroLog.Text.Replace("'", "''") & "%' "
             End If
 
             If txtDireccionCentroLog.Text <> "" Then
-                select_filtrado = select_filtrado & "and Direccion like '%" & txtDireccionCentroLog.Text & "%' "
+                select_filtrado = select_filtrado & "and Direccion like '%" & txtDireccionCentroLog.Text.Replace("'", "''") & "%' "
             End If
 
-            ' The two bounds cover whole days, from 00:00 on the first date to 23:59 on the last.
+            ' The two bounds cover whole days, from 00:00 on the first date to the end of the last.
             If txtFechaDesdeLogCentros.Text <> "" Then
                 select_filtrado = select_filtrado & "and FechaEnvio >= '" & txtFechaDesdeLogCentros.Text & " 00:00' "
             End If
 
             If txtFechaHastaLogCentros.Text <> "" Then
-                select_filtrado = select_filtrado & "and FechaEnvio <= '" & txtFechaHastaLogCentros.Text & " 23:59' "
+                select_filtrado = select_filtrado & "and FechaEnvio < '" & CStr(DateTime.Parse(txtFechaHastaLogCentros.Text).Date.AddDays(1)) & " 00:00' "
             End If
 
             If txtPoblacionCentroLog.Text <> "" Then
-                select_filtrado = select_filtrado & "and Poblacion like '%" & txtPoblacionCentroLog.Text & "%' "
+                select_filtrado = select_filtrado & "and Poblacion like '%" & txtPoblacionCentroLog.Text.Replace("'", "''") & "%' "
             End If
 
             If txtCPCentroLog.Text <> "" Then
-                select_filtrado = select_filtrado & "and CodPostal like '%" & txtCPCentroLog.Text & "%' "
+                select_filtrado = select_filtrado & "and CodPostal like '%" & txtCPCentroLog.Text.Replace("'", "''") & "%' "
             End If
 
             If txtResultadoCentroLog.Text <> "" Then
-                select_filtrado = select_filtrado & "and Resultado like '%" & txtResultadoCentroLog.Text & "%' "
+                select_filtrado = select_filtrado & "and Resultado like '%" & txtResultadoCentroLog.Text.Replace("'", "''") & "%' "
             End If
 
             dvDatosCentros.RowFilter = select_filtrado
