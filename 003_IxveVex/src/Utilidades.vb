@@ -27,7 +27,7 @@ Public Class Utilidades
     ''' <summary>
     ''' Returns False only when both the normal read and the retry without the signature fail.
     ''' </summary>
-    Public Function ReadXMLFromPath(ByRef ds As DataSet, ByVal path As String, Optional ByVal descripcionError As String = "") As Boolean
+    Public Function ReadXMLFromPath(ByRef ds As DataSet, ByVal path As String, Optional ByRef descripcionError As String = "") As Boolean
         ReadXMLFromPath = True
 
         Try
@@ -64,7 +64,7 @@ Public Class Utilidades
         End Try
     End Function
 
-    Public Function ReadXMLFromContenido(ByRef ds As DataSet, ByVal texto As String, Optional ByVal descripcionError As String = "") As Boolean
+    Public Function ReadXMLFromContenido(ByRef ds As DataSet, ByVal texto As String, Optional ByRef descripcionError As String = "") As Boolean
 
         ReadXMLFromContenido = True
 
