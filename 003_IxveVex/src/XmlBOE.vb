@@ -518,9 +518,9 @@ Public Class XmlBOE
                     dr("EnergiaSinImpuestosML") = RoundSys(Double.Parse(dr("EnergiaSinImpuestosML")), 4)
                 End If
                 ' This is the price per 1000 units of EnergiaML. Example: 1234.5678 / 2500 × 1000
-                ' = 493.82712, which is then passed through RoundSys(…, 4). EnergiaML must be
-                ' filled and non-zero for a usable figure, because an empty value cannot be
-                ' divided and ends the file.
+                ' = 493.82712, which is then passed through RoundSys(…, 4). A row with no energy,
+                ' or zero energy, has no per-unit figures, so they are left unset.
+                If dr("EnergiaML").ToString = "" OrElse CDbl(dr("EnergiaML")) = 0 Then Continue For
                 bandaml.TARIFA_SIN_IMPUESTOS = RoundSys(CDbl((dr("EnergiaSinImpuestosML") / dr("EnergiaML")) * 1000), 4).ToString
 
                 If dr("FacturacionSinIVAML").ToString <> "" Then
@@ -656,6 +656,7 @@ Public Class XmlBOE
                 bandaml.TENSION_MAX = dr("TensionMax")
                 bandaml.TENSION_MIN = dr("TensionMin")
 
+                If dr("EnergiaML").ToString = "" OrElse CDbl(dr("EnergiaML")) = 0 Then Continue For
                 If dr("EnergiaSinImpuestosML").ToString <> "" Then
                     dr("EnergiaSinImpuestosML") = RoundSys(Double.Parse(dr("EnergiaSinImpuestosML")), 4)
                 End If
@@ -760,8 +761,11 @@ Public Class XmlBOE
                 End If
                 ' ENERGIA is EnergiaML scaled by 1000, so 2.5 becomes 2500. Every per-unit field
                 ' below divides by this same product, so EnergiaML must be rounded in the row
-                ' before any of them reads it.
+                ' before any of them reads it. A row with no energy, or zero energy, has no
+                ' per-unit figures, so its band keeps the values Info was created with.
+                If dr("EnergiaML").ToString = "" Then Continue For
                 bandaml.ENERGIA = RoundSys(CDbl(dr("EnergiaML") * 1000), 4).ToString
+                If CDbl(dr("EnergiaML")) = 0 Then Continue For
 
                 If dr("TotalSinIVAML").ToString <> "" Then
                     dr("TotalSinIVAML") = RoundSys(Double.Parse(dr("TotalSinIVAML")), 4)
@@ -883,6 +887,9 @@ Public Class XmlBOE
                 If dr("EnergiaML").ToString <> "" Then
                     dr("EnergiaML") = RoundSys(Double.Parse(dr("EnergiaML")), 4)
                 End If
+                ' A row with no energy, or zero energy, has no per-unit figures, so they are left
+                ' unset.
+                If dr("EnergiaML").ToString = "" Then Continue For
                 bandaml.ENERGIA = RoundSys(CDbl(dr("EnergiaML") * 1000), 4).ToString
 
                 If dr("TotalConImpuestosML").ToString <> "" Then
@@ -891,6 +898,7 @@ Public Class XmlBOE
                 ' Unlike the other annual fields, this total is not divided by energy. It is
                 ' written as the amount itself.
                 bandaml.ENERGIA_TOTAL_CON_IMPUESTOS = dr("TotalConImpuestosML").ToString
+                If CDbl(dr("EnergiaML")) = 0 Then Continue For
 
                 If dr("EnergiaSinImpuestosML").ToString <> "" Then
                     dr("EnergiaSinImpuestosML") = RoundSys(Double.Parse(dr("EnergiaSinImpuestosML")), 4)
