@@ -275,9 +275,11 @@ Public Class clsCalculaIndexadoRentabilidad
 
             Dim DesdeLectu As DateTime
 
-            ' With no earlier reading, DesdeLectu keeps the default DateTime value.
+            ' With no earlier reading, DesdeLectu takes FECHALECTURAANT of the current reading.
             If dtFechaAnt.Rows.Count = 1 Then
                 DesdeLectu = DateTime.Parse(dtFechaAnt.Rows(0)("fechalectura"))
+            ElseIf Not IsDBNull(Dt.Rows(0).Item("FECHALECTURAANT")) Then
+                DesdeLectu = DateTime.Parse(Dt.Rows(0).Item("FECHALECTURAANT"))
             End If
 
             Dim HastaLectu As DateTime = DateTime.Parse(Dt.Rows(0).Item("FECHALECTURA"))
@@ -427,10 +429,11 @@ Public Class clsCalculaIndexadoRentabilidad
             If ds.Tables(TablaLeidaPasarela).Rows.Count = 0 Then
                 ' El calendario no existe para todos los conceptos de la tarifa
                 ds.Tables.Remove(TablaLeidaPasarela)
+                ' An empty CMF is put back so that the per-day loops below run zero times.
+                ds.Tables.Add(TablaLeidaPasarela)
 
                 Dim tmpTarifa As String() = aronconceptos.Clone
                 aronconceptosSinCalendario = aronconceptos.Clone
-                Array.Resize(aronconceptosSinCalendario, aronconceptosSinCalendario.Count - 1)
                 Dim cont As Integer = 0
 
                 For Each uncont As String In tmpTarifa
@@ -439,6 +442,7 @@ Public Class clsCalculaIndexadoRentabilidad
                         cont += 1
                     End If
                 Next
+                Array.Resize(aronconceptosSinCalendario, cont)
 
             End If
 
@@ -550,7 +554,8 @@ Public Class clsCalculaIndexadoRentabilidad
                           & " WHERE EMPRESA=@EMPRESA" _
                           & " AND TERRITORIO=@TERRITORIO AND CIERRE=@CIERRE AND " _
                           & "TARIFA=" & Tarifa & " " _
-                          & " AND FECHA >='" & DesdeLectu & "' AND FECHA <='" & HastaLectu & "'"
+                          & " AND FECHA >='" & DesdeLectu & "' AND FECHA <='" & HastaLectu & "'" _
+                          & " ORDER BY FECHA"
                     comandopk = New SqlClient.SqlCommand(sqlik, db)
                     comandopk.Parameters.Add("@EMPRESA", SqlDbType.Int).Value = CodigoEmpresa
                     comandopk.Parameters.Add("@TERRITORIO", SqlDbType.VarChar).Value = If(subsistema, "")
@@ -692,9 +697,9 @@ Public Class clsCalculaIndexadoRentabilidad
                 Next
             End If
 
-            ' OM is built for no group, "A" or "M". The check at 831 relies on this pairing, so
-            ' both lists must change together.
-            If DtTipoTarifa.Rows.Count = 0 OrElse DtTipoTarifa.Rows(0).Item("RemuneracionesOperadores") = "A" OrElse DtTipoTarifa.Rows(0).Item("RemuneracionesOperadores") = "M" Then
+            ' OM is built for every group setting but "S", as the check at 831 charges OM for all
+            ' of them, so both lists must change together.
+            If DtTipoTarifa.Rows.Count = 0 OrElse DtTipoTarifa.Rows(0).Item("RemuneracionesOperadores").ToString.ToUpper <> "S" Then
                 ' OM
                 ds.Tables.Add("RemuneracionOM")
                 ds.Tables("RemuneracionOM").Columns.Add("Fecha", Type.GetType("System.DateTime"))
