@@ -155,18 +155,13 @@ Error_control:
 
                 Next
 
-                ' On an empty result the grids keep whatever they were bound to before, while the
-                ' reshaped tables were already cleared above, so an export afterwards skips these
-                ' tables.
-                If dt_ANEXO_Suspension.Rows.Count <> 0 Then
-
-                    ' The grids are bound to the raw procedure result, not to the reshaped tables;
-                    ' the Excel export reads only the reshaped tables, so grid columns come from
-                    ' the procedure while export columns come from crearDataTables.
-                    GridPotFactSus.SetDataBinding(dt_ANEXO_Suspension, "", True)
-                    GridRegMesSus.SetDataBinding(dt_ANEXO_Suspension, "", True)
-
-                End If
+                ' The grids are rebound even on an empty result, so they stay in step with the
+                ' reshaped tables cleared above.
+                ' The grids are bound to the raw procedure result, not to the reshaped tables;
+                ' the Excel export reads only the reshaped tables, so grid columns come from
+                ' the procedure while export columns come from crearDataTables.
+                GridPotFactSus.SetDataBinding(dt_ANEXO_Suspension, "", True)
+                GridRegMesSus.SetDataBinding(dt_ANEXO_Suspension, "", True)
 
             End Using
 
@@ -222,13 +217,9 @@ Error_control:
 
                 Next
 
-                If dtANEXO_Modificacion.Rows.Count <> 0 Then
-
-                    GridRegMod.SetDataBinding(dtANEXO_Modificacion, "", True)
-                    GridPotFactMod19.SetDataBinding(dtANEXO_Modificacion, "", True)
-                    GridPotFactMod20.SetDataBinding(dtANEXO_Modificacion, "", True)
-
-                End If
+                GridRegMod.SetDataBinding(dtANEXO_Modificacion, "", True)
+                GridPotFactMod19.SetDataBinding(dtANEXO_Modificacion, "", True)
+                GridPotFactMod20.SetDataBinding(dtANEXO_Modificacion, "", True)
 
             End Using
 
@@ -309,7 +300,7 @@ Error_control:
 
         Try
 
-            Dim wb = New XLWorkbook
+            Using wb As New XLWorkbook
 
             ' Callers here only pass tables that have rows.
             If dtExportar.Rows.Count > 0 Then
@@ -319,6 +310,8 @@ Error_control:
             End If
 
             wb.SaveAs(RutaGrabar)
+
+            End Using
 
             If AbrirExcel Then
 
