@@ -13,7 +13,7 @@ Public Class frmApañaMadrid
     Private Sub btnProceso_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnProceso.Click
         If MessageBox.Show("¿Desea realizar el proceso?", "Welnerio", MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.Yes Then
             ' Only company 1 and reading year 2013 are processed. The renaming statements below
-            ' filter on the year but not on the company.
+            ' filter on both the year and the company.
             Dim mdm As New SqlClient.SqlCommand("SELECT * from RECIBOGRAFICO WHERE EMPRESA=1 AND AÑOLECTURA=2013 and BIMLECTURA <> 0", Datos.db)
             Dim da As New SqlClient.SqlDataAdapter(mdm)
             Dim dt As New DataTable
@@ -99,19 +99,19 @@ Public Class frmApañaMadrid
                             ' If "*" is missing, pos1 is -1 and Substring throws. The empty Catch
                             ' then leaves the value at 0, and the same holds for any text
                             ' Double.Parse rejects in the current culture.
-                            potFact = Double.Parse(textoPot.Substring(0, pos1).Trim)
+                            potFact = Double.Parse(textoPot.Substring(0, pos1).Trim, System.Globalization.CultureInfo.InvariantCulture)
                         Catch ex As Exception
 
                         End Try
                         Try
                             ' If "&" is missing, the length pos - pos1 - 1 is negative, so the
                             ' price stays 0. The amount then parses the whole text.
-                            precioPot = Double.Parse(textoPot.Substring(pos1 + 1, pos - pos1 - 1).Trim)
+                            precioPot = Double.Parse(textoPot.Substring(pos1 + 1, pos - pos1 - 1).Trim, System.Globalization.CultureInfo.InvariantCulture)
                         Catch ex As Exception
 
                         End Try
                         Try
-                            impPot = Double.Parse(textoPot.Substring(pos + 1).Trim)
+                            impPot = Double.Parse(textoPot.Substring(pos + 1).Trim, System.Globalization.CultureInfo.InvariantCulture)
                         Catch ex As Exception
 
                         End Try
@@ -131,17 +131,17 @@ Public Class frmApañaMadrid
                         Try
                             ' CInt rounds half to even, so 2.5 becomes 2 and 3.5 becomes 4. Any
                             ' fractional energy quantity is lost.
-                            totEner = CInt(Double.Parse(textoEner.Substring(0, pos1).Trim))
+                            totEner = CInt(Double.Parse(textoEner.Substring(0, pos1).Trim, System.Globalization.CultureInfo.InvariantCulture))
                         Catch ex As Exception
 
                         End Try
                         Try
-                            precioEner = Double.Parse(textoEner.Substring(pos1 + 1, pos - pos1 - 1).Trim)
+                            precioEner = Double.Parse(textoEner.Substring(pos1 + 1, pos - pos1 - 1).Trim, System.Globalization.CultureInfo.InvariantCulture)
                         Catch ex As Exception
 
                         End Try
                         Try
-                            importeEner = Double.Parse(textoEner.Substring(pos + 1).Trim)
+                            importeEner = Double.Parse(textoEner.Substring(pos + 1).Trim, System.Globalization.CultureInfo.InvariantCulture)
                         Catch ex As Exception
 
                         End Try
@@ -167,83 +167,83 @@ Public Class frmApañaMadrid
             ' No target code is also a source code, so these statements can run in any order, and
             ' rerunning them changes nothing. Several old codes map to the same target, for
             ' example C5, C6 and C7 all become 3.0A.
-            sql = "UPDATE RECIBOGRAFICO SET NOMBRETARIFA='2.0A'   WHERE NOMBRETARIFA='C1'  AND AÑOLECTURA=2013 AND BIMLECTURA > 0"
+            sql = "UPDATE RECIBOGRAFICO SET NOMBRETARIFA='2.0A'   WHERE NOMBRETARIFA='C1'  AND AÑOLECTURA=2013 AND BIMLECTURA > 0 AND EMPRESA=1"
             com.CommandText = sql
             com.ExecuteNonQuery()
 
-            sql = "UPDATE RECIBOGRAFICO SET NOMBRETARIFA='2.0DHA' WHERE NOMBRETARIFA='C2'  AND AÑOLECTURA=2013 AND BIMLECTURA > 0"
+            sql = "UPDATE RECIBOGRAFICO SET NOMBRETARIFA='2.0DHA' WHERE NOMBRETARIFA='C2'  AND AÑOLECTURA=2013 AND BIMLECTURA > 0 AND EMPRESA=1"
             com.CommandText = sql
             com.ExecuteNonQuery()
 
-            sql = "UPDATE RECIBOGRAFICO SET NOMBRETARIFA='2.1A'   WHERE NOMBRETARIFA='C3'  AND AÑOLECTURA=2013 AND BIMLECTURA > 0"
+            sql = "UPDATE RECIBOGRAFICO SET NOMBRETARIFA='2.1A'   WHERE NOMBRETARIFA='C3'  AND AÑOLECTURA=2013 AND BIMLECTURA > 0 AND EMPRESA=1"
             com.CommandText = sql
             com.ExecuteNonQuery()
 
-            sql = "UPDATE RECIBOGRAFICO SET NOMBRETARIFA='2.1DHA' WHERE NOMBRETARIFA='C4'  AND AÑOLECTURA=2013 AND BIMLECTURA > 0"
+            sql = "UPDATE RECIBOGRAFICO SET NOMBRETARIFA='2.1DHA' WHERE NOMBRETARIFA='C4'  AND AÑOLECTURA=2013 AND BIMLECTURA > 0 AND EMPRESA=1"
             com.CommandText = sql
             com.ExecuteNonQuery()
 
-            sql = "UPDATE RECIBOGRAFICO SET NOMBRETARIFA='3.0A'   WHERE NOMBRETARIFA='C5'  AND AÑOLECTURA=2013 AND BIMLECTURA > 0"
+            sql = "UPDATE RECIBOGRAFICO SET NOMBRETARIFA='3.0A'   WHERE NOMBRETARIFA='C5'  AND AÑOLECTURA=2013 AND BIMLECTURA > 0 AND EMPRESA=1"
             com.CommandText = sql
             com.ExecuteNonQuery()
 
-            sql = "UPDATE RECIBOGRAFICO SET NOMBRETARIFA='3.0A'   WHERE NOMBRETARIFA='C6'  AND AÑOLECTURA=2013 AND BIMLECTURA > 0"
+            sql = "UPDATE RECIBOGRAFICO SET NOMBRETARIFA='3.0A'   WHERE NOMBRETARIFA='C6'  AND AÑOLECTURA=2013 AND BIMLECTURA > 0 AND EMPRESA=1"
             com.CommandText = sql
             com.ExecuteNonQuery()
 
-            sql = "UPDATE RECIBOGRAFICO SET NOMBRETARIFA='3.0A'   WHERE NOMBRETARIFA='C7'  AND AÑOLECTURA=2013 AND BIMLECTURA > 0"
+            sql = "UPDATE RECIBOGRAFICO SET NOMBRETARIFA='3.0A'   WHERE NOMBRETARIFA='C7'  AND AÑOLECTURA=2013 AND BIMLECTURA > 0 AND EMPRESA=1"
             com.CommandText = sql
             com.ExecuteNonQuery()
 
-            sql = "UPDATE RECIBOGRAFICO SET NOMBRETARIFA='2.0DHA' WHERE NOMBRETARIFA='C8'  AND AÑOLECTURA=2013 AND BIMLECTURA > 0"
+            sql = "UPDATE RECIBOGRAFICO SET NOMBRETARIFA='2.0DHA' WHERE NOMBRETARIFA='C8'  AND AÑOLECTURA=2013 AND BIMLECTURA > 0 AND EMPRESA=1"
             com.CommandText = sql
             com.ExecuteNonQuery()
 
-            sql = "UPDATE RECIBOGRAFICO SET NOMBRETARIFA='2.1DHS' WHERE NOMBRETARIFA='C9'  AND AÑOLECTURA=2013 AND BIMLECTURA > 0"
+            sql = "UPDATE RECIBOGRAFICO SET NOMBRETARIFA='2.1DHS' WHERE NOMBRETARIFA='C9'  AND AÑOLECTURA=2013 AND BIMLECTURA > 0 AND EMPRESA=1"
             com.CommandText = sql
             com.ExecuteNonQuery()
 
-            sql = "UPDATE RECIBOGRAFICO SET NOMBRETARIFA='2.0A'   WHERE NOMBRETARIFA='C11' AND AÑOLECTURA=2013 AND BIMLECTURA > 0"
+            sql = "UPDATE RECIBOGRAFICO SET NOMBRETARIFA='2.0A'   WHERE NOMBRETARIFA='C11' AND AÑOLECTURA=2013 AND BIMLECTURA > 0 AND EMPRESA=1"
             com.CommandText = sql
             com.ExecuteNonQuery()
 
-            sql = "UPDATE RECIBOGRAFICO SET NOMBRETARIFA='2.0A'   WHERE NOMBRETARIFA='P1'  AND AÑOLECTURA=2013 AND BIMLECTURA > 0"
+            sql = "UPDATE RECIBOGRAFICO SET NOMBRETARIFA='2.0A'   WHERE NOMBRETARIFA='P1'  AND AÑOLECTURA=2013 AND BIMLECTURA > 0 AND EMPRESA=1"
             com.CommandText = sql
             com.ExecuteNonQuery()
 
-            sql = "UPDATE RECIBOGRAFICO SET NOMBRETARIFA='2.0DHA' WHERE NOMBRETARIFA='P2'  AND AÑOLECTURA=2013 AND BIMLECTURA > 0"
+            sql = "UPDATE RECIBOGRAFICO SET NOMBRETARIFA='2.0DHA' WHERE NOMBRETARIFA='P2'  AND AÑOLECTURA=2013 AND BIMLECTURA > 0 AND EMPRESA=1"
             com.CommandText = sql
             com.ExecuteNonQuery()
 
-            sql = "UPDATE RECIBOGRAFICO SET NOMBRETARIFA='2.1A'   WHERE NOMBRETARIFA='P3'  AND AÑOLECTURA=2013 AND BIMLECTURA > 0"
+            sql = "UPDATE RECIBOGRAFICO SET NOMBRETARIFA='2.1A'   WHERE NOMBRETARIFA='P3'  AND AÑOLECTURA=2013 AND BIMLECTURA > 0 AND EMPRESA=1"
             com.CommandText = sql
             com.ExecuteNonQuery()
 
-            sql = "UPDATE RECIBOGRAFICO SET NOMBRETARIFA='2.1DHA' WHERE NOMBRETARIFA='P4'  AND AÑOLECTURA=2013 AND BIMLECTURA > 0"
+            sql = "UPDATE RECIBOGRAFICO SET NOMBRETARIFA='2.1DHA' WHERE NOMBRETARIFA='P4'  AND AÑOLECTURA=2013 AND BIMLECTURA > 0 AND EMPRESA=1"
             com.CommandText = sql
             com.ExecuteNonQuery()
 
-            sql = "UPDATE RECIBOGRAFICO SET NOMBRETARIFA='3.0A'   WHERE NOMBRETARIFA='P5'  AND AÑOLECTURA=2013 AND BIMLECTURA > 0"
+            sql = "UPDATE RECIBOGRAFICO SET NOMBRETARIFA='3.0A'   WHERE NOMBRETARIFA='P5'  AND AÑOLECTURA=2013 AND BIMLECTURA > 0 AND EMPRESA=1"
             com.CommandText = sql
             com.ExecuteNonQuery()
 
-            sql = "UPDATE RECIBOGRAFICO SET NOMBRETARIFA='3.0A'   WHERE NOMBRETARIFA='P6'  AND AÑOLECTURA=2013 AND BIMLECTURA > 0"
+            sql = "UPDATE RECIBOGRAFICO SET NOMBRETARIFA='3.0A'   WHERE NOMBRETARIFA='P6'  AND AÑOLECTURA=2013 AND BIMLECTURA > 0 AND EMPRESA=1"
             com.CommandText = sql
             com.ExecuteNonQuery()
 
-            sql = "UPDATE RECIBOGRAFICO SET NOMBRETARIFA='3.0A'   WHERE NOMBRETARIFA='P7'  AND AÑOLECTURA=2013 AND BIMLECTURA > 0"
+            sql = "UPDATE RECIBOGRAFICO SET NOMBRETARIFA='3.0A'   WHERE NOMBRETARIFA='P7'  AND AÑOLECTURA=2013 AND BIMLECTURA > 0 AND EMPRESA=1"
             com.CommandText = sql
             com.ExecuteNonQuery()
 
-            sql = "UPDATE RECIBOGRAFICO SET NOMBRETARIFA='2.0DHA' WHERE NOMBRETARIFA='P8'  AND AÑOLECTURA=2013 AND BIMLECTURA > 0"
+            sql = "UPDATE RECIBOGRAFICO SET NOMBRETARIFA='2.0DHA' WHERE NOMBRETARIFA='P8'  AND AÑOLECTURA=2013 AND BIMLECTURA > 0 AND EMPRESA=1"
             com.CommandText = sql
             com.ExecuteNonQuery()
 
-            sql = "UPDATE RECIBOGRAFICO SET NOMBRETARIFA='2.1DHS' WHERE NOMBRETARIFA='P9'  AND AÑOLECTURA=2013 AND BIMLECTURA > 0"
+            sql = "UPDATE RECIBOGRAFICO SET NOMBRETARIFA='2.1DHS' WHERE NOMBRETARIFA='P9'  AND AÑOLECTURA=2013 AND BIMLECTURA > 0 AND EMPRESA=1"
             com.CommandText = sql
             com.ExecuteNonQuery()
 
-            sql = "UPDATE RECIBOGRAFICO SET NOMBRETARIFA='2.0A'   WHERE NOMBRETARIFA='P11' AND AÑOLECTURA=2013 AND BIMLECTURA > 0"
+            sql = "UPDATE RECIBOGRAFICO SET NOMBRETARIFA='2.0A'   WHERE NOMBRETARIFA='P11' AND AÑOLECTURA=2013 AND BIMLECTURA > 0 AND EMPRESA=1"
             com.CommandText = sql
             com.ExecuteNonQuery()
 
