@@ -27,6 +27,14 @@ Public Class frmCCH_ResumenTarifario
     Friend WithEvents bg As BackgroundWorker
 
     ''' <summary>
+    ''' Date of the October clock change (last Sunday of October) of año plus dias days, as yyyy-MM-dd.
+    ''' </summary>
+    Private Function fechaCambioOctubre(dias As Integer) As String
+        Dim ultimo As New Date(año, 10, 31)
+        Return ultimo.AddDays(dias - CInt(ultimo.DayOfWeek)).ToString("yyyy-MM-dd", System.Globalization.CultureInfo.InvariantCulture)
+    End Function
+
+    ''' <summary>
     ''' Writes each table that has rows to its own fixed-name workbook under AppPath(True). One
     ''' success message covers both files. A table left empty because its tab was never refreshed is
     ''' skipped.
@@ -76,8 +84,9 @@ Public Class frmCCH_ResumenTarifario
     Sub sacarResumenCCH_Nuevas()
         Try
             ' The hour-0 reading closes the previous day. For example, 15/03 00:00 becomes Dia
-            ' 14/03 with Hora 24. If that reading is on 29 October of the year, Hora is 25
-            ' instead. Readings on 28 October use hour + 1 - epoca, so hour 2 gives 2 with epoca 1
+            ' 14/03 with Hora 24. If that reading is on the day after the October clock change
+            ' (last Sunday of October), Hora is 25 instead. Readings on the change day use
+            ' hour + 1 - epoca, so hour 2 gives 2 with epoca 1
             ' and 1 with epoca 2. For other hours Dia keeps the reading's time. The window starts
             ' at 01/01 01:00 and includes 01/01 00:00 of the next year, which is Hora 24 of 31
             ' December. With day and month both 01, the literal reads the same in either date
@@ -90,11 +99,11 @@ Public Class frmCCH_ResumenTarifario
                                                         END AS Dia,
                                                         CASE 
                                                             WHEN DATEPART(HOUR, FECHAMED) = 0 THEN 
-                                                                CASE WHEN CONVERT(VARCHAR(16), FECHAMED, 120) = '" & año & "-10-29 00:00' THEN 25 
+                                                                CASE WHEN CONVERT(VARCHAR(16), FECHAMED, 120) = '" & fechaCambioOctubre(1) & " 00:00' THEN 25 
                                                                      ELSE 24 
                                                                 END
                                                             ELSE 
-                                                                CASE WHEN CONVERT(VARCHAR(10), FECHAMED, 120) = '" & año & "-10-28' 
+                                                                CASE WHEN CONVERT(VARCHAR(10), FECHAMED, 120) = '" & fechaCambioOctubre(0) & "' 
                                                                      THEN DATEPART(HOUR, FECHAMED) + 1 - epoca 
                                                                      ELSE DATEPART(HOUR, FECHAMED) 
                                                                 END 
@@ -116,11 +125,11 @@ Public Class frmCCH_ResumenTarifario
                                                         END AS Dia,
                                                         CASE 
                                                             WHEN DATEPART(HOUR, FECHAMED) = 0 THEN 
-                                                                CASE WHEN CONVERT(VARCHAR(16), FECHAMED, 120) = '" & año & "-10-29 00:00' THEN 25 
+                                                                CASE WHEN CONVERT(VARCHAR(16), FECHAMED, 120) = '" & fechaCambioOctubre(1) & " 00:00' THEN 25 
                                                                      ELSE 24 
                                                                 END
                                                             ELSE 
-                                                                CASE WHEN CONVERT(VARCHAR(10), FECHAMED, 120) = '" & año & "-10-28' 
+                                                                CASE WHEN CONVERT(VARCHAR(10), FECHAMED, 120) = '" & fechaCambioOctubre(0) & "' 
                                                                      THEN DATEPART(HOUR, FECHAMED) + 1 - epoca 
                                                                      ELSE DATEPART(HOUR, FECHAMED) 
                                                                 END 
@@ -156,13 +165,15 @@ Public Class frmCCH_ResumenTarifario
                                                 ORDER BY Dia, Hora, epoca
                                                 ", db)
 
-            ' Fill appends to dtResumenCCHNuevos. This is the table bound to GridPuntosNuevos on
-            ' completion.
+            ' Fill loads a fresh table that replaces dtResumenCCHNuevos. This is the table bound
+            ' to GridPuntosNuevos on completion.
             daResumenCCH = New SqlDataAdapter
             ' 0 removes the command time limit, so a full year of hourly rows can finish.
             cmdResumenCCH.CommandTimeout = 0
             daResumenCCH.SelectCommand = cmdResumenCCH
-            daResumenCCH.Fill(dtResumenCCHNuevos)
+            Dim dtNuevos As New DataTable
+            daResumenCCH.Fill(dtNuevos)
+            dtResumenCCHNuevos = dtNuevos
         Catch ex As Exception
             MsgBox("Error Cambios ResumenTarifario: " & ex.Message)
         End Try
@@ -184,8 +195,8 @@ Public Class frmCCH_ResumenTarifario
             cmdResumenCCH = New SqlCommand("SELECT (Case WHEN datepart(HH,cch.FECHAMED) = 0 then CONVERT(DATETIME,dateadd(dd,-1,cch.FECHAMED)) else CONVERT(DATETIME,cch.FECHAMED)END) as Dia, 
 	case 
 		when datepart(HH,cch.FECHAMED)=0 
-			then (case when CONVERT(VARCHAR(16),cch.FECHAMED,120) = '" & año & "-10-29 00:00' then 25 else 24 END) 
-			else (Case CONVERT(VARCHAR(10),cch.FECHAMED,120) WHEN '" & año & "-10-28' 
+			then (case when CONVERT(VARCHAR(16),cch.FECHAMED,120) = '" & fechaCambioOctubre(1) & " 00:00' then 25 else 24 END) 
+			else (Case CONVERT(VARCHAR(10),cch.FECHAMED,120) WHEN '" & fechaCambioOctubre(0) & "' 
 										then datepart(HH,cch.FECHAMED) + 1 - cch.epoca 
 										else datepart(HH,cch.FECHAMED)	END) END as Hora
                   ,sum(cch.ACTIVAEINC) as '20A', t2.ActivaEinc as '21A', t3.ActivaEinc as '20DHA',t8.ActivaEinc as '20DHS', t4.ActivaEinc as '21DHA', t9.ActivaEinc as '21DHS', t5.ActivaEinc as '30A', t6.ActivaEinc as '31A', t7.ActivaEinc as '61A'
@@ -296,9 +307,11 @@ Public Class frmCCH_ResumenTarifario
             daResumenCCH = New SqlDataAdapter
             cmdResumenCCH.CommandTimeout = 0
             daResumenCCH.SelectCommand = cmdResumenCCH
-            ' Fills dtResumenCCH, the table bound to gridPuntos and exported to
-            ' ResumenCHH_GrupoTarifario.xlsx.
-            daResumenCCH.Fill(dtResumenCCH)
+            ' Fills a fresh table that replaces dtResumenCCH, the table bound to gridPuntos and
+            ' exported to ResumenCHH_GrupoTarifario.xlsx.
+            Dim dtViejas As New DataTable
+            daResumenCCH.Fill(dtViejas)
+            dtResumenCCH = dtViejas
         Catch ex As Exception
             MsgBox("Error Cambios ResumenTarifario: " & ex.Message)
         End Try
@@ -318,7 +331,7 @@ Public Class frmCCH_ResumenTarifario
                 ' The IsBusy check stops a second query from starting while one is running.
                 ' Assigning the new worker to the WithEvents field bg hooks its DoWork and
                 ' RunWorkerCompleted to the Handles methods below.
-                bg.RunWorkerAsync()
+                bg.RunWorkerAsync(pestañas.SelectedIndex)
             Else
                 MessageBox.Show("El proceso está actualmente en ejecución.", "Welnerio")
             End If
@@ -333,7 +346,7 @@ Public Class frmCCH_ResumenTarifario
     Private Sub bg_DoWork(sender As Object, e As DoWorkEventArgs) Handles bg.DoWork
         ' Only the selected tab's table is queried. The other tab keeps whatever rows it already
         ' had.
-        If pestañas.SelectedIndex = 0 Then
+        If CInt(e.Argument) = 0 Then
             sacarResumenCCH()
         Else
             sacarResumenCCH_Nuevas()
@@ -343,6 +356,9 @@ Public Class frmCCH_ResumenTarifario
     Private Sub bg_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles bg.RunWorkerCompleted
         ' Both grids are rebound after every run, including the tab whose table was not queried.
         ' Binding here rather than in DoWork keeps grid changes in the completion handler.
+        If e.Error IsNot Nothing Then
+            MsgBox("Error ResumenCCH al actualizar listado: " & e.Error.Message)
+        End If
         dvResumenCCH = New DataView(dtResumenCCH)
         gridPuntos.SetDataBinding(dvResumenCCH, "", True)
 
