@@ -74,18 +74,18 @@ Partial Public Class frmCNMC
             factura.DIFR_POTENCIA_A_FACTURAR_PH1 = RoundSys(dtact.Rows(0)("PotFactP1"), 3)
             factura.DIFR_POTENCIA_A_FACTURAR_PH2 = RoundSys(dtact.Rows(0)("PotFactP2"), 3)
             factura.DIFR_POTENCIA_A_FACTURAR_PH3 = RoundSys(dtact.Rows(0)("PotFactP3"), 3)
-            factura.DIFR_ENERGIA_PH1 = dtact.Rows(0)("EnergiaP1")
-            factura.DIFR_ENERGIA_PH2 = dtact.Rows(0)("EnergiaP2")
-            factura.DIFR_ENERGIA_PH3 = dtact.Rows(0)("EnergiaP3")
-            factura.DIFR_ENERGIA_PH4 = dtact.Rows(0)("EnergiaP4")
-            factura.DIFR_ENERGIA_PH5 = dtact.Rows(0)("EnergiaP5")
-            factura.DIFR_ENERGIA_PH6 = dtact.Rows(0)("EnergiaP6")
-            factura.DIFR_ENERGIA_FACTURADA = dtact.Rows(0)("EnergiaFacturada")
+            factura.DIFR_ENERGIA_PH1 = valorNumerico(dtact.Rows(0)("EnergiaP1"))
+            factura.DIFR_ENERGIA_PH2 = valorNumerico(dtact.Rows(0)("EnergiaP2"))
+            factura.DIFR_ENERGIA_PH3 = valorNumerico(dtact.Rows(0)("EnergiaP3"))
+            factura.DIFR_ENERGIA_PH4 = valorNumerico(dtact.Rows(0)("EnergiaP4"))
+            factura.DIFR_ENERGIA_PH5 = valorNumerico(dtact.Rows(0)("EnergiaP5"))
+            factura.DIFR_ENERGIA_PH6 = valorNumerico(dtact.Rows(0)("EnergiaP6"))
+            factura.DIFR_ENERGIA_FACTURADA = valorNumerico(dtact.Rows(0)("EnergiaFacturada"))
 
-            factura.DIFR_FACT_POTENCIA = dtact.Rows(0)("FacturacionPotencia")
-            factura.DIFR_FACT_ENERGIA = dtact.Rows(0)("FacturacionEnergia")
-            factura.DIFR_FACT_ENERGIA_REACTIVA = dtact.Rows(0)("FacturacionEnergiaReactiva")
-            factura.DIFR_FACT_EXCESOS_POTENCIA = dtact.Rows(0)("FacturacionExcesosPotencia")
+            factura.DIFR_FACT_POTENCIA = valorNumerico(dtact.Rows(0)("FacturacionPotencia"))
+            factura.DIFR_FACT_ENERGIA = valorNumerico(dtact.Rows(0)("FacturacionEnergia"))
+            factura.DIFR_FACT_ENERGIA_REACTIVA = valorNumerico(dtact.Rows(0)("FacturacionEnergiaReactiva"))
+            factura.DIFR_FACT_EXCESOS_POTENCIA = valorNumerico(dtact.Rows(0)("FacturacionExcesosPotencia"))
             factura.DIFR_TOTAL_FACTURACION = dtact.Rows(0)("Total")
             ficheroCNMC.FACTURACION = factura
 
@@ -140,6 +140,16 @@ Partial Public Class frmCNMC
         End Try
     End Function
 
+    ''' <summary>
+    ''' Returns 0 for a NULL database value, as the total does, and otherwise the value itself.
+    ''' </summary>
+    Private Function valorNumerico(ByVal valor As Object) As Object
+        If IsDBNull(valor) Then
+            Return 0
+        End If
+        Return valor
+    End Function
+
     Private Function validarXML(ByVal fichero As String) As Boolean
         ' The flag is shared with the handler and must be cleared before each run.
         errorValidacion = False
@@ -153,7 +163,9 @@ Partial Public Class frmCNMC
         Dim esquemaValidacion As String = System.IO.Path.Combine(AppPath(True) & "FicherosXSD\FPFR_aaaamm.eeee.xsd")
         ' A missing schema file throws here, outside the Try below, so the caller's handler
         ' receives it.
-        settings.Schemas.Add(Nothing, XmlReader.Create(esquemaValidacion))
+        Using lectorEsquema As XmlReader = XmlReader.Create(esquemaValidacion)
+            settings.Schemas.Add(Nothing, lectorEsquema)
+        End Using
         settings.ValidationType = ValidationType.Schema
         ' Warnings also raise the event, and the handler counts them as failures.
         settings.ValidationFlags = XmlSchemaValidationFlags.ReportValidationWarnings
