@@ -42,8 +42,8 @@ Partial Public Class frmCapturaDiscoBanco
             Dim NumBanco As Integer = 0
             Dim NumSucu As Integer = 0
 
-            Dim ImporteSuma As Integer = 0
-            Dim ImporteComision As Integer = 0
+            Dim ImporteSuma As Double = 0
+            Dim ImporteComision As Double = 0
             ProceLog(27, txtNRemesa.Text, CodigoUsuario, 0, 0)
             Dim ds As New DataSet
             Dim xmlConfig As New XmlReaderSettings
@@ -330,7 +330,7 @@ Partial Public Class frmCapturaDiscoBanco
                         End If
 
                         'Compruebo si ya ha sido marcado como impagado. Lo depositará varios positivos después
-                        If dtRec.Rows(0).Item("situacion_efecto") = "IM" Then
+                        If dtRec.Rows(0).Item("situacion_efecto").ToString = "IM" Then
                             MsgBox("El recibo " & dtRec.Rows(0).Item("numero_recibo") & " del abonado " & dtDisco.Rows(i2).Item("codabonado") & " ya es impagado.", MsgBoxStyle.Exclamation)
                             dtDisco.Rows(i2).Item("existeimpagado") = "SI"
                             dtDevo = New DataTable
@@ -513,7 +513,7 @@ Partial Public Class frmCapturaDiscoBanco
                                     Dim dtEscalado As DataTable
                                     Dim cmdEscalado As New SqlClient.SqlCommand("Select * from ImpagadosGastosEscalado where empresa = @empresa and Desde < @importe and Hasta > @importe", db)
                                     cmdEscalado.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
-                                    cmdEscalado.Parameters.Add("@importe", SqlDbType.Int).Value = dtDisco.Rows(i2).Item("importe")
+                                    cmdEscalado.Parameters.Add("@importe", SqlDbType.Float).Value = dtDisco.Rows(i2).Item("importe")
                                     Dim daEscalado As New SqlClient.SqlDataAdapter(cmdEscalado)
                                     dtEscalado = New DataTable
                                     daEscalado.Fill(dtEscalado)
@@ -719,7 +719,7 @@ Partial Public Class frmCapturaDiscoBanco
                             Else
                                 drImp.Item("FechaPrev_Corte") = drImp.Item("FechaPrev_CartaCorte")
                             End If
-                            ComprobarDias(drImp, "FechaPrev_Corte", CDate(drImp.Item("FechaPrev_CartaCorte")))
+                            ComprobarDias(drImp, "FechaPrev_Corte", CDate(drImp.Item("FechaPrev_Corte")))
                             ActualizarFechasPrevistas(drImp)
                             '-----------------------------------------------------------
                             'Compruebo que existe el Abono en el recibo para cecharlo de cuentas
@@ -783,8 +783,10 @@ Partial Public Class frmCapturaDiscoBanco
                             dtImpa.Rows.Add(drImp)
                             Try
                                 daImpa.Update(dtImpa)
-                            Catch
+                            Catch exImpa As SqlClient.SqlException When exImpa.Number = 2627 OrElse exImpa.Number = 2601
                                 MessageBox.Show("Ya existe un registro en Impagados con los mismos valores.", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
+                            Catch exImpa As Exception
+                                MessageBox.Show(exImpa.Message, "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
                             End Try
                         End If
                     End If
@@ -854,7 +856,7 @@ Partial Public Class frmCapturaDiscoBanco
                 Dim _DescripcionRem As New devolendisco
 
                 _DescripcionRem.DataDefinition.FormulaFields("NombreEmpresa").Text = "'" & NombreEmpresa & "'"
-                _DescripcionRem.DataDefinition.FormulaFields("Hora").Text = "'" & Format(Now, "hh:mm") & "'"
+                _DescripcionRem.DataDefinition.FormulaFields("Hora").Text = "'" & Format(Now, "HH:mm") & "'"
                 _DescripcionRem.DataDefinition.FormulaFields("PERI").Text = "'" & FPeriodoBueno(bimestre.Text, CInt(año.Text), cmbPeriodo.Text) & "'"
                 _DescripcionRem.SetDataSource(dtDisco1)
                 Me.crvv.ReportSource = _DescripcionRem
@@ -862,7 +864,7 @@ Partial Public Class frmCapturaDiscoBanco
                 Me.crvv.BringToFront()
                 Me.crvv.Visible = True
                 dtDisco1.TableName = "DevolucionImpagados"
-                ExcelDataTable(dtDisco1, AppPath(True) & "ExportacionesSEPA\Impagados_" & Now.ToString("yyyyMMdd_hhmmss") & ".xlsx", True)
+                ExcelDataTable(dtDisco1, AppPath(True) & "ExportacionesSEPA\Impagados_" & Now.ToString("yyyyMMdd_HHmmss") & ".xlsx", True)
             End If
 
             Dim cmdBorrar As New SqlClient.SqlCommand("DROP TABLE tmpDISCOdevolucion", db)
