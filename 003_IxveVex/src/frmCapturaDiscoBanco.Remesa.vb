@@ -133,9 +133,8 @@ Err_Remesada:
             Idioma = "E"
         End If
 
-        ' With a nine-character NIF this takes start 1 and length 8, which gives the last eight
-        ' characters.
-        Rs3!nifemisora = Trim(Dos).Substring(Trim(Dos).Count - 8, Trim(Dos).Count - 1)
+        ' This takes the last eight characters of the NIF, or the whole NIF when it is shorter.
+        Rs3!nifemisora = Strings.Right(Trim(Dos), 8)
         Rs3!sufijo = Sufijo
 
         ' identi is a ddMMyy date, or "000000" when the needed date is null. When the company has
@@ -216,7 +215,7 @@ Err_Remesada:
                 End If
             End If
         ElseIf Clave = 3 Then   'B4
-            If IsDBNull(Rs3!Fecha) = False Then
+            If IsDBNull(Rs3!Fac_fechama) = False Then
                 Dim lsuma As Date
                 lsuma = Date.Parse(Rs3!Fac_fechama)
                 Rs3!identi = Format(CDate(lsuma.ToString), "ddMMyy")
@@ -245,10 +244,11 @@ Err_Remesada:
         ElseIf Clave = 3 Then
             Dig97 = Rs3!nifemisora + Rs3!sufijo + Rs3!CodAbonado + Rs3!identi + Enteros
         End If
-        ' Dig97 is the digit string converted to a number. The control digits are 100 minus the
+        ' Dig97 is the digit string. Only its remainder by 97 is divided, which gives the same
+        ' decimals as the whole quotient. The control digits are 100 minus the
         ' first two decimals of the quotient, so a quotient ending in ,37 gives "63". A quotient
         ' with no decimals gives "00".
-        RESTO = Dig97 / 97
+        RESTO = RestoModulo97(Dig97) / 97
         cadena = RESTO
         I = InStr(cadena, ",")
         If I <> 0 Then
@@ -282,6 +282,14 @@ Err_Datos:
         Resume Next
 
     End Sub
+
+    Private Function RestoModulo97(ByVal Numero As String) As Integer
+        Dim R As Integer = 0
+        For Each C As Char In If(Numero, "").Trim
+            R = (R * 10 + CInt(CStr(C))) Mod 97
+        Next
+        Return R
+    End Function
 
     ''' <summary>
     ''' Writes one agenda row per type for the receipt: 1 for the return itself, 2 for the reminder
