@@ -11,11 +11,11 @@ Partial Public Class frmCapturaDiscoBanco
 
     Public Sub TraspasoRecibosCaja(ByVal Recibo As Long, ByVal Cliente As Long, ByVal i As Long, ByVal Interno As Long, ByVal ModificarRecibosExistentes As Boolean)
         ' Any error shows its message and execution continues at the next statement, so later
-        ' steps can run on partial data.
+        ' steps can run on partial data; an error while copying columns ends the routine.
         On Error GoTo L0
         Dim cBusqueda As New SqlCommand("", db)
         Dim dtR As DataTable, adR As SqlDataAdapter, cbR As SqlCommandBuilder
-        Dim nRow As DataRow, NuevoRegistro As Boolean
+        Dim nRow As DataRow, NuevoRegistro As Boolean, Copiando As Boolean
         cBusqueda.CommandText = "Select * from RecibosCaja where codigo_empresa=" & CodigoEmpresa & " and numero_recibo=" & Recibo & " and Codigo_Cliente=" & Cliente
         adR = New SqlDataAdapter(cBusqueda)
         cbR = New SqlCommandBuilder(adR)
@@ -35,9 +35,11 @@ Partial Public Class frmCapturaDiscoBanco
             End If
             ' Columns are copied by position, so dtRec must list its columns in the same order as
             ' RecibosCaja and have no more of them.
+            Copiando = True
             For j = 0 To dtRec.Columns.Count - 1
                 nRow(j) = dtRec.Rows(0)(j)
             Next
+            Copiando = False
             If IsDBNull(nRow("Importe")) Then nRow("Importe") = 0
             If IsDBNull(nRow("ImporteParcial")) Then nRow("ImporteParcial") = 0
 
@@ -76,6 +78,7 @@ Partial Public Class frmCapturaDiscoBanco
         Exit Sub
 L0:
         MsgBox(Err.Description)
+        If Copiando Then Exit Sub
         Resume Next
     End Sub
 
@@ -126,7 +129,7 @@ L0:
         Try
             ' Commas become dots so amounts parse as SQL decimals, for example 12,5 becomes 12.5.
             ' Values are positional and must match the LOGSISTEMA column order.
-            Dim cm As New SqlCommand("INSERT INTO LOGSISTEMA VALUES (" & Trim(CodigoEmpresa) & "," & Trim(CodigoUsuario) & "," & Format(Now(), "dd/MM/yyyy") & "," & Format(Now(), "hhmmss") & "," & numProceso & ",'P',@doc," & Replace(ant, ",", ".") & "," & Replace(nue, ",", ".") & "," & Cli & ")", db)
+            Dim cm As New SqlCommand("INSERT INTO LOGSISTEMA VALUES (" & Trim(CodigoEmpresa) & "," & Trim(CodigoUsuario) & ",'" & Format(Now(), "dd/MM/yyyy") & "'," & Format(Now(), "HHmmss") & "," & numProceso & ",'P',@doc," & Replace(ant, ",", ".") & "," & Replace(nue, ",", ".") & "," & Cli & ")", db)
             cm.Parameters.AddWithValue("@doc", If(doc, ""))
             cm.ExecuteNonQuery()
         Catch ex As Exception
