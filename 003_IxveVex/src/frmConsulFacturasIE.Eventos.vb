@@ -284,9 +284,9 @@ Err_Renamed:
             End If
         Else
             If TxtCom.Text.Trim <> "" Then
-                ' Quotes are doubled to keep the Select expression valid, so a'b becomes 'a''b'.
-                ' The asterisks make it a contains match.
-                Dim StFilter As String = "Descripcion LIKE '*" & TxtCom.Text.Replace("'", "''") & "*'"
+                ' Quotes are doubled and wildcard characters bracketed to keep the Select expression
+                ' valid, so a'b becomes 'a''b'. The asterisks make it a contains match.
+                Dim StFilter As String = "Descripcion LIKE '*" & EscaparLike(TxtCom.Text) & "*'"
 
                 Dim FilaArray As DataRow() = dtBuscar.Select(StFilter)
                 Dim TBN As New DataTable
@@ -324,7 +324,7 @@ Err_Renamed:
             ToolBar.Focus()
             Visualizar.Select()
         ElseIf Asc(e.KeyChar) = 46 Or Asc(e.KeyChar) = 8 Then
-            If TxtCom.Text = dtBuscar(FilaSeleccionada).Item("Descripcion").ToString Then
+            If dtBuscar.Rows.Count > 0 AndAlso TxtCom.Text = dtBuscar(FilaSeleccionada).Item("Descripcion").ToString Then
                 e.Handled = True
                 TxtCom.Text = ""
             Else
@@ -337,7 +337,7 @@ Err_Renamed:
         Else
             ' Other keys are ignored while the box holds exactly the selected name. It has to be
             ' cleared first.
-            If TxtCom.Text = dtBuscar(FilaSeleccionada).Item("Descripcion").ToString Then
+            If dtBuscar.Rows.Count > 0 AndAlso TxtCom.Text = dtBuscar(FilaSeleccionada).Item("Descripcion").ToString Then
                 e.Handled = True
             Else
                 e.Handled = False
@@ -348,7 +348,7 @@ Err_Renamed:
     Private Sub TxtCom_TextChanged(sender As Object, e As EventArgs) Handles TxtCom.TextChanged
         Try
             If TxtCom.Text.Trim <> "" Then
-                Dim StFilter As String = "Descripcion LIKE '*" & TxtCom.Text.Replace("'", "''") & "*'"
+                Dim StFilter As String = "Descripcion LIKE '*" & EscaparLike(TxtCom.Text) & "*'"
 
                 Dim FilaArray As DataRow() = dtBuscar.Select(StFilter)
                 Dim TBN As New DataTable
@@ -399,6 +399,21 @@ Err_Renamed:
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
+
+    Private Function EscaparLike(ByVal Texto As String) As String
+        Dim Sb As New System.Text.StringBuilder
+        For Each C As Char In Texto
+            Select Case C
+                Case "*"c, "%"c, "["c, "]"c
+                    Sb.Append("[").Append(C).Append("]")
+                Case "'"c
+                    Sb.Append("''")
+                Case Else
+                    Sb.Append(C)
+            End Select
+        Next
+        Return Sb.ToString
+    End Function
 
     Private Sub Salir_Click(sender As Object, e As EventArgs) Handles Salir.Click
         ' A first click only hides the report viewer. The form closes only when the viewer is
