@@ -102,13 +102,13 @@ Partial Public Class frmConsulFacturasIE
                 ' minimum is 1 and all the rest. Each kWh filter must stay identical to its
                 ' ImporteIE partner further down. When no row matches, Compute returns DBNull, so
                 ' that is tested before comparing with 0.
-                If dtDatos.Compute("sum(kWh)", "Porcentaje = 0.5 And porcentajeFactura<>0.5 and (PorcentajeExencion=0 or cuotaminimo=importeie) and MinimoIE<>1") IsNot DBNull.Value AndAlso dtDatos.Compute("sum(kWh)", "Porcentaje = 0.5 And porcentajeFactura<>0.5 and (PorcentajeExencion=0 or cuotaminimo=importeie) and MinimoIE<>1") <> 0 Then
-                    TxtSumakWhMin5.Text = Format(dtDatos.Compute("sum(kWh)", "Porcentaje = 0.5 And porcentajeFactura<>0.5 and (PorcentajeExencion=0 or cuotaminimo=importeie) and MinimoIE<>1"), "###,##0")
+                If dtDatos.Compute("sum(kWh)", "Porcentaje = 0.5 And porcentajeFactura<>0.5 and porcentajeFactura<>0 and (PorcentajeExencion=0 or cuotaminimo=importeie) and MinimoIE<>1") IsNot DBNull.Value AndAlso dtDatos.Compute("sum(kWh)", "Porcentaje = 0.5 And porcentajeFactura<>0.5 and porcentajeFactura<>0 and (PorcentajeExencion=0 or cuotaminimo=importeie) and MinimoIE<>1") <> 0 Then
+                    TxtSumakWhMin5.Text = Format(dtDatos.Compute("sum(kWh)", "Porcentaje = 0.5 And porcentajeFactura<>0.5 and porcentajeFactura<>0 and (PorcentajeExencion=0 or cuotaminimo=importeie) and MinimoIE<>1"), "###,##0")
                 Else
                     TxtSumakWhMin5.Text = "0"
                 End If
-                If dtDatos.Compute("sum(kWh)", "Porcentaje = 0.5 And porcentajeFactura<>0.5 and (PorcentajeExencion=0 or cuotaminimo=importeie) and MinimoIE=1") IsNot DBNull.Value AndAlso dtDatos.Compute("sum(kWh)", "Porcentaje = 0.5 And porcentajeFactura<>0.5 and (PorcentajeExencion=0 or cuotaminimo=importeie) and minimoie=1") <> 0 Then
-                    TxtSumakWhMin1.Text = Format(dtDatos.Compute("sum(kWh)", "Porcentaje = 0.5 And porcentajeFactura<>0.5 and (PorcentajeExencion=0 or cuotaminimo=importeie) and MinimoIE=1"), "###,##0")
+                If dtDatos.Compute("sum(kWh)", "Porcentaje = 0.5 And porcentajeFactura<>0.5 and porcentajeFactura<>0 and (PorcentajeExencion=0 or cuotaminimo=importeie) and MinimoIE=1") IsNot DBNull.Value AndAlso dtDatos.Compute("sum(kWh)", "Porcentaje = 0.5 And porcentajeFactura<>0.5 and porcentajeFactura<>0 and (PorcentajeExencion=0 or cuotaminimo=importeie) and minimoie=1") <> 0 Then
+                    TxtSumakWhMin1.Text = Format(dtDatos.Compute("sum(kWh)", "Porcentaje = 0.5 And porcentajeFactura<>0.5 and porcentajeFactura<>0 and (PorcentajeExencion=0 or cuotaminimo=importeie) and MinimoIE=1"), "###,##0")
                 Else
                     TxtSumakWhMin1.Text = "0"
                 End If
@@ -125,19 +125,19 @@ Partial Public Class frmConsulFacturasIE
                     txtSumaImporte.Text = "0"
                 End If
                 ' Rows at rate 0.5 split two ways: invoices that also carry 0.5 are counted here,
-                ' and the others fall under the minimum totals below.
+                ' and those with an invoice rate other than 0 fall under the minimum totals below.
                 If dtDatos.Compute("sum(ImporteIE)", "Porcentaje = 0.5 And porcentajeFactura=0.5") IsNot DBNull.Value AndAlso dtDatos.Compute("sum(ImporteIE)", "Porcentaje = 0.5 And porcentajeFactura=0.5") <> 0 Then
                     txtSumaImporteRD2021.Text = Format(dtDatos.Compute("sum(ImporteIE)", "Porcentaje = 0.5 And porcentajeFactura=0.5"), "###,##0.00")
                 Else
                     txtSumaImporteRD2021.Text = "0"
                 End If
-                If dtDatos.Compute("sum(ImporteIE)", "Porcentaje = 0.5 And porcentajeFactura<>0.5 and (PorcentajeExencion=0 or cuotaminimo=importeie) and MinimoIE<>1") IsNot DBNull.Value AndAlso dtDatos.Compute("sum(ImporteIE)", "Porcentaje = 0.5 And porcentajeFactura<>0.5 and (PorcentajeExencion=0 or cuotaminimo=importeie) and MinimoIE<>1") <> 0 Then
-                    txtSumaImporteRD2021Min.Text = Format(dtDatos.Compute("sum(ImporteIE)", "Porcentaje = 0.5 And porcentajeFactura<>0.5 and (PorcentajeExencion=0 or cuotaminimo=importeie) and MinimoIE<>1"), "###,##0.00")
+                If dtDatos.Compute("sum(ImporteIE)", "Porcentaje = 0.5 And porcentajeFactura<>0.5 and porcentajeFactura<>0 and (PorcentajeExencion=0 or cuotaminimo=importeie) and MinimoIE<>1") IsNot DBNull.Value AndAlso dtDatos.Compute("sum(ImporteIE)", "Porcentaje = 0.5 And porcentajeFactura<>0.5 and porcentajeFactura<>0 and (PorcentajeExencion=0 or cuotaminimo=importeie) and MinimoIE<>1") <> 0 Then
+                    txtSumaImporteRD2021Min.Text = Format(dtDatos.Compute("sum(ImporteIE)", "Porcentaje = 0.5 And porcentajeFactura<>0.5 and porcentajeFactura<>0 and (PorcentajeExencion=0 or cuotaminimo=importeie) and MinimoIE<>1"), "###,##0.00")
                 Else
                     txtSumaImporteRD2021Min.Text = "0"
                 End If
-                If dtDatos.Compute("sum(ImporteIE)", "Porcentaje = 0.5 And porcentajeFactura<>0.5 and (PorcentajeExencion=0 or cuotaminimo=importeie) and MinimoIE=1") IsNot DBNull.Value AndAlso dtDatos.Compute("sum(ImporteIE)", "Porcentaje = 0.5 And porcentajeFactura<>0.5 and (PorcentajeExencion=0 or cuotaminimo=importeie) and MinimoIE=1") <> 0 Then
-                    txtSumaImporteRD2021Min1.Text = Format(dtDatos.Compute("sum(ImporteIE)", "Porcentaje = 0.5 And porcentajeFactura<>0.5 and (PorcentajeExencion=0 or cuotaminimo=importeie) and minimoie=1"), "###,##0.00")
+                If dtDatos.Compute("sum(ImporteIE)", "Porcentaje = 0.5 And porcentajeFactura<>0.5 and porcentajeFactura<>0 and (PorcentajeExencion=0 or cuotaminimo=importeie) and MinimoIE=1") IsNot DBNull.Value AndAlso dtDatos.Compute("sum(ImporteIE)", "Porcentaje = 0.5 And porcentajeFactura<>0.5 and porcentajeFactura<>0 and (PorcentajeExencion=0 or cuotaminimo=importeie) and MinimoIE=1") <> 0 Then
+                    txtSumaImporteRD2021Min1.Text = Format(dtDatos.Compute("sum(ImporteIE)", "Porcentaje = 0.5 And porcentajeFactura<>0.5 and porcentajeFactura<>0 and (PorcentajeExencion=0 or cuotaminimo=importeie) and minimoie=1"), "###,##0.00")
                 Else
                     txtSumaImporteRD2021Min1.Text = "0"
                 End If
@@ -153,9 +153,10 @@ Partial Public Class frmConsulFacturasIE
                 TxtSumakWhMin1.Text = ""
                 MessageBox.Show("No existen datos con los criterios indicados", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
             End If
-            Cursor = Cursors.Default
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Welnerio")
+        Finally
+            Cursor = Cursors.Default
         End Try
     End Sub
 
@@ -249,16 +250,15 @@ Partial Public Class frmConsulFacturasIE
         Dim DatosTabla As New DataTable
         Dim Informe As New crConsulFacturas
         Try
-            ' tmpcrConsulFacturas is a real table filled by SELECT INTO, which fails if the table
+            ' #tmpcrConsulFacturas is a session temp table filled by SELECT INTO, which fails if the table
             ' still exists, so it is dropped first. Errors from the drop are ignored here and only
             ' show up when the SELECT INTO runs.
-            If ExisteTabla("tmpcrConsulFacturas") Then
-                sql = "DROP TABLE tmpcrConsulFacturas"
-                cmd = New SqlCommand(sql, db)
-                cmd.ExecuteNonQuery()
-            End If
+            sql = "IF OBJECT_ID('tempdb..#tmpcrConsulFacturas') IS NOT NULL DROP TABLE #tmpcrConsulFacturas"
+            cmd = New SqlCommand(sql, db)
+            cmd.ExecuteNonQuery()
         Catch ex As Exception
         End Try
+        Try
         Dim ComunidadesWHERE As String = ""
         Dim ExencionWHERE As String = ""
 
@@ -275,7 +275,7 @@ Partial Public Class frmConsulFacturasIE
 
         Dim Titulo As String
         If Me.rbPantalla.Checked Then
-            sql = "SELECT IEF.[FechaFactura] , IEF.[Factura], IEF.[Cliente], IEF.[NombreCliente] , IEF.[DNI], IEF.[CUPS], PRO.[Prov-nom] AS Provincia, IEF.Comunidad AS Comunidad, IEF.[PorcentajeExencion] , IEF.[PorcentajeAplicar] , IEF.[BaseIE] , IEF.[BaseLiquidable] , IEF.[Porcentaje], IEF.[Coeficiente], IEF.[ImporteIE],IEF.Concepto,IEF.Tarifa,IEF.kWh INTO tmpcrConsulFacturas "
+            sql = "SELECT IEF.[FechaFactura] , IEF.[Factura], IEF.[Cliente], IEF.[NombreCliente] , IEF.[DNI], IEF.[CUPS], PRO.[Prov-nom] AS Provincia, IEF.Comunidad AS Comunidad, IEF.[PorcentajeExencion] , IEF.[PorcentajeAplicar] , IEF.[BaseIE] , IEF.[BaseLiquidable] , IEF.[Porcentaje], IEF.[Coeficiente], IEF.[ImporteIE],IEF.Concepto,IEF.Tarifa,IEF.kWh INTO #tmpcrConsulFacturas "
             ' The INNER JOIN leaves out invoices with no matching province, which the screen query
             ' keeps through its LEFT JOIN.
             sql = sql & " FROM [IEFacturas] IEF INNER JOIN TablaProvincias PRO ON IEF.Provincia=PRO.[prov-cod] and ief.empresa=pro.[prov-emp] "
@@ -294,13 +294,13 @@ Partial Public Class frmConsulFacturasIE
             cmd.Parameters.Add("@Comunidad", SqlDbType.Int).Value = CodCom
             cmd.ExecuteNonQuery()
 
-            sql = "SELECT * FROM tmpcrConsulFacturas"
+            sql = "SELECT * FROM #tmpcrConsulFacturas"
             cmd = New SqlCommand(sql, db)
             da = New SqlDataAdapter(cmd)
             da.Fill(DatosTabla)
             Titulo = "Listado General según Pantalla"
         ElseIf rbCom.Checked Then
-            sql = "SELECT IEF.[FechaFactura] , IEF.[Factura], IEF.[Cliente], IEF.[NombreCliente] , IEF.[DNI], IEF.[CUPS], PRO.[Prov-nom] AS Provincia, IEC.Descripcion AS Comunidad, IEF.[PorcentajeExencion] , IEF.[PorcentajeAplicar] , IEF.[BaseIE] , IEF.[BaseLiquidable] , IEF.[Porcentaje], IEF.[Coeficiente], IEF.[ImporteIE] INTO tmpcrConsulFacturas "
+            sql = "SELECT IEF.[FechaFactura] , IEF.[Factura], IEF.[Cliente], IEF.[NombreCliente] , IEF.[DNI], IEF.[CUPS], PRO.[Prov-nom] AS Provincia, IEC.Descripcion AS Comunidad, IEF.[PorcentajeExencion] , IEF.[PorcentajeAplicar] , IEF.[BaseIE] , IEF.[BaseLiquidable] , IEF.[Porcentaje], IEF.[Coeficiente], IEF.[ImporteIE] INTO #tmpcrConsulFacturas "
             sql = sql & " FROM [IEFacturas] IEF INNER JOIN TablaProvincias PRO ON IEF.Provincia=PRO.[prov-cod] and IEF.empresa=pro.[prov-emp] INNER JOIN IEComunidades IEC on IEF.Comunidad=IEC.Codigo and ief.empresa=IEC.[Empresa] "
             ' The per-region listing ignores the community box and covers every community.
             ' Invoices with no matching IEComunidades row are left out.
@@ -318,7 +318,7 @@ Partial Public Class frmConsulFacturasIE
             cmd.Parameters.Add("@FechaInicial", SqlDbType.DateTime).Value = DateTime.Parse(TxtDesde.Text)
             cmd.Parameters.Add("@FechaFinal", SqlDbType.DateTime).Value = DateTime.Parse(TxtHasta.Text)
             cmd.ExecuteNonQuery()
-            sql = "SELECT * FROM tmpcrConsulFacturas"
+            sql = "SELECT * FROM #tmpcrConsulFacturas"
             cmd = New SqlCommand(sql, db)
             da = New SqlDataAdapter(cmd)
             da.Fill(DatosTabla)
@@ -336,9 +336,17 @@ Partial Public Class frmConsulFacturasIE
         Informe.DataDefinition.FormulaFields("ListadoCom").Text = "'" & IIf(rbCom.Checked = True, "SI", "NO") & "'"
         Informe.SetDataSource(DatosTabla)
         QuitarPanelImprimir()
+        Dim crAnterior As CrystalDecisions.CrystalReports.Engine.ReportDocument = TryCast(crv.ReportSource, CrystalDecisions.CrystalReports.Engine.ReportDocument)
         crv.ReportSource = Informe
+        If crAnterior IsNot Nothing Then
+            crAnterior.Close()
+            crAnterior.Dispose()
+        End If
         crv.Visible = True
         crv.BringToFront()
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, "Welnerio")
+        End Try
     End Sub
 
     ''' <summary>
