@@ -11,6 +11,7 @@ Partial Public Class frmConsulFacturasIE
         ' While limpieza is set, checking the option does nothing, so resetting the form does not
         ' start a report.
         If limpieza Then Return
+        Try
         If rb560.Checked Then
             If Not Date.TryParse(TxtDesde.Text, Nothing) Or Not Date.TryParse(TxtHasta.Text, Nothing) Then
                 MessageBox.Show("Debe especificar el intervalo de fechas para imprimir los informes")
@@ -32,9 +33,9 @@ Partial Public Class frmConsulFacturasIE
             Dim Ejerb As Integer = dDia2.Year
             Dim periodoA As Integer = dDia1.Month
             Dim PeriodoB As Integer = dDia2.Month
-            ' Single quotes are doubled so the text cannot break the DataTable.Select expression.
-            ' The asterisks make this a substring match.
-            Dim sel As String = "Descripcion LIKE '*" & TxtCom.Text.Replace("'", "''") & "*'"
+            ' Single quotes are doubled and wildcard characters bracketed so the text cannot break
+            ' the DataTable.Select expression. The asterisks make this a substring match.
+            Dim sel As String = "Descripcion LIKE '*" & EscaparLike(TxtCom.Text) & "*'"
             Dim dr() As DataRow = dtBuscar.Select(sel)
             Dim dt1 As New DataTable
             dt1 = dtBuscar.Clone
@@ -51,7 +52,7 @@ Partial Public Class frmConsulFacturasIE
             End If
             ' Periodo is compared as two-digit text, so the "00" format keeps the order right:
             ' "09" sorts before "10", while "9" would sort after it.
-            Dim filtro As String = " WHERE Ejercicio >= " & EjerA & " And Ejercicio <= " & Ejerb & " AND (Periodo>= '" & periodoA.ToString("00") & "' AND Periodo <='" & PeriodoB.ToString("00") & "'" & BetweenTrimestre & ") " & filtrocomunidad
+            Dim filtro As String = " WHERE Ejercicio >= " & EjerA & " And Ejercicio <= " & Ejerb & " AND ((Ejercicio > " & EjerA & " OR Periodo>= '" & periodoA.ToString("00") & "') AND (Ejercicio < " & Ejerb & " OR Periodo <='" & PeriodoB.ToString("00") & "')" & BetweenTrimestre & ") " & filtrocomunidad
 
             ' Obtenemos el primer registro 
             Dim dTCabeceraF01 As New DataTable
@@ -159,9 +160,14 @@ Partial Public Class frmConsulFacturasIE
             Dim dsCriteriosAgrupacion As New DataSet
             dsCriteriosAgrupacion.Tables.Add(dTCabeceraF01)
             dsCriteriosAgrupacion.Tables.Add(dtLiquidaciones560)
+            Dim crAnterior As ReportDocument = TryCast(crv.ReportSource, ReportDocument)
             Dim crForm As New crConsulFacturas560
             crForm.SetDataSource(dsCriteriosAgrupacion)
             crv.ReportSource = crForm
+            If crAnterior IsNot Nothing Then
+                crAnterior.Close()
+                crAnterior.Dispose()
+            End If
             crv.Visible = True
             crv.BringToFront()
 
@@ -171,6 +177,9 @@ Partial Public Class frmConsulFacturasIE
         ' The panel is only removed after a report is shown or after a date error. Unchecking the
         ' option leaves it as it is.
         QuitarPanelImprimir()
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, "Welnerio")
+        End Try
     End Sub
     Private Sub Guardar_Click(sender As System.Object, e As System.EventArgs) Handles Guardar.Click
         If pnlGuardar1.Visible = True Then
