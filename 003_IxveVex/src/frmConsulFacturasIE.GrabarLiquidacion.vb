@@ -112,6 +112,16 @@ Partial Public Class frmConsulFacturasIE
                 Else
                     Exit Sub
                 End If
+            Else
+                ' Without a settlement row, breakdown rows left by an earlier save that did not
+                ' finish are removed so their amounts are not added again.
+                sql = "DELETE FROM IEDesgloseCuotas where Empresa=@Empresa AND Ejercicio=@Ejercicio AND Periodo=@Periodo AND Comunidad=@Comunidad"
+                cmd = New SqlCommand(sql, db)
+                cmd.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa
+                cmd.Parameters.Add("@Ejercicio", SqlDbType.Int).Value = Ejercicio
+                cmd.Parameters.Add("@Periodo", SqlDbType.NVarChar).Value = Periodo
+                cmd.Parameters.Add("@Comunidad", SqlDbType.Int).Value = Comunidad
+                cmd.ExecuteNonQuery()
             End If
 
             Dim CmdMin As New SqlCommand("SELECT ISNULL(MINIMOIE,0) AS MINIMO FROM ABONADOS WHERE EMPRESA=@EMPRESA AND CODABONADO=@CODABONADO", db)
@@ -554,13 +564,13 @@ Partial Public Class frmConsulFacturasIE
 
     Private Sub txtEjer_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtEjer.KeyPress
         On Error GoTo Err_txtAño_KeyPress
-        ' Enter moves to the period box. Backspace (8) and '.' (46) pass through, and digits are
-        ' accepted only while the text is shorter than 4 characters.
+        ' Enter moves to the period box. Backspace (8) and Delete (127) pass through, and digits
+        ' are accepted only while the text is shorter than 4 characters.
         Select Case Asc(e.KeyChar)
             Case 13
                 e.Handled = True
                 txtPer.Focus()
-            Case 46, 8
+            Case 127, 8
                 e.Handled = False
             Case Else
                 If Not IsNumeric(e.KeyChar) Then
