@@ -24,7 +24,7 @@ Controlar:
         Else
             ' Backspace and Delete get through even at the limit, so a full field can still be
             ' shortened.
-            If Asc(e.KeyChar) = Keys.Delete Or Asc(e.KeyChar) = Keys.Back Then
+            If Asc(e.KeyChar) = 127 Or Asc(e.KeyChar) = Keys.Back Then
                 e.Handled = False
             ElseIf txtNRC.Text.Length < 30 Then
                 e.Handled = False
