@@ -81,7 +81,7 @@ Partial Public Class frmConsulFacturasIE
             ' The community code for the liquidation lookup comes from the first dtBuscar row
             ' whose Descripcion contains TxtCom. With no match, the lookup is not narrowed by
             ' community or by the reduction flag.
-            Dim sel As String = "Descripcion Like '*" & TxtCom.Text & "*'"
+            Dim sel As String = "Descripcion Like '*" & EscaparLike(TxtCom.Text) & "*'"
             Dim filas() As DataRow = dtBuscar.Select(sel)
             Dim dtBus As New DataTable
             dtBus = dtBuscar.Clone
@@ -92,9 +92,9 @@ Partial Public Class frmConsulFacturasIE
             ' ReduccionRD2021 is 1 when ChkReducido05Csv is checked and 0 otherwise.
             If dtBus.Rows.Count > 0 Then agrupado = " AND COMUNIDAD=" & dtBus.Rows(0).Item("cODIGO") & " AND ReduccionRD2021 = " & IIf(ChkReducido05Csv.Checked = True, 1, 0) & " "
             ' Periodo is compared as text, so months are zero-padded: '02' <= '10' holds, while
-            ' '2' <= '10' would not. Year and month bounds are applied separately. trimestresel is
-            ' placed inside the parenthesis so it joins the month test.
-            Dim sqlext As String = " WHERE Ejercicio >= " & añod & " And Ejercicio <= " & añoh & " AND (Periodo>= '" & mesd.ToString("00") & "' AND Periodo <='" & mesh.ToString("00") & "'" & trimestresel & ") " & agrupado
+            ' '2' <= '10' would not. The start month bounds only the first year and the end month
+            ' only the last. trimestresel is placed inside the parenthesis so it joins the month test.
+            Dim sqlext As String = " WHERE Ejercicio >= " & añod & " And Ejercicio <= " & añoh & " AND ((Ejercicio > " & añod & " OR Periodo>= '" & mesd.ToString("00") & "') AND (Ejercicio < " & añoh & " OR Periodo <='" & mesh.ToString("00") & "')" & trimestresel & ") " & agrupado
             Dim dtliq As New DataTable
             sql = "SELECT NRC FROM IELiquidaciones " & sqlext
             cmd = New SqlClient.SqlCommand(sql, db)
@@ -162,6 +162,7 @@ Partial Public Class frmConsulFacturasIE
                 ' Encoding.ASCII writes any non-ASCII character, such as an accented letter in a
                 ' NIF or code, as '?'.
                 fichero = New StreamWriter(sOutput, System.Text.Encoding.ASCII)
+                Try
 
                 ' Now write all the rows.
 
@@ -264,11 +265,13 @@ Partial Public Class frmConsulFacturasIE
                     End If
                 Next
 
+                Finally
                 ' Closing the writer also closes sOutput, so the second Close does nothing
                 ' further.
                 fichero.Close()
 
                 sOutput.Close()
+                End Try
 
                 MessageBox.Show("Fichero Generado")
 
