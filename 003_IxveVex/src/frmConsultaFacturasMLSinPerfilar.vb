@@ -237,7 +237,7 @@ Err_Renamed:
             Dim cm As New SqlCommand(sql, db)
             cm.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
             cm.Parameters.Add("@codabonado", SqlDbType.BigInt).Value = Integer.Parse(txtCodCliente.Text)
-            Dim d As String = cm.ExecuteScalar.ToString
+            Dim d As String = Convert.ToString(cm.ExecuteScalar)
             If d <> "" Then
                 txtNomCliente.Text = d
             Else
