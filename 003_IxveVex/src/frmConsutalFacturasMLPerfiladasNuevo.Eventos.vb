@@ -175,11 +175,11 @@ vacio:
                 Dim dts As New DataTable
                 das.Fill(dts)
                 Me.gridClientes.SetDataBinding(dts, "", True)
-                ' Columns from index 11 onward get thousands separators and no decimals. The
+                ' Columns from index 10 onward get thousands separators and no decimals. The
                 ' indexes follow the column order of the SELECT above, so reordering that SELECT
                 ' changes which columns are formatted.
-                For i = 11 To Me.gridClientes.Columns.Count - 1
-                    If i > 10 Then Me.gridClientes.Columns(i).NumberFormat = "###,##0"
+                For i = 10 To Me.gridClientes.Columns.Count - 1
+                    If i > 9 Then Me.gridClientes.Columns(i).NumberFormat = "###,##0"
                 Next
                 For i = 0 To Me.gridClientes.Columns.Count - 1
                     ' Auto-sizing has to run after SetDataBinding, because the columns only exist
