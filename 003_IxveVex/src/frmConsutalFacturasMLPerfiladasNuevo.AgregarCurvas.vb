@@ -162,6 +162,7 @@ Partial Public Class frmConsutalFacturasMLPerfiladasNuevo
                                     cmd.Parameters.AddWithValue("@Mes", cmbMes.Text)
                                     cmd.Parameters.AddWithValue("@Dia", dia)
                                     Ad = New SqlDataAdapter(cmd)
+                                    Dim Cb As SqlCommandBuilder = New SqlCommandBuilder(Ad)
                                     By5 = New DataTable
                                     Ad.Fill(By5)
                                     If By5.Rows.Count <> 0 Then
