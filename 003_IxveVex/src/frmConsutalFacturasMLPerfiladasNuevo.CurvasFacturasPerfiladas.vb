@@ -194,6 +194,8 @@ Partial Public Class frmConsutalFacturasMLPerfiladasNuevo
                                         Fila = Tabla5.NewRow
                                         'Hacemos la adicion de la nueva Fila al la Tabla5 de la base de datos , variando los valores
                                         Fila("Empresa") = CodigoEmpresa
+                                        Fila("cliente") = CDec(Tabla.Rows(Recorrer_Tabla)("Cliente"))
+                                        Fila("Agregacion") = Agregacion
                                         Fila("codigo") = Agregacion
                                         Fila("año") = txtAño.Text
                                         Fila("mes") = cmbMes.Text
