@@ -125,4 +125,28 @@ Public Class OwnGapsTests
         "zOsb8n8PHDowja+nXZHaktEQQH2dnE90du6DSIrtKboFMjElMCMGCSqGSIb3DQEJFTEWBBRi4y78GxDLY8jYdiCKwKUV3goW6jAx" &
         "MCEwCQYFKw4DAhoFAAQUzjGDIUFqVi4rFg11Lbg3O6/hZNoECFGbrXO5Eux/AgIIAA=="
 
+    ''' <summary>
+    ''' Option 110: a file that cannot be signed once it was moved aside (here it is not whole XML) is
+    ''' put back where it was, unchanged, and the error is shown.
+    ''' </summary>
+    <Fact>
+    Public Sub FirmarF1DejaEnSuSitioElFicheroQueNoPuedeFirmar()
+        Dim cert As New X509Certificate2(Convert.FromBase64String(P12Prueba), "prueba", X509KeyStorageFlags.Exportable Or X509KeyStorageFlags.PersistKeySet)
+        Dim desinstalar As Action = InstalarCertificado(cert)
+        Dim carpeta As String = Path.Combine(Path.GetTempPath(), "F1Firma" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(carpeta)
+        Dim ruta As String = Path.Combine(carpeta, "F1_0021_0999_cortado.xml")
+        Dim contenido As String = "<MensajeFacturacion xmlns=""http://localhost/elegibilidad""><Cabecera>"
+        File.WriteAllText(ruta, contenido)
+        Try
+            Dim textos = Mensajes(Sub() Global.IxveVex.Datos.FirmarF1(ruta, "PruebaFirmaF1"))
+            Assert.True(File.Exists(ruta))
+            Assert.Equal(contenido, File.ReadAllText(ruta))
+            Assert.Single(textos)
+        Finally
+            desinstalar()
+            Directory.Delete(carpeta, True)
+        End Try
+    End Sub
+
 End Class
