@@ -149,4 +149,73 @@ Public Class OwnGapsTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The Facturae invoice body (FacturaE.CrearCuerpoFacturas) for a mainland invoice with two VAT
+    ''' rates and no special tax: each line is its own InvoiceLine under Items, and both the invoice
+    ''' taxes and the line taxes are declared as VAT (01).
+    ''' </summary>
+    <Fact>
+    Public Sub FacturaECierraCadaLineaYDeclaraIvaConDosTipos()
+        Dim fact As New DataTable
+        For Each c In {"Fecha", "FechaLecturaAnt", "FechaLectura"}
+            fact.Columns.Add(c, GetType(Date))
+        Next
+        For Each c In {"TotalImpuesto", "Impuesto", "Coeficiente", "talqreac", "Iva", "Iva1", "Iva2", "ImporteIva", "Cuota1", "Cuota2", "BaseImponible", "Base1", "Base2"}
+            fact.Columns.Add(c, GetType(Double))
+        Next
+        For Each c In {"texto-ciudad", "NumFactura", "IdContrato", "CUPS"}
+            fact.Columns.Add(c)
+        Next
+        Dim f = fact.NewRow()
+        f("Fecha") = #3/5/2024#
+        f("FechaLecturaAnt") = #2/1/2024#
+        f("FechaLectura") = #3/1/2024#
+        f("Iva") = 10 : f("Iva1") = 10 : f("Iva2") = 21
+        f("BaseImponible") = 110 : f("Base1") = 100 : f("Base2") = 10
+        f("Cuota1") = 10 : f("Cuota2") = 2 : f("ImporteIva") = 12
+        f("texto-ciudad") = "MADRID" : f("NumFactura") = "1234" : f("CUPS") = "ES0021000000000001AA"
+        fact.Rows.Add(f)
+        Dim abonados As New DataTable
+        For Each c In {"Corte", "CodAbonado", "Referenciaext2", "FormaPagoFacturaE"}
+            abonados.Columns.Add(c)
+        Next
+        abonados.Rows.Add("E", "57", DBNull.Value, DBNull.Value)
+        Dim lineas As New DataTable
+        lineas.Columns.Add("Concepto")
+        lineas.Columns.Add("Unidad")
+        For Each c In {"Cantidad", "Precio", "Total", "DtoText", "DtoImp", "ImporteBruto", "Iva"}
+            lineas.Columns.Add(c, If(c = "DtoText", GetType(String), GetType(Double)))
+        Next
+        lineas.Rows.Add("Energia", "kWh", 1000, 0.1, 100, DBNull.Value, DBNull.Value, 100, 10)
+        lineas.Rows.Add("Alquiler", "", 1, 10, 10, DBNull.Value, DBNull.Value, 10, 21)
+
+        Dim tipo = GetType(Global.IxveVex.FacturaE)
+        Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        Dim factura = System.Runtime.Serialization.FormatterServices.GetUninitializedObject(tipo)
+        tipo.GetField("dtFact", flags).SetValue(factura, fact)
+        tipo.GetField("dtAbonados", flags).SetValue(factura, abonados)
+        tipo.GetField("dtLineas", flags).SetValue(factura, lineas)
+        tipo.GetField("NumFactura", flags).SetValue(factura, "1234")
+        tipo.GetField("Importe", flags).SetValue(factura, 122.0)
+        Dim sw As New StringWriter
+        Dim xw As New XmlTextWriter(sw)
+        xw.WriteStartDocument()
+        xw.WriteStartElement("Invoices")
+        ' Without a database the additional data after the lines fails and shows its messages.
+        Mensajes(Sub() tipo.GetMethod("CrearCuerpoFacturas", flags).Invoke(factura, {xw}))
+        xw.WriteEndDocument()
+        xw.Flush()
+
+        Dim doc As New XmlDocument
+        doc.LoadXml(sw.ToString())
+        Dim lineasXml = doc.SelectNodes("/Invoices/Invoice/Items/InvoiceLine")
+        Assert.Equal(2, lineasXml.Count)
+        For Each l As XmlNode In lineasXml
+            Assert.Equal(1, l.SelectNodes("TaxesOutputs/Tax").Count)
+            Assert.Equal(1, l.SelectNodes("LineItemPeriod").Count)
+            Assert.Equal("01", l.SelectSingleNode("TaxesOutputs/Tax/TaxTypeCode").InnerText)
+        Next
+        Assert.Equal({"01", "01"}, doc.SelectNodes("/Invoices/Invoice/TaxesOutputs/Tax/TaxTypeCode").Cast(Of XmlNode).Select(Function(n) n.InnerText).ToArray())
+    End Sub
+
 End Class
