@@ -40,8 +40,9 @@ Partial Public Class FacturasXml_2017_GAS
                     ' The date is rewritten as dd/MM/yyyy and the picker is loaded from that text,
                     ' so box and picker show the same day. For example "5-3-2017" becomes
                     ' "05/03/2017", and any typed time is dropped.
-                    txtFechaDesde.Text = Format(DateTime.Parse(txtFechaDesde.Text), "dd/MM/yyyy")
-                    dtDesde.Value = DateTime.Parse(txtFechaDesde.Text)
+                    Dim fecha As Date = DateTime.Parse(txtFechaDesde.Text)
+                    txtFechaDesde.Text = Format(fecha, "dd/MM/yyyy")
+                    dtDesde.Value = fecha
                 Else
                     MessageBox.Show("Introduzca una fecha valida", "Welnerio")
                     ' Focus returns with all text selected so the next keystrokes replace the bad
@@ -74,8 +75,9 @@ Partial Public Class FacturasXml_2017_GAS
         Try
             If txtFechaHasta.Text <> "" Then
                 If IsDate(txtFechaHasta.Text) Then
-                    txtFechaHasta.Text = Format(DateTime.Parse(txtFechaHasta.Text), "dd/MM/yyyy")
-                    dtHasta.Value = DateTime.Parse(txtFechaHasta.Text)
+                    Dim fecha As Date = DateTime.Parse(txtFechaHasta.Text)
+                    txtFechaHasta.Text = Format(fecha, "dd/MM/yyyy")
+                    dtHasta.Value = fecha
                 Else
                     MessageBox.Show("Introduzca una fecha valida", "Welnerio")
                     txtFechaHasta.Focus()
@@ -106,8 +108,9 @@ Partial Public Class FacturasXml_2017_GAS
         Try
             If tbHasta.Text <> "" Then
                 If IsDate(tbHasta.Text) Then
-                    tbHasta.Text = Format(DateTime.Parse(tbHasta.Text), "dd/MM/yyyy")
-                    tpHasta.Value = DateTime.Parse(tbHasta.Text)
+                    Dim fecha As Date = DateTime.Parse(tbHasta.Text)
+                    tbHasta.Text = Format(fecha, "dd/MM/yyyy")
+                    tpHasta.Value = fecha
                 Else
                     MessageBox.Show("Introduzca una fecha valida", "Welnerio")
                     tbHasta.Focus()
@@ -137,8 +140,9 @@ Partial Public Class FacturasXml_2017_GAS
         Try
             If tbDesde.Text <> "" Then
                 If IsDate(tbDesde.Text) Then
-                    tbDesde.Text = Format(DateTime.Parse(tbDesde.Text), "dd/MM/yyyy")
-                    tpDesde.Value = DateTime.Parse(tbDesde.Text)
+                    Dim fecha As Date = DateTime.Parse(tbDesde.Text)
+                    tbDesde.Text = Format(fecha, "dd/MM/yyyy")
+                    tpDesde.Value = fecha
                 Else
                     MessageBox.Show("Introduzca una fecha valida", "Welnerio")
                     tbDesde.Focus()
@@ -445,6 +449,7 @@ L0:
             End If
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
             getTarifaXML = ""
 
         End Try
