@@ -36,7 +36,7 @@ Partial Public Class FacturasXml_GAS
         Dim dtKWH As New DataTable
         daKWH.Fill(dtKWH)
         If dtKWH.Rows.Count <> 0 Then
-            If dtKWH.Rows(0).Item("NoGRabarLectura") IsNot Nothing Then
+            If dtKWH.Rows(0).Item("NoGRabarLectura") IsNot Nothing AndAlso dtKWH.Rows(0).Item("NoGRabarLectura") IsNot DBNull.Value Then
                 NoGrabarLectura = dtKWH.Rows(0).Item("NoGRabarLectura")
             End If
         End If
@@ -57,7 +57,7 @@ L0:
         Dim dtKWH As New DataTable
         daKWH.Fill(dtKWH)
         If dtKWH.Rows.Count <> 0 Then
-            If dtKWH.Rows(0).Item("AltasDirectas") IsNot Nothing Then
+            If dtKWH.Rows(0).Item("AltasDirectas") IsNot Nothing AndAlso dtKWH.Rows(0).Item("AltasDirectas") IsNot DBNull.Value Then
                 AltasDirectas = dtKWH.Rows(0).Item("AltasDirectas")
             End If
         End If
@@ -78,7 +78,7 @@ L0:
         Dim dtKWH As New DataTable
         daKWH.Fill(dtKWH)
         If dtKWH.Rows.Count <> 0 Then
-            If dtKWH.Rows(0).Item("NoCompararFecha") IsNot Nothing Then
+            If dtKWH.Rows(0).Item("NoCompararFecha") IsNot Nothing AndAlso dtKWH.Rows(0).Item("NoCompararFecha") IsNot DBNull.Value Then
                 NoCompararFecha = dtKWH.Rows(0).Item("NoCompararFecha")
             End If
         End If
@@ -121,7 +121,7 @@ L0:
         Dim dtKWH As New DataTable
         daKWH.Fill(dtKWH)
         If dtKWH.Rows.Count <> 0 Then
-            If dtKWH.Rows(0).Item("NoCompararLectura") IsNot Nothing Then
+            If dtKWH.Rows(0).Item("NoCompararLectura") IsNot Nothing AndAlso dtKWH.Rows(0).Item("NoCompararLectura") IsNot DBNull.Value Then
                 NoCompararLectura = dtKWH.Rows(0).Item("NoCompararLectura")
             End If
         End If
@@ -402,7 +402,13 @@ L0:
 
     Private Sub btnCodigo_Click(sender As System.Object, e As System.EventArgs) Handles btnCodigo.Click
         If tbCodigo.Text <> "" Then
-            Dim codigo As Integer = CInt(tbCodigo.Text)
+            Dim codigo As Integer
+            Try
+                codigo = CInt(tbCodigo.Text)
+            Catch ex As InvalidCastException
+                MessageBox.Show("Introduce un código de cliente.", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
+                Exit Sub
+            End Try
             Dim cmdCliente As New SqlCommand("Select NombreAbonado from Abonados where empresa=" & Datos.CodigoEmpresa & " and CodAbonado=" & codigo & "", db)
             Dim daCliente As New SqlDataAdapter(cmdCliente)
             Dim cbCliente As SqlCommandBuilder = New SqlCommandBuilder(daCliente)
