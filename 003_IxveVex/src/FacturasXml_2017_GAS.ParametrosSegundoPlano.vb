@@ -48,7 +48,7 @@ Partial Public Class FacturasXml_2017_GAS
         Dim dt As New DataTable()
         da.Fill(dt)
         If dt.Rows.Count <> 0 Then
-            If dt(0).item("NoGRabarLectura") IsNot Nothing Then NoGrabarLectura = dt(0).item("NoGRabarLectura")
+            If dt(0).item("NoGRabarLectura") IsNot Nothing AndAlso dt(0).item("NoGRabarLectura") IsNot DBNull.Value Then NoGrabarLectura = dt(0).item("NoGRabarLectura")
         End If
         dt.Dispose()
         Exit Function
@@ -70,7 +70,7 @@ L0:
         Dim dt As New DataTable()
         da.Fill(dt)
         If dt.Rows.Count <> 0 Then
-            If dt(0).item("AltasDirectas") IsNot Nothing Then AltasDirectas = dt(0).item("AltasDirectas")
+            If dt(0).item("AltasDirectas") IsNot Nothing AndAlso dt(0).item("AltasDirectas") IsNot DBNull.Value Then AltasDirectas = dt(0).item("AltasDirectas")
         End If
         dt.Dispose()
         Exit Function
@@ -92,7 +92,7 @@ L0:
         Dim dt As New DataTable()
         da.Fill(dt)
         If dt.Rows.Count <> 0 Then
-            If dt(0).item("NoCompararFecha") IsNot Nothing Then NoCompararFecha = dt(0).item("NoCompararFecha")
+            If dt(0).item("NoCompararFecha") IsNot Nothing AndAlso dt(0).item("NoCompararFecha") IsNot DBNull.Value Then NoCompararFecha = dt(0).item("NoCompararFecha")
         End If
         dt.Dispose()
         Exit Function
@@ -137,7 +137,7 @@ L0:
         Dim dt As New DataTable()
         da.Fill(dt)
         If dt.Rows.Count <> 0 Then
-            If dt(0).item("NoCompararLectura") IsNot Nothing Then NoCompararLectura = dt(0).item("NoCompararLectura")
+            If dt(0).item("NoCompararLectura") IsNot Nothing AndAlso dt(0).item("NoCompararLectura") IsNot DBNull.Value Then NoCompararLectura = dt(0).item("NoCompararLectura")
         End If
         dt.Dispose()
         Exit Function
@@ -441,9 +441,14 @@ L0:
 
     Private Sub btnCodigo_Click(sender As Object, e As EventArgs) Handles btnCodigo.Click
         If tbCodigo.Text <> "" Then
-            ' The text must convert to Integer; otherwise the conversion throws before any query
-            ' runs.
-            Dim codigo As Integer = tbCodigo.Text
+            ' The text must convert to Integer; otherwise a warning is shown and no query runs.
+            Dim codigo As Integer
+            Try
+                codigo = tbCodigo.Text
+            Catch ex As InvalidCastException
+                MessageBox.Show("Introduce un código de cliente.", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
+                Exit Sub
+            End Try
             Dim consulta As SqlCommand
             consulta = New SqlCommand("Select NombreAbonado from Abonados where empresa=@empresa and CodAbonado=" & codigo, db)
             consulta.Parameters.AddWithValue("@empresa", CodigoEmpresa)
