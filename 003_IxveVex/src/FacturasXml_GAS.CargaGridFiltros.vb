@@ -257,12 +257,13 @@ Partial Public Class FacturasXml_GAS
             ' Always the same file name, so each click overwrites the previous invoice.
             doc.Save(carpetaTemporal & "\Factura.xml")
 
-            Dim pAvisos As New Process
-            With pAvisos
-                .StartInfo.FileName = carpetaTemporal & "\Factura.xml"
-                ' Opens the file with whatever program Windows has associated with .xml files.
-                .Start()
-            End With
+            Using pAvisos As New Process
+                With pAvisos
+                    .StartInfo.FileName = carpetaTemporal & "\Factura.xml"
+                    ' Opens the file with whatever program Windows has associated with .xml files.
+                    .Start()
+                End With
+            End Using
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
