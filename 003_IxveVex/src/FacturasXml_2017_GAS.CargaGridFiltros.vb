@@ -377,12 +377,12 @@ Partial Public Class FacturasXml_2017_GAS
             xml.Save(carpetaTemporal & "\Factura.xml")
 
 
-            Dim proceso As New Process
-
-            With proceso
-                .StartInfo.FileName = carpetaTemporal & "\Factura.xml"
-                .Start()
-            End With
+            Using proceso As New Process
+                With proceso
+                    .StartInfo.FileName = carpetaTemporal & "\Factura.xml"
+                    .Start()
+                End With
+            End Using
 
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Welnerio")
