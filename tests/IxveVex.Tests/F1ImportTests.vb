@@ -41,4 +41,23 @@ Public Class F1ImportTests
         Assert.Equal(21, l.Iva)
     End Sub
 
+    ''' <summary>
+    ''' Options 11 and 60: a customer code that is not a number is refused with a warning by the
+    ''' code button, before any query, instead of an unhandled cast exception.
+    ''' </summary>
+    <Theory>
+    <InlineData("FacturasXml")>
+    <InlineData("FacturasXml_GAS")>
+    <InlineData("FacturasXml_2017_GAS")>
+    Public Sub ElBotonDeCodigoAvisaDeUnCodigoQueNoEsNumero(pantalla As String)
+        Using f As Form = Activator.CreateInstance(GetType(IxveVex.Datos).Assembly.GetType("IxveVex." & pantalla, True))
+            Dim campos = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+            Dim codigo As TextBox = f.GetType().GetProperty("tbCodigo", campos).GetValue(f)
+            Dim boton As Button = f.GetType().GetProperty("btnCodigo", campos).GetValue(f)
+            codigo.Text = "abc"
+            Dim clic = GetType(Button).GetMethod("OnClick", campos)
+            Assert.Equal({"MSG Introduce un código de cliente."}, Mensajes(Sub() clic.Invoke(boton, {EventArgs.Empty})))
+        End Using
+    End Sub
+
 End Class
