@@ -50,17 +50,17 @@ Partial Public Class FacturasXmlV3
         Next
         fila("ReactivaCapacitivaP6") = 0
         For a = 1 To 6
-            If Not dtDatos(0)("P" & a & "ActivaAnterior") Is Nothing Then
+            If Not dtDatos(0)("P" & a & "ActivaAnterior") Is DBNull.Value Then
                 fila("ActivaP" & a & "") = dtDatos(0)("P" & a & "ActivaAnterior")
             End If
 
-            If Not dtDatos(0)("P" & a & "ReactivaAnterior") Is Nothing Then
+            If Not dtDatos(0)("P" & a & "ReactivaAnterior") Is DBNull.Value Then
                 fila("ReactivaP" & a & "") = dtDatos(0)("P" & a & "ReactivaAnterior")
             End If
         Next
 
 
-        If Not dtDatos(0)("P6ReActivaCapacitivaAnterior") Is Nothing Then
+        If Not dtDatos(0)("P6ReActivaCapacitivaAnterior") Is DBNull.Value Then
             fila("ReactivaCapacitivaP6") = dtDatos(0)("P6ReActivaCapacitivaAnterior")
         End If
 
@@ -301,9 +301,6 @@ Error1:
                     Fila += 1
                 Next
                 If MessageBox.Show("¿Desea eliminar " & Fila & " ficheros?", "Welnerio", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1) = DialogResult.Yes Then
-                    numBorrados += 1
-                    lbCargando.Text = "Borrando: " & numBorrados & " de " & Fila & ""
-
                     ' The parameters are created once and their values are overwritten for each
                     ' selected row. The three together form the delete key.
                     Dim comando As New SqlClient.SqlCommand("delete from FacturasXML where Empresa=@empresa and NumFactura = @numFac and codEmisora=@codEmisora", db)
@@ -313,6 +310,8 @@ Error1:
                     ' There is no transaction, so an exception part-way through leaves the earlier
                     ' deletes in place and skips the rest.
                     For i As Integer = 0 To gridDatos.SelectedRows.Count - 1
+                        numBorrados += 1
+                        lbCargando.Text = "Borrando: " & numBorrados & " de " & Fila & ""
                         Dim x As New XmlHelper
                         Dim mensaje As New IxveVex.FacturacionV3.MensajeFacturacion
                         ' The key is not a grid column. It is read back from the stored XML in the
@@ -359,7 +358,14 @@ Error1:
     Private Sub btnCodigo_Click(sender As Object, e As EventArgs) Handles btnCodigo.Click
         If tbCodigo.Text <> "" Then
 
-            Dim codabon As Integer = CInt(tbCodigo.Text)
+            Dim codabon As Integer
+            Try
+                codabon = CInt(tbCodigo.Text)
+            Catch ex As Exception
+                MessageBox.Show("Introduce un código de cliente.", "Welnerio",
+                        MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
+                Exit Sub
+            End Try
 
             ' codabon has already been converted to an Integer, so only digits are joined into the
             ' query text.
@@ -412,8 +418,9 @@ Error1:
                 If IsDate(txtFechaDesde.Text) Then
                     ' The text is rewritten in dd/MM/yyyy so the box always shows a single format.
                     ' Parsing follows the current culture.
-                    txtFechaDesde.Text = Format(DateTime.Parse(txtFechaDesde.Text), "dd/MM/yyyy")
-                    dtDesde.Value = DateTime.Parse(txtFechaDesde.Text)
+                    Dim fecha As Date = DateTime.Parse(txtFechaDesde.Text)
+                    txtFechaDesde.Text = Format(fecha, "dd/MM/yyyy")
+                    dtDesde.Value = fecha
                 Else
                     MessageBox.Show("Introduzca una fecha valida", "Welnerio")
                     ' Focus returns to the box and the whole text is selected, so the user can
