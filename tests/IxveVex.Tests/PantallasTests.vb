@@ -53,4 +53,23 @@ Public Class PantallasTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ConsulFactuCompraEnergia_VolverAlDesgloseDeBasesMuestraBaseISPyElFormatoDeBaseIVA()
+        Dim f As IxveVex.FrmConsulFactuCompraEnergia = Nothing
+        Mensajes(Sub() f = New IxveVex.FrmConsulFactuCompraEnergia)
+        Using f
+            ' The amount format the grids' layout gives the Base IVA column.
+            f.gridGen.Columns(8).NumberFormat = "###,##0.00"
+            f.GridGen1.Columns(8).NumberFormat = "###,##0.00"
+            ' Each change of type reloads from the database, which ends in a message box here.
+            Mensajes(Sub() f.ComboTipo.SelectedIndex = 1)
+            Assert.False(f.gridGen.Splits(0).DisplayColumns(9).Visible)
+            Assert.Equal("", f.gridGen.Columns(8).NumberFormat)
+            Mensajes(Sub() f.ComboTipo.SelectedIndex = 0)
+            Assert.True(f.gridGen.Splits(0).DisplayColumns(9).Visible)
+            Assert.Equal("###,##0.00", f.gridGen.Columns(8).NumberFormat)
+            Assert.Equal("###,##0.00", f.GridGen1.Columns(8).NumberFormat)
+        End Using
+    End Sub
+
 End Class
