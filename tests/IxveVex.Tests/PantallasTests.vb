@@ -72,4 +72,29 @@ Public Class PantallasTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub FactuCompraPool_CancelarSinFacturasDesmarcaElIEDeLaTerceraLinea()
+        ' The form writes its pickers' dates as dd/MM/yyyy, as the Spanish culture it runs under reads them.
+        Dim cultura = Threading.Thread.CurrentThread.CurrentCulture
+        Try
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("es-ES")
+            Using f As New IxveVex.FrmFactuCompraPool
+                ' No invoices loaded: Cancelar clears the form for the next one.
+                GetType(IxveVex.FrmFactuCompraPool).GetField("dtMover", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, New DataTable)
+                GetType(IxveVex.FrmFactuCompraPool).GetField("dtConceptos", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, New DataTable)
+                ' Mono's pickers read their Text only in their own display format, Windows' with the culture.
+                For Each picker In {f.DTPFechaFac, f.DTPDesde, f.DTPHasta, f.DTPVto}
+                    picker.Format = DateTimePickerFormat.Short
+                Next
+                f.chkIE1.Checked = True
+                f.chkIE3.Checked = True
+                Assert.Empty(Mensajes(Sub() Lanzar(f.Cancelar, "Click", EventArgs.Empty)))
+                Assert.False(f.chkIE1.Checked)
+                Assert.False(f.chkIE3.Checked)
+            End Using
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = cultura
+        End Try
+    End Sub
+
 End Class
