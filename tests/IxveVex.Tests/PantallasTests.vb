@@ -97,4 +97,29 @@ Public Class PantallasTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub CapturaDiscoBanco_LaReferenciaDelImpagadoLlevaLosDigitosDeControlDeSuNumeroLargo()
+        Dim cultura = Threading.Thread.CurrentThread.CurrentCulture
+        Try
+            ' The code reads the quotient's decimals after a comma, as on the Spanish Windows it is written for.
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("es-ES")
+            Using f As New IxveVex.frmCapturaDiscoBanco
+                Dim t As New DataTable
+                For Each columna In {"nifemisora", "sufijo", "Codigo_Cliente", "identi", "referencia", "codigobarras"}
+                    t.Columns.Add(columna, GetType(String))
+                Next
+                t.Columns.Add("Fecha_Factura", GetType(Date))
+                Dim fila = t.Rows.Add("", "", "123456789", Nothing, Nothing, Nothing, New Date(2024, 3, 15))
+                ' Without a database the company's NIF and suffix stay empty (after its error box), so the
+                ' digits are client 123456789, date 150324 and amount 12345: 12345678915032412345 / 97
+                ' has the decimals ,15..., which give the control digits 85.
+                Mensajes(Sub() f.DatosN57Varios(fila, 123.45, 2, False, 1, Nothing))
+                Assert.Equal("150324", fila("identi"))
+                Assert.Equal("12345678985", fila("referencia"))
+            End Using
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = cultura
+        End Try
+    End Sub
+
 End Class
