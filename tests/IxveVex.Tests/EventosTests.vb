@@ -107,4 +107,26 @@ Public Class EventosTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ConsulFacturasIE_LaCajaDeComunidadBuscaComodinesComoTextoYSinComunidadesNoFalla()
+        Using f As New IxveVex.frmConsulFacturasIE
+            Dim comunidades As New DataTable
+            comunidades.Columns.Add("Codigo", GetType(Integer))
+            comunidades.Columns.Add("Descripcion", GetType(String))
+            GetType(IxveVex.frmConsulFacturasIE).GetField("dtBuscar", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, comunidades)
+            ' A company with no communities, as the form's Load allows: a typed letter goes through.
+            Dim letra As New KeyPressEventArgs("a"c)
+            Lanzar(f.TxtCom, "KeyPress", letra)
+            Assert.False(letra.Handled)
+            ' An asterisk inside the typed text is looked for as an asterisk: two names hold "A*B",
+            ' so the text is kept for picking from the list, and the next key filters the same way.
+            comunidades.Rows.Add(1, "Comunidad A*B")
+            comunidades.Rows.Add(2, "Otra A*B")
+            comunidades.Rows.Add(3, "Comunidad AB")
+            Assert.Empty(Mensajes(Sub() f.TxtCom.Text = "A*B"))
+            Assert.Equal("A*B", f.TxtCom.Text)
+            Lanzar(f.TxtCom, "KeyDown", New KeyEventArgs(Keys.B))
+        End Using
+    End Sub
+
 End Class
