@@ -951,8 +951,8 @@ L0:
     Sub ProceLog(numProceso As Integer, Optional doc As String = "0", Optional Cli As Long = 0, Optional ant As Double = 0, Optional nue As Double = 0)
         On Error GoTo L0
 
-        Dim cmdLog As New SqlClient.SqlCommand("INSERT INTO LOGSISTEMA VALUES (@Empresa,@Usuario," & Format(Now, "dd/MM/yyyy") _
-                                                  & "," & Format(Now, "hhmmss") & "," & numProceso & ",'P',@Doc," & Replace(ant, ",", ".") _
+        Dim cmdLog As New SqlClient.SqlCommand("INSERT INTO LOGSISTEMA VALUES (@Empresa,@Usuario,'" & Format(Now, "dd/MM/yyyy") _
+                                                  & "'," & Format(Now, "HHmmss") & "," & numProceso & ",'P',@Doc," & Replace(ant, ",", ".") _
                                                   & "," & Replace(nue, ",", ".") & "," & Cli & ")", Datos.db)
         cmdLog.Parameters.AddWithValue("@Empresa", Trim(Datos.CodigoEmpresa))
         cmdLog.Parameters.AddWithValue("@Usuario", Trim(Datos.CodigoUsuario))
