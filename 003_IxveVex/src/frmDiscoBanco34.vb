@@ -503,7 +503,7 @@ L0:
     Sub ProceLog(numProceso As Integer, Optional doc As String = "0", Optional Cli As Long = 0, Optional ant As Double = 0, Optional nue As Double = 0)
         On Error GoTo FINM
         'Tipos Log : T-Salir, L-Logear, S-Salir
-        Dim STR As String = "INSERT INTO LOGSISTEMA VALUES (" & Trim(CodigoEmpresa) & "," & Trim(CodigoUsuario) & "," & Format(Now, "dd/MM/yyyy") & "," & Format(Now, "hhmmss") & "," & numProceso & ",'P',@doc," & Replace(ant, ",", ".") & "," & Replace(nue, ",", ".") & "," & Cli & ")"
+        Dim STR As String = "INSERT INTO LOGSISTEMA VALUES (" & Trim(CodigoEmpresa) & "," & Trim(CodigoUsuario) & ",'" & Format(Now, "dd/MM/yyyy") & "'," & Format(Now, "HHmmss") & "," & numProceso & ",'P',@doc," & Replace(ant, ",", ".") & "," & Replace(nue, ",", ".") & "," & Cli & ")"
         Dim cm As New SqlClient.SqlCommand(STR, db)
         cm.Parameters.AddWithValue("@doc", doc)
         cm.ExecuteNonQuery()
