@@ -505,7 +505,7 @@ bbb:
         ' The values are positional: company, user, date, time, process, 'P', document, old value,
         ' new value, client. Commas are replaced with dots so decimals written with a comma
         ' separator stay valid SQL numbers.
-        cmd = New SqlClient.SqlCommand("INSERT INTO LOGSISTEMA VALUES (" & Trim(CodigoEmpresa) & "," & Trim(CodigoUsuario) & "," & Format(Now, "dd/MM/yyyy") & "," & Format(Now, "hhmmss") & "," & CStr(numProceso) & ",'" & "P" & "',@doc," & Replace(ant, ",", ".") & "," & Replace(nue, ",", ".") & "," & Cli & ")", db)
+        cmd = New SqlClient.SqlCommand("INSERT INTO LOGSISTEMA VALUES (" & Trim(CodigoEmpresa) & "," & Trim(CodigoUsuario) & ",'" & Format(Now, "dd/MM/yyyy") & "'," & Format(Now, "HHmmss") & "," & CStr(numProceso) & ",'" & "P" & "',@doc," & Replace(ant, ",", ".") & "," & Replace(nue, ",", ".") & "," & Cli & ")", db)
         cmd.Parameters.AddWithValue("@doc", doc)
         'Proceso=P (Procesos)
         cmd.ExecuteNonQuery()
