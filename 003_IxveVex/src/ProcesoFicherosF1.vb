@@ -515,6 +515,7 @@ Public Module ProcesoFicherosF1
         Dim daEmpresa As New SqlDataAdapter(cmd)
         daEmpresa.Fill(dtEmpresa)
         If Trim(dtEmpresa.Rows(0)("ModoFact")) = "B" AndAlso dtEmpresa.Rows(0)("FacturarDias") = 1 Then dias += 1
+        If dias = 0 Then dias = 1
         Dim importeDia As Double = Math.Round(l.ImporteCanon / dias, 6)
 
         cmd = New SqlCommand("Select Codigo from CanonFinca where Empresa= @Empresa and Importe=@Importe", db)
