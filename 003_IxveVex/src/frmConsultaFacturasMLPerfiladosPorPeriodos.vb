@@ -379,8 +379,9 @@ Err_Renamed:
             If txtFechaDesde.Text.Trim = "" Then
 
             ElseIf IsDate(txtFechaDesde.Text) Then
-                txtFechaDesde.Text = Format(DateTime.Parse(txtFechaDesde.Text), "dd/MM/yyyy")
-                dtpFechaDesde.Value = DateTime.Parse(txtFechaDesde.Text)
+                Dim fecha As Date = DateTime.Parse(txtFechaDesde.Text)
+                txtFechaDesde.Text = Format(fecha, "dd/MM/yyyy")
+                dtpFechaDesde.Value = fecha
             Else
                 MessageBox.Show("Introduzca una fecha válida", "Welnerio")
             End If
@@ -394,8 +395,9 @@ Err_Renamed:
 
 
             ElseIf IsDate(txtFechaHasta.Text) Then
-                txtFechaHasta.Text = Format(DateTime.Parse(txtFechaHasta.Text), "dd/MM/yyyy")
-                dtpFechaHasta.Value = DateTime.Parse(txtFechaHasta.Text)
+                Dim fecha As Date = DateTime.Parse(txtFechaHasta.Text)
+                txtFechaHasta.Text = Format(fecha, "dd/MM/yyyy")
+                dtpFechaHasta.Value = fecha
             Else
                 MessageBox.Show("Introduzca una fecha válida", "Welnerio")
             End If
