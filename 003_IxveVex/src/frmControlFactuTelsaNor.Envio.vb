@@ -403,8 +403,9 @@ L0:
             If txtFechaDesde.Text = "" Then Exit Sub
             If IsDate(txtFechaDesde.Text) Then
                 ' The text is rewritten as dd/MM/yyyy and the picker is kept in step with it.
-                txtFechaDesde.Text = Format(DateTime.Parse(txtFechaDesde.Text), "dd/MM/yyyy")
-                dtpFechaDesde.Value = DateTime.Parse(txtFechaDesde.Text)
+                Dim fecha As Date = DateTime.Parse(txtFechaDesde.Text)
+                txtFechaDesde.Text = Format(fecha, "dd/MM/yyyy")
+                dtpFechaDesde.Value = fecha
             Else
                 MessageBox.Show("Introduzca una fecha válida", "Welnerio")
                 txtFechaDesde.Focus()
@@ -421,8 +422,9 @@ L0:
         Try
             If txtFechaHasta.Text = "" Then Exit Sub
             If IsDate(txtFechaHasta.Text) Then
-                txtFechaHasta.Text = Format(DateTime.Parse(txtFechaHasta.Text), "dd/MM/yyyy")
-                dtpFechaHasta.Value = DateTime.Parse(txtFechaHasta.Text)
+                Dim fecha As Date = DateTime.Parse(txtFechaHasta.Text)
+                txtFechaHasta.Text = Format(fecha, "dd/MM/yyyy")
+                dtpFechaHasta.Value = fecha
             Else
                 MessageBox.Show("Introduzca una fecha válida", "Welnerio")
                 txtFechaHasta.Focus()
