@@ -171,8 +171,9 @@ Termina:
             If IsDate(txtFechaDesde.Text) Then
                 ' The text is rewritten as dd/MM/yyyy and the picker is kept in step, so both
                 ' controls show the same date.
-                txtFechaDesde.Text = Format(Date.Parse(txtFechaDesde.Text), "dd/MM/yyyy")
-                dtpFechaDesde.Value = Date.Parse(txtFechaDesde.Text)
+                Dim fecha As Date = Date.Parse(txtFechaDesde.Text)
+                txtFechaDesde.Text = Format(fecha, "dd/MM/yyyy")
+                dtpFechaDesde.Value = fecha
             Else
                 MessageBox.Show("Introduzca una fecha válida", "Welnerio")
                 txtFechaDesde.Focus()
@@ -187,8 +188,9 @@ Termina:
         Try
             If txtFechaHasta.Text = "" Then Exit Sub
             If IsDate(txtFechaHasta.Text) Then
-                txtFechaHasta.Text = Format(Date.Parse(txtFechaHasta.Text), "dd/MM/yyyy")
-                dtpFechaHasta.Value = Date.Parse(txtFechaHasta.Text)
+                Dim fecha As Date = Date.Parse(txtFechaHasta.Text)
+                txtFechaHasta.Text = Format(fecha, "dd/MM/yyyy")
+                dtpFechaHasta.Value = fecha
             Else
                 MessageBox.Show("Introduzca una fecha válida", "Welnerio")
                 txtFechaHasta.Focus()
