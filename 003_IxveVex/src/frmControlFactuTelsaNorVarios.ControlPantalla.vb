@@ -276,8 +276,9 @@ Partial Public Class frmControlFactuTelsaNorVarios
                 ' IsDate and Parse follow the current culture; a valid entry is rewritten as
                 ' dd/MM/yyyy and copied to the picker. Other errors are dropped without a message.
                 If IsDate(TxtDesdeF.Text) Then
-                    TxtDesdeF.Text = Format(DateTime.Parse(TxtDesdeF.Text), "dd/MM/yyyy")
-                    DtpDesdeF.Value = Date.Parse(TxtDesdeF.Text)
+                    Dim fecha As Date = DateTime.Parse(TxtDesdeF.Text)
+                    TxtDesdeF.Text = Format(fecha, "dd/MM/yyyy")
+                    DtpDesdeF.Value = fecha
                 Else
                     MessageBox.Show("Introduzca una fecha válida", "Welnerio")
                     TxtDesdeF.Focus()
@@ -310,8 +311,9 @@ Partial Public Class frmControlFactuTelsaNorVarios
                 If IsDate(TxtHastaF.Text) Then
                     ' Same rule as the start date: rewritten as dd/MM/yyyy and copied to the
                     ' picker, or refocused with a message if invalid.
-                    TxtHastaF.Text = Format(DateTime.Parse(TxtHastaF.Text), "dd/MM/yyyy")
-                    DtpHastaF.Value = DateTime.Parse(TxtHastaF.Text)
+                    Dim fecha As Date = DateTime.Parse(TxtHastaF.Text)
+                    TxtHastaF.Text = Format(fecha, "dd/MM/yyyy")
+                    DtpHastaF.Value = fecha
                 Else
                     MessageBox.Show("Introduzca una fecha válida", "Welnerio")
                     TxtHastaF.Focus()
