@@ -157,8 +157,9 @@ Err_:
             If IsDate(txtFechaDesde.Text) Then
                 ' The date is rewritten as dd/MM/yyyy. IsDate and Date.Parse follow the current
                 ' culture.
-                txtFechaDesde.Text = Format(Date.Parse(txtFechaDesde.Text), "dd/MM/yyyy")
-                dtpFechaDesde.Value = Date.Parse(txtFechaDesde.Text)
+                Dim fecha As Date = Date.Parse(txtFechaDesde.Text)
+                txtFechaDesde.Text = Format(fecha, "dd/MM/yyyy")
+                dtpFechaDesde.Value = fecha
             Else
                 ' On an invalid date focus returns to the box, but MostrarDatos below still runs
                 ' with the text as typed.
@@ -176,8 +177,9 @@ Err_:
             If txtFechaHasta.Text = "" Then Exit Sub
 
             If IsDate(txtFechaHasta.Text) Then
-                txtFechaHasta.Text = Format(Date.Parse(txtFechaHasta.Text), "dd/MM/yyyy")
-                dtpFechaHasta.Value = Date.Parse(txtFechaHasta.Text)
+                Dim fecha As Date = Date.Parse(txtFechaHasta.Text)
+                txtFechaHasta.Text = Format(fecha, "dd/MM/yyyy")
+                dtpFechaHasta.Value = fecha
             Else
                 MessageBox.Show("Introduzca una fecha válida", "Welnerio")
                 txtFechaHasta.Focus()
