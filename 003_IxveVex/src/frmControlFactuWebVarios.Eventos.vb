@@ -171,8 +171,9 @@ L_ERROR:
             ' Text is rewritten as dd/MM/yyyy and copied to the picker. An invalid date keeps
             ' focus in the box and skips the reload.
             If IsDate(txtFechaDesde.Text) Then
-                txtFechaDesde.Text = Format(Date.Parse(txtFechaDesde.Text), "dd/MM/yyyy")
-                dtpFechaDesde.Value = Date.Parse(txtFechaDesde.Text)
+                Dim fecha As Date = Date.Parse(txtFechaDesde.Text)
+                txtFechaDesde.Text = Format(fecha, "dd/MM/yyyy")
+                dtpFechaDesde.Value = fecha
             Else : MessageBox.Show("Introduzca una fecha válida", "Welnerio") : txtFechaDesde.Focus() : Exit Sub
             End If
 
@@ -188,8 +189,9 @@ L_ERROR:
             If txtFechaHasta.Text = "" Then Exit Sub
 
             If IsDate(txtFechaHasta.Text) Then
-                txtFechaHasta.Text = Format(Date.Parse(txtFechaHasta.Text), "dd/MM/yyyy")
-                dtpFechaHasta.Value = Date.Parse(txtFechaHasta.Text)
+                Dim fecha As Date = Date.Parse(txtFechaHasta.Text)
+                txtFechaHasta.Text = Format(fecha, "dd/MM/yyyy")
+                dtpFechaHasta.Value = fecha
             Else : MessageBox.Show("Introduzca una fecha válida", "Welnerio") : txtFechaHasta.Focus() : Exit Sub
             End If
 
