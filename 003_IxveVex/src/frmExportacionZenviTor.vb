@@ -31,8 +31,9 @@ Public Class frmExportacionZenviTor
             ' Focus goes back to the box until its text is a valid date or empty.
             txtDesdeFecha.Focus()
         Else
-            txtDesdeFecha.Text = Format(Date.Parse(txtDesdeFecha.Text), "dd/MM/yyyy")
-            dtInicio.Value = Date.Parse(txtDesdeFecha.Text)
+            Dim fecha As Date = Date.Parse(txtDesdeFecha.Text)
+            txtDesdeFecha.Text = Format(fecha, "dd/MM/yyyy")
+            dtInicio.Value = fecha
         End If
     End Sub
     Private Sub txtHastaFecha_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtHastaFecha.LostFocus
@@ -44,8 +45,9 @@ Public Class frmExportacionZenviTor
             MessageBox.Show("Introduzca una fecha válida", "Welnerio")
             txtHastaFecha.Focus()
         Else
-            txtHastaFecha.Text = Format(Date.Parse(txtHastaFecha.Text), "dd/MM/yyyy")
-            dtFin.Value = Date.Parse(txtHastaFecha.Text)
+            Dim fecha As Date = Date.Parse(txtHastaFecha.Text)
+            txtHastaFecha.Text = Format(fecha, "dd/MM/yyyy")
+            dtFin.Value = fecha
         End If
     End Sub
     Private Sub dtInicio_CloseUp(ByVal sender As Object, ByVal e As System.EventArgs) Handles dtInicio.CloseUp
