@@ -51,8 +51,9 @@ Public Class frmExportarLecturasXML
                 If IsDate(txtDesde.Text) Then
                     ' Normalises the text to dd/MM/yyyy and keeps the picker in step. Invalid text
                     ' keeps the focus here, while blank text is left as it is.
-                    txtDesde.Text = Format(Date.Parse(txtDesde.Text), "dd/MM/yyyy")
-                    dtpDesde.Value = Date.Parse(txtDesde.Text)
+                    Dim fecha As Date = Date.Parse(txtDesde.Text)
+                    txtDesde.Text = Format(fecha, "dd/MM/yyyy")
+                    dtpDesde.Value = fecha
                 Else
                     MessageBox.Show("Introduzca una fecha válida", "Welnerio")
                     txtDesde.Focus()
@@ -67,8 +68,9 @@ Public Class frmExportarLecturasXML
         Try
             If txtHasta.Text.Trim <> "" Then
                 If IsDate(txtHasta.Text) Then
-                    txtHasta.Text = Format(Date.Parse(txtHasta.Text), "dd/MM/yyyy")
-                    dtpHasta.Value = Date.Parse(txtHasta.Text)
+                    Dim fecha As Date = Date.Parse(txtHasta.Text)
+                    txtHasta.Text = Format(fecha, "dd/MM/yyyy")
+                    dtpHasta.Value = fecha
                 Else
                     MessageBox.Show("Introduzca una fecha válida", "Welnerio")
                     txtHasta.Focus()
