@@ -992,8 +992,9 @@ L0:
                 MessageBox.Show("Introduzca una fecha válida", "Welnerio")
                 txtDesde.Focus()
             Else
-                txtDesde.Text = Format(DateTime.Parse(txtDesde.Text), "dd/MM/yyyy")
-                dtpDesde.Value = DateTime.Parse(txtDesde.Text)
+                Dim fecha As Date = DateTime.Parse(txtDesde.Text)
+                txtDesde.Text = Format(fecha, "dd/MM/yyyy")
+                dtpDesde.Value = fecha
                 Filtrar()
             End If
         Catch ex As Exception
@@ -1009,8 +1010,9 @@ L0:
                 MessageBox.Show("Introduzca una fecha válida", "Welnerio")
                 txtHasta.Focus()
             Else
-                txtHasta.Text = Format(DateTime.Parse(txtHasta.Text), "dd/MM/yyyy")
-                dtpHasta.Value = DateTime.Parse(txtHasta.Text)
+                Dim fecha As Date = DateTime.Parse(txtHasta.Text)
+                txtHasta.Text = Format(fecha, "dd/MM/yyyy")
+                dtpHasta.Value = fecha
                 Filtrar()
             End If
         Catch ex As Exception
