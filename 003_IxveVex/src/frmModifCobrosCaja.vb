@@ -239,8 +239,9 @@ Public Class frmModifCobrosCaja
             ' the picker. An invalid one keeps focus until corrected.
             If txtFechaCobro.Text <> "" Then
                 If IsDate(txtFechaCobro.Text) Then
-                    txtFechaCobro.Text = Format(DateTime.Parse(txtFechaCobro.Text), "dd/MM/yyyy")
-                    dtpFechaCobro.Value = DateTime.Parse(txtFechaCobro.Text)
+                    Dim fecha As Date = DateTime.Parse(txtFechaCobro.Text)
+                    txtFechaCobro.Text = Format(fecha, "dd/MM/yyyy")
+                    dtpFechaCobro.Value = fecha
                 Else
                     MessageBox.Show("Introduzca una fecha valida", "Welnerio")
                     Call txtFechaCobro.Focus()
@@ -298,8 +299,9 @@ Public Class frmModifCobrosCaja
         Try
             If txtFechaPagoGuardar.Text <> "" Then
                 If IsDate(txtFechaPagoGuardar.Text) Then
-                    txtFechaPagoGuardar.Text = Format(DateTime.Parse(txtFechaPagoGuardar.Text), "dd/MM/yyyy")
-                    dtpFechaPagoGuardar.Value = DateTime.Parse(txtFechaPagoGuardar.Text)
+                    Dim fecha As Date = DateTime.Parse(txtFechaPagoGuardar.Text)
+                    txtFechaPagoGuardar.Text = Format(fecha, "dd/MM/yyyy")
+                    dtpFechaPagoGuardar.Value = fecha
                 Else
                     MessageBox.Show("Introduzca una fecha valida", "Welnerio")
                     Call txtFechaPagoGuardar.Focus()
