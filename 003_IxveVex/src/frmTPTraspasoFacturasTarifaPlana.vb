@@ -62,8 +62,9 @@ Public Class frmTPTraspasoFacturasTarifaPlana
             txtDesde.Text = ""
             txtDesde.Focus()
         Else
-            txtDesde.Text = Format(Date.Parse(txtDesde.Text), "dd/MM/yyyy")
-            dtpDesde.Value = Date.Parse(txtDesde.Text)
+            Dim fecha As Date = Date.Parse(txtDesde.Text)
+            txtDesde.Text = Format(fecha, "dd/MM/yyyy")
+            dtpDesde.Value = fecha
         End If
     End Sub
 
@@ -97,8 +98,9 @@ Public Class frmTPTraspasoFacturasTarifaPlana
             txtHasta.Text = ""
             txtHasta.Focus()
         Else
-            txtHasta.Text = Format(Date.Parse(txtHasta.Text), "dd/MM/yyyy")
-            dtpHasta.Value = Date.Parse(txtHasta.Text)
+            Dim fecha As Date = Date.Parse(txtHasta.Text)
+            txtHasta.Text = Format(fecha, "dd/MM/yyyy")
+            dtpHasta.Value = fecha
         End If
     End Sub
 
