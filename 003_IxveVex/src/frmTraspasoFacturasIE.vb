@@ -55,8 +55,9 @@ Public Class frmTraspasoFacturasIE
             Else
                 ' Rewrite the date as dd/MM/yyyy and keep the picker in step, so both controls
                 ' hold the same date.
-                txtDesde.Text = Format(DateTime.Parse(txtDesde.Text), "dd/MM/yyyy")
-                dtpDesde.Value = DateTime.Parse(txtDesde.Text)
+                Dim fecha As Date = DateTime.Parse(txtDesde.Text)
+                txtDesde.Text = Format(fecha, "dd/MM/yyyy")
+                dtpDesde.Value = fecha
 
             End If
         Catch ex As Exception
@@ -93,8 +94,9 @@ Public Class frmTraspasoFacturasIE
                 txtHasta.Text = ""
                 txtHasta.Focus()
             Else
-                txtHasta.Text = Format(DateTime.Parse(txtHasta.Text), "dd/MM/yyyy")
-                dtpHasta.Value = DateTime.Parse(txtHasta.Text)
+                Dim fecha As Date = DateTime.Parse(txtHasta.Text)
+                txtHasta.Text = Format(fecha, "dd/MM/yyyy")
+                dtpHasta.Value = fecha
             End If
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Welnerio")
