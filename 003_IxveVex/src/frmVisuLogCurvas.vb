@@ -174,8 +174,9 @@ Public Class frmVisuLogCurvas
                 If IsDate(txtFechaDesde.Text) Then
                     ' The text is rewritten as dd/MM/yyyy, which is the form Filtrar appends to
                     ' the date bound.
-                    txtFechaDesde.Text = Format(DateTime.Parse(txtFechaDesde.Text), "dd/MM/yyyy")
-                    dtpFechaDesde.Value = DateTime.Parse(txtFechaDesde.Text)
+                    Dim fecha As Date = DateTime.Parse(txtFechaDesde.Text)
+                    txtFechaDesde.Text = Format(fecha, "dd/MM/yyyy")
+                    dtpFechaDesde.Value = fecha
                 Else
                     MessageBox.Show("Introduzca una fecha válida", "Welnerio")
                 End If
@@ -193,8 +194,9 @@ Public Class frmVisuLogCurvas
         Try
             If txtFechaHasta.Text <> "" Then
                 If IsDate(txtFechaHasta.Text) Then
-                    txtFechaHasta.Text = Format(DateTime.Parse(txtFechaHasta.Text), "dd/MM/yyyy")
-                    dtpFechaHasta.Value = DateTime.Parse(txtFechaHasta.Text)
+                    Dim fecha As Date = DateTime.Parse(txtFechaHasta.Text)
+                    txtFechaHasta.Text = Format(fecha, "dd/MM/yyyy")
+                    dtpFechaHasta.Value = fecha
                 Else
                     MessageBox.Show("Introduzca una fecha válida", "Welnerio")
                 End If
