@@ -90,9 +90,10 @@ Partial Public Class frmConsulFacturasIE
             dt = New DataTable
             da = New SqlDataAdapter(cmd)
             da.Fill(dt)
-            ' The breakdown rows are deleted along with the settlement because the line loop adds
-            ' onto whatever amounts it finds. Old rows left in place would have the new totals
-            ' added on top. Answering No leaves both tables untouched.
+            ' The breakdown rows are deleted along with the settlement, and also without one (left
+            ' by an earlier save that did not finish), because the line loop adds onto whatever
+            ' amounts it finds. Old rows left in place would have the new totals added on top.
+            ' Answering No leaves both tables untouched.
             If dt.Rows.Count > 0 Then
                 If MessageBox.Show("Ya existe un registro para este período. ¿Sobreescribir?", "Sobreescribir periodo", MessageBoxButtons.YesNo) = DialogResult.Yes Then
                     sql = "DELETE FROM IELiquidaciones where Empresa=@Empresa AND Ejercicio=@Ejercicio AND Periodo=@Periodo AND Comunidad=@Comunidad"
@@ -102,27 +103,17 @@ Partial Public Class frmConsulFacturasIE
                     cmd.Parameters.Add("@Periodo", SqlDbType.NVarChar).Value = Periodo
                     cmd.Parameters.Add("@Comunidad", SqlDbType.Int).Value = Comunidad
                     cmd.ExecuteNonQuery()
-                    sql = "DELETE FROM IEDesgloseCuotas where Empresa=@Empresa AND Ejercicio=@Ejercicio AND Periodo=@Periodo AND Comunidad=@Comunidad"
-                    cmd = New SqlCommand(sql, db)
-                    cmd.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa
-                    cmd.Parameters.Add("@Ejercicio", SqlDbType.Int).Value = Ejercicio
-                    cmd.Parameters.Add("@Periodo", SqlDbType.NVarChar).Value = Periodo
-                    cmd.Parameters.Add("@Comunidad", SqlDbType.Int).Value = Comunidad
-                    cmd.ExecuteNonQuery()
                 Else
                     Exit Sub
                 End If
-            Else
-                ' Without a settlement row, breakdown rows left by an earlier save that did not
-                ' finish are removed so their amounts are not added again.
-                sql = "DELETE FROM IEDesgloseCuotas where Empresa=@Empresa AND Ejercicio=@Ejercicio AND Periodo=@Periodo AND Comunidad=@Comunidad"
-                cmd = New SqlCommand(sql, db)
-                cmd.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa
-                cmd.Parameters.Add("@Ejercicio", SqlDbType.Int).Value = Ejercicio
-                cmd.Parameters.Add("@Periodo", SqlDbType.NVarChar).Value = Periodo
-                cmd.Parameters.Add("@Comunidad", SqlDbType.Int).Value = Comunidad
-                cmd.ExecuteNonQuery()
             End If
+            sql = "DELETE FROM IEDesgloseCuotas where Empresa=@Empresa AND Ejercicio=@Ejercicio AND Periodo=@Periodo AND Comunidad=@Comunidad"
+            cmd = New SqlCommand(sql, db)
+            cmd.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa
+            cmd.Parameters.Add("@Ejercicio", SqlDbType.Int).Value = Ejercicio
+            cmd.Parameters.Add("@Periodo", SqlDbType.NVarChar).Value = Periodo
+            cmd.Parameters.Add("@Comunidad", SqlDbType.Int).Value = Comunidad
+            cmd.ExecuteNonQuery()
 
             Dim CmdMin As New SqlCommand("SELECT ISNULL(MINIMOIE,0) AS MINIMO FROM ABONADOS WHERE EMPRESA=@EMPRESA AND CODABONADO=@CODABONADO", db)
             CmdMin.Parameters.Add("@EMPRESA", SqlDbType.Int).Value = CodigoEmpresa
