@@ -45,6 +45,7 @@ L0:
         On Error GoTo L0
         Dim errorEnvio As Boolean = False
         Dim Enviado As Boolean
+        Dim hayFallo As Boolean = False
         If gridDatos.SelectedRows.Count = 0 Then
             MessageBox.Show("Debe seleccionar algún Registro", "Welnerio")
             Exit Sub
@@ -121,6 +122,7 @@ L0:
             If strCorreEnvio = "" Then
                 strError &= "No se ha encontrado E-mail en el cliente " & dtDatos.Rows(gridDatos.SelectedRows.Item(i))("Cliente") & ". " & vbNewLine
                 errorEnvio = False
+                hayFallo = True
             End If
 
             If errorEnvio Then
@@ -165,7 +167,7 @@ L0:
                 ' added to To.
                 Dim mails() As String = strCorreEnvio.Split(";")
                 For ii As Integer = 0 To mails.Length - 1
-                    MensajeTexto.To.Add(mails(ii))
+                    If mails(ii).Trim <> "" Then MensajeTexto.To.Add(mails(ii))
                 Next
 
                 If txtCCO.Text.Trim <> "" Then
@@ -217,9 +219,10 @@ L0:
                     If db.State <> ConnectionState.Open Then db.Open()
                     comSQL.ExecuteNonQuery()
                 End If
+                MensajeTexto.Dispose()
                 ' strError also collects the success lines, so the log file lists sent invoices as
                 ' well as errors.
-                strError &= "Cliente " & dtDatos.Rows(gridDatos.SelectedRows.Item(i))("Cliente") & ". " & "Factura: " & dtDatos.Rows(gridDatos.SelectedRows.Item(i))("Factura") & " Enviada. Al E-Mail: " & strCorreEnvio & " ." & vbNewLine
+                If Enviado Then strError &= "Cliente " & dtDatos.Rows(gridDatos.SelectedRows.Item(i))("Cliente") & ". " & "Factura: " & dtDatos.Rows(gridDatos.SelectedRows.Item(i))("Factura") & " Enviada. Al E-Mail: " & strCorreEnvio & " ." & vbNewLine
             End If
 
         Next
@@ -237,8 +240,8 @@ L0:
         logEnvio = Nothing
         PanelEnvio.Visible = False
 
-        ' The summary message depends on the Enviado value left after the loop.
-        If Enviado Then
+        ' The summary message depends on whether any row failed during the loop.
+        If Not hayFallo Then
             MessageBox.Show("Proceso Completado", "Welnerio")
         Else
             MessageBox.Show("Se produjo algún error durante el envío, a continuación se mostrará el log de errores de envío", "Welnerio")
@@ -250,6 +253,7 @@ L0:
 L0:
         errorEnvio = False
         Enviado = False
+        hayFallo = True
         strError &= Err.Description & vbCrLf
         Resume Next
 
@@ -461,7 +465,7 @@ L0:
             If Asc(e.KeyChar) = 13 Then
                 e.Handled = True
                 txtHastaCliente.Focus()
-            ElseIf Asc(e.KeyChar) < 48 OrElse Asc(e.KeyChar) > 57 Then
+            ElseIf Asc(e.KeyChar) <> 8 AndAlso (Asc(e.KeyChar) < 48 OrElse Asc(e.KeyChar) > 57) Then
                 e.Handled = True
             End If
         Catch ex As Exception
@@ -474,7 +478,7 @@ L0:
             If Asc(e.KeyChar) = 13 Then
                 e.Handled = True
                 txtDesdeCliente.Focus()
-            ElseIf Asc(e.KeyChar) < 48 OrElse Asc(e.KeyChar) > 57 Then
+            ElseIf Asc(e.KeyChar) <> 8 AndAlso (Asc(e.KeyChar) < 48 OrElse Asc(e.KeyChar) > 57) Then
                 e.Handled = True
             End If
         Catch ex As Exception

@@ -234,9 +234,8 @@ Termina:
                 e.Handled = True
                 txtHastaCliente.Focus()
             Else
-                ' Only the characters '0' to '9' pass; every other key, control keys included, is
-                ' discarded.
-                If Asc(e.KeyChar) < 48 OrElse Asc(e.KeyChar) > 57 Then
+                ' Only the characters '0' to '9' and Backspace pass; every other key is discarded.
+                If Asc(e.KeyChar) <> 8 AndAlso (Asc(e.KeyChar) < 48 OrElse Asc(e.KeyChar) > 57) Then
                     e.Handled = True
                 End If
             End If
@@ -252,7 +251,7 @@ Termina:
                 e.Handled = True
                 txtDesdeCliente.Focus()
             Else
-                If Asc(e.KeyChar) < 48 OrElse Asc(e.KeyChar) > 57 Then
+                If Asc(e.KeyChar) <> 8 AndAlso (Asc(e.KeyChar) < 48 OrElse Asc(e.KeyChar) > 57) Then
                     e.Handled = True
                 End If
             End If

@@ -246,9 +246,9 @@ e0:
                 e.Handled = True
                 txtHastaCliente.Focus()
             Else
-                ' Only the digits 0-9 (48 to 57) get through. Every other character is dropped,
-                ' control keys included.
-                If Asc(e.KeyChar) < 48 OrElse Asc(e.KeyChar) > 57 Then
+                ' Only the digits 0-9 (48 to 57) and Backspace (8) get through. Every other
+                ' character is dropped.
+                If Asc(e.KeyChar) <> 8 AndAlso (Asc(e.KeyChar) < 48 OrElse Asc(e.KeyChar) > 57) Then
                     e.Handled = True
                 End If
             End If
@@ -263,7 +263,7 @@ e0:
                 e.Handled = True
                 txtDesdeCliente.Focus()
             Else
-                If Asc(e.KeyChar) < 48 OrElse Asc(e.KeyChar) > 57 Then
+                If Asc(e.KeyChar) <> 8 AndAlso (Asc(e.KeyChar) < 48 OrElse Asc(e.KeyChar) > 57) Then
                     e.Handled = True
                 End If
             End If
