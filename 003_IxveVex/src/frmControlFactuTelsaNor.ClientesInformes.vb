@@ -223,8 +223,12 @@ Partial Public Class frmControlFactuTelsaNor
         For I = 1 To gridDatos.SelectedRows.Count
             ' The selected grid index is used directly as a row index into dtDatos. The grid's row
             ' order must match the table, or the wrong invoice is created.
-            Dim factura As Integer = CInt(dtDatos.Rows(gridDatos.SelectedRows(I - 1))("Factura"))
-            Dim nuevo As New FacturaEGas(factura, Ok, Formateado)
+            Ok = False
+            Dim factura As Integer? = Nothing
+            factura = CInt(dtDatos.Rows(gridDatos.SelectedRows(I - 1))("Factura"))
+            If factura.HasValue Then
+                Dim nuevo As New FacturaEGas(factura.Value, Ok, Formateado)
+            End If
             ' Only invoices whose constructor reports Ok add to the total shown.
             If Ok = True Then Contadas += 1
         Next

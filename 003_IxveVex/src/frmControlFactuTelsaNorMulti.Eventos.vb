@@ -481,8 +481,12 @@ Termina:
         ' The loop counts from 1 and reads index i - 1. Three selected rows read positions 0, 1
         ' and 2.
         For i = 1 To gridDatos.SelectedRows.Count
+            BandFact = False
+            CodFac = 0
             CodFac = dtDatos.Rows(gridDatos.SelectedRows(i - 1)).Item("Factura")
-            Dim Fac As New FacturaEGas(CodFac, BandFact, Puesto)
+            If CodFac <> 0 Then
+                Dim Fac As New FacturaEGas(CodFac, BandFact, Puesto)
+            End If
             ' Only invoices for which BandFact is True after construction are counted in the final
             ' message.
             If BandFact Then cont += 1
