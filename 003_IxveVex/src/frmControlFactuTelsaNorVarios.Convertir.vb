@@ -75,7 +75,7 @@ Partial Public Class frmControlFactuTelsaNorVarios
                                                   "TablaClientes.VariosTipoReport " & _
                                                   "from ((FacturasPDFClientesVarios " & _
                                                   " left join TablaClientes on FacturasPDFClientesVarios.empresa=TablaClientes.[cli-emp] and FacturasPDFClientesVarios.Cliente=TablaClientes.[cli-cli])" & _
-                                                  " left join Abonados on FacturasPDFClientesVarios.empresa=Abonados.empresa and FacturasPDFClientesVarios.Cliente=Abonados.CodAbonado left join Usuarios as UsuarioG on FacturasPDFClientesVarios.empresa=UsuarioG.empresa and FacturasPDFClientesVarios.GestorGenerado=UsuarioG.CodUsuario) left join Usuarios as UsuarioE on FacturasPDFClientesVarios.empresa=UsuarioE.Empresa and FacturasPDFClientesVarios.GestorGenerado=UsuarioE.CodUsuario where " & Filtro & " ", Datos.db)
+                                                  " left join Abonados on FacturasPDFClientesVarios.empresa=Abonados.empresa and FacturasPDFClientesVarios.Cliente=Abonados.CodAbonado left join Usuarios as UsuarioG on FacturasPDFClientesVarios.empresa=UsuarioG.empresa and FacturasPDFClientesVarios.GestorGenerado=UsuarioG.CodUsuario) left join Usuarios as UsuarioE on FacturasPDFClientesVarios.empresa=UsuarioE.Empresa and FacturasPDFClientesVarios.GestorEnviado=UsuarioE.CodUsuario where " & Filtro & " ", Datos.db)
         ' Only the company code is parameterised. The other conditions are already inlined into
         ' Filtro.
         dacabeceraagua.Parameters.AddWithValue("@empresa", CInt(Datos.CodigoEmpresa))
@@ -88,7 +88,7 @@ Partial Public Class frmControlFactuTelsaNorVarios
         Exit Sub
 DatosError:
         MessageBox.Show(Err.Description, "Welnerio")
-        Resume Next
+        Exit Sub
     End Sub
     Private Sub Siguiente_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Siguiente.Click
         On Error GoTo DatosError
@@ -320,6 +320,7 @@ DatosError:
                 ' rows often reuse the loaded document.
                 If ReportActualFac <> reporteFactura Then
                     ReportActualFac = reporteFactura
+                    If myReportActualFac IsNot Nothing Then myReportActualFac.Dispose()
                     myReportActualFac = New ReportDocument
                     myReportActualFac.Load(reporteFactura)
 
@@ -464,6 +465,7 @@ DatosError:
                 Dim LinEsc As String = strError
                 oArchivo.WriteLine(LinEsc)
                 oArchivo.Flush()
+                oArchivo.Close()
                 MessageBox.Show("Se produjo algún error durante el proceso, puede consultar el log en: " & AppPath(1) & "logExportacionPDF.txt" & "", "Welnerio")
                 Process.Start(AppPath(1) & "logExportacionPDF.txt")
             Else
