@@ -68,9 +68,8 @@ Partial Public Class frmControlFactuTelsaNorVarios
         ' The bar runs from 0 to the number of selected rows, and each row sets it to I + 1.
         pbrEnvio.Maximum = gridDatos.SelectedRows.Count
 
-        ' One insert command is reused for every row. EMPRESA, USUARIO, EMAILORIGEN and CCO are
-        ' set once here, and EMAILORIGEN and CCO always come from the A profile boxes, whatever
-        ' profile a row uses.
+        ' One insert command is reused for every row. EMPRESA and USUARIO are set once here, and
+        ' EMAILORIGEN and CCO are set again for each row from the profile that row uses.
         cmdExportarTodo = New SqlCommand("INSERT INTO LOGENVIOEMAILPDF (EMPRESA,USUARIO,FECHA,EMAILORIGEN,EMAILDESTINO,DATOADJUNTO,FACTURA,CODABONADO,NOMBREABONADO,CCO) VALUES (@EMPRESA,@USUARIO,@FECHA,@EMAILORIGEN,@EMAILDESTINO,@DATOADJUNTO,@FACTURA,@CODABONADO,@NOMBREABONADO,@CCO)", Datos.db)
         cmdExportarTodo.Parameters.Add("@EMPRESA", SqlDbType.BigInt).Value = Datos.CodigoEmpresa
         cmdExportarTodo.Parameters.Add("@USUARIO", SqlDbType.BigInt).Value = Datos.CodigoUsuario
@@ -248,16 +247,18 @@ Partial Public Class frmControlFactuTelsaNorVarios
 
                         Dim Nuevo_Mail As New System.Net.Mail.MailMessage
                         ' The address field may hold several addresses separated by ";". A
-                        ' trailing ";" leaves an empty entry, which To.Add rejects with an
-                        ' exception, so the row ends up in the Catch as failed.
+                        ' trailing ";" leaves an empty entry, which is skipped because To.Add
+                        ' rejects it with an exception.
                         Dim destinatarios As String() = strEmailDestino.Split(";")
                         For j As Integer = 0 To destinatarios.Length - 1
-                            Nuevo_Mail.To.Add(destinatarios(j))
+                            If destinatarios(j).Trim <> "" Then Nuevo_Mail.To.Add(destinatarios(j))
                         Next
 
                         objTransfer.correos = strEmailDestino
 
                         Dim correosCC() As String = Nothing
+                        objTransfer.correosCCO = ""
+                        objTransfer.correosBCO = ""
 
                         ' The sender override here keys on txtDireccionIndiv, while the signature
                         ' and SMTP override above key on txtFirmaIndiv.
@@ -373,6 +374,7 @@ Partial Public Class frmControlFactuTelsaNorVarios
                         ' The wait is at most 3,600,000 ms, that is one hour. After that the code
                         ' goes on and checks the result even if the tool is still running.
                         p2.WaitForExit(3600000)
+                        p2.Dispose()
 
                         ' Success is judged only by ErrorEnvio for this customer and invoice, not
                         ' by the process exit code. Any non-empty text counts as a failure and is
@@ -386,6 +388,7 @@ Partial Public Class frmControlFactuTelsaNorVarios
                             strFichero = strFichero & errorOK
                         End If
 
+                        Nuevo_Mail.Dispose()
                         Nuevo_Mail = Nothing
 
 
@@ -394,6 +397,8 @@ Partial Public Class frmControlFactuTelsaNorVarios
                         If blnDatosEnviados Then
 
                             cmdExportarTodo.Parameters("@FECHA").Value = Now
+                            cmdExportarTodo.Parameters("@EMAILORIGEN").Value = objTransfer.address
+                            cmdExportarTodo.Parameters("@CCO").Value = If(correosCC Is Nothing, "", String.Join(";", correosCC))
                             cmdExportarTodo.Parameters("@EMAILDESTINO").Value = strEmailDestino
                             cmdExportarTodo.Parameters("@DATOADJUNTO").Value = pdfFactura
                             cmdExportarTodo.Parameters("@FACTURA").Value = dtdatos.Rows(gridDatos.SelectedRows(I)).Item("Factura").ToString
