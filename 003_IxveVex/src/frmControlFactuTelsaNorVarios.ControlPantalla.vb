@@ -25,8 +25,8 @@ Partial Public Class frmControlFactuTelsaNorVarios
                     smtp.UseDefaultCredentials = False
                     smtp.Credentials = myCredential
                     smtp.Host() = txtSMTP.Text
-                    ' A non-numeric port throws here; the Catch shows the message and the client
-                    ' is still returned, with host and credentials set but no port.
+                    ' A non-numeric port throws here; the Catch shows the message and Nothing
+                    ' is returned.
                     smtp.Port = Integer.Parse(txtPuertoSMTP.Text)
                     smtp.EnableSsl = chkSSL.Checked
                     If txtUsuario.Text <> "" Then
@@ -114,6 +114,7 @@ Partial Public Class frmControlFactuTelsaNorVarios
             End If
 
         Catch ex As Exception
+            smtp = Nothing
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
         Return smtp
@@ -146,6 +147,7 @@ Partial Public Class frmControlFactuTelsaNorVarios
             End If
 
         Catch ex As Exception
+            smtp = Nothing
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
         Return smtp
