@@ -218,6 +218,7 @@ ErrHandler:
                 End If
             End If
         Catch ex As Exception
+            SmtpEmail = Nothing
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
         Return SmtpEmail
@@ -249,6 +250,7 @@ ErrHandler:
 
             End If
         Catch ex As Exception
+            SmtpEmail = Nothing
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
         Return SmtpEmail
