@@ -120,7 +120,7 @@ error_Renamed:
     End Sub
     ''' <summary>
     ''' Loads the settings for one company and one type letter. If loading fails, the message is
-    ''' shown and the previous adapter and table stay in place.
+    ''' shown and the table is set to Nothing, so the previous type's row cannot be saved.
     ''' </summary>
     Private Sub CargarDatosEmailIndiv()
         Try
@@ -186,6 +186,7 @@ error_Renamed:
             dtDatosEmailIndiv = New DataTable
             daDatosEmailIndiv.Fill(dtDatosEmailIndiv)
         Catch ex As Exception
+            dtDatosEmailIndiv = Nothing
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub

@@ -218,6 +218,7 @@ Partial Public Class frmControlFactuTelsaNorVarios
             daDatosEmailIndiv.Fill(dtDatosEmailIndiv)
 
         Catch ex As Exception
+            dtDatosEmailIndiv = Nothing
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
 

@@ -251,8 +251,8 @@ err:
     Private Sub CargarDatosEmailIndiv()
 
         Try
-            ' The Indiv set holds one row per company and tipo. Errors in this method are not
-            ' shown, and dtDatosEmailIndiv may keep its previous table.
+            ' The Indiv set holds one row per company and tipo. Errors in this method are
+            ' shown, and dtDatosEmailIndiv is then set to Nothing.
             cmdDatosEmailIndiv = New SqlClient.SqlCommand("SELECT * FROM CONFIGURACIONEMAILPROPIOIndiv WHERE EMPRESA=@EMPRESA and Tipo=@Tipo", db)
             cmdDatosEmailIndiv.Parameters.Add("@EMPRESA", SqlDbType.Int).Value = CodigoEmpresa
             Dim mitipo As String = "A"
@@ -317,7 +317,8 @@ err:
             daDatosEmailIndiv.Fill(dtDatosEmailIndiv)
 
         Catch ex As System.Exception
-
+            dtDatosEmailIndiv = Nothing
+            MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
 
@@ -599,7 +600,7 @@ err:
             dtDatosEmailIndiv.Rows(0)("Firma") = txtFirmaIndiv.Text
             daDatosEmailIndiv.Update(dtDatosEmailIndiv)
         Catch ex As System.Exception
-            MessageBox.Show(ex.Message, "Welnerio")
+            Throw
         End Try
     End Sub
 End Class

@@ -247,6 +247,7 @@ falloVariosTipoReport:
             dtDatosEmailIndiv = New DataTable
             daDatosEmailIndiv.Fill(dtDatosEmailIndiv)
         Catch ex As Exception
+            dtDatosEmailIndiv = Nothing
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
