@@ -67,6 +67,7 @@ Partial Public Class frmControlFactuWeb
         ' because SELECT ... INTO creates the table and fails if it already exists.
         TablaDatos = "TmpControlFactuWeb" & CodigoEmpresa.Trim() & CodigoUsuario.Trim()
         BorrarTabla(TablaDatos)
+        Dim VistaDatos As String = "consultarecibográfico" & CodigoEmpresa.Trim() & CodigoUsuario.Trim()
 
         Dim StrConsultaReport As String = ""
 
@@ -268,7 +269,7 @@ Partial Public Class frmControlFactuWeb
                     cmd3.Parameters.Add("@EMPRESA", SqlDbType.Int).Value = CodigoEmpresa
                     cmd3.Parameters.Add("@ABONADO", SqlDbType.Int).Value = dtDatos.Rows(gridDatos.SelectedRows.Item(R))("Cliente")
                     If db.State <> ConnectionState.Open Then db.Open()
-                    TarifaActual = cmd3.ExecuteScalar
+                    TarifaActual = System.Convert.ToString(cmd3.ExecuteScalar)
                     If TarifaActual.Length < 1 Then
                         ReportActual = "FactML"
                     Else
@@ -300,6 +301,10 @@ Partial Public Class frmControlFactuWeb
                     lblProgreso.Text = "Cargando Plantilla de Factura " & IIf(CargaActual = 0, "Baja Tension", "Alta Tension") & "..."
                     PanelInformacion.Refresh()
                     ReportActualAnterior = ReportActual
+                    If reportADM IsNot Nothing Then
+                        reportADM.Close()
+                        reportADM.Dispose()
+                    End If
                     reportADM = New ReportDocument()
                     reportADM.Load(ReportActual)
                 End If
@@ -362,6 +367,10 @@ Partial Public Class frmControlFactuWeb
                     lblProgreso.Text = "Cargando Plantilla de Factura " & IIf(CargaActual = 0, "Baja Tension", "Alta Tension") & "..."
                     PanelInformacion.Refresh()
                     ReportActualAnterior = ReportActual
+                    If reportADM IsNot Nothing Then
+                        reportADM.Close()
+                        reportADM.Dispose()
+                    End If
                     reportADM = New ReportDocument()
                     reportADM.Load(ReportActual)
                 End If
@@ -391,13 +400,13 @@ Partial Public Class frmControlFactuWeb
 
             ' The view holds only one invoice's rows, so it is rebuilt for each invoice. It is
             ' dropped first because CREATE VIEW fails if the name already exists.
-            BorrarVista("consultarecibográfico")
+            BorrarVista(VistaDatos)
 
             ' CodAbonado and NumFactura here are the FacturaPeaje columns, since the ReciboGrafico
             ' ones were renamed in the main query. An invoice with no FacturaPeaje row therefore
             ' gives an empty view.
             Consulta = "Select * From " & TablaDatos & " where " & "CodAbonado" & "=" & txtCliente & " and Numfactura=" & txtFactu
-            cmddatos.CommandText = "CREATE VIEW consultarecibográfico AS " & Consulta & ""
+            cmddatos.CommandText = "CREATE VIEW " & VistaDatos & " AS " & Consulta & ""
 
 
             If db.State <> ConnectionState.Open Then db.Open()
@@ -436,7 +445,7 @@ Partial Public Class frmControlFactuWeb
             ' export writes a fresh one.
             If Dir(Fichero) <> "" Then Kill(Fichero)
 
-            Dim cmdConsulta As New SqlCommand("SELECT * FROM CONSULTARECIBOGRÁFICO", db)
+            Dim cmdConsulta As New SqlCommand("SELECT * FROM " & VistaDatos, db)
             Dim daConsulta As New SqlDataAdapter(cmdConsulta)
             Dim dtConsulta As New DataTable
             daConsulta.Fill(dtConsulta)
@@ -512,7 +521,7 @@ Partial Public Class frmControlFactuWeb
 
         ' The view and the work table are dropped so the next run, by this user or another, starts
         ' without leftovers.
-        BorrarVista("consultarecibográfico")
+        BorrarVista(VistaDatos)
         BorrarTabla(TablaDatos)
 
 
@@ -526,6 +535,7 @@ Partial Public Class frmControlFactuWeb
 
 
             FicheroLog.Flush()
+            FicheroLog.Close()
             MessageBox.Show("Se produjo algún error durante el proceso, puede consultar el log en: " & AppPath(True) & "logExportacionPDF.txt" & "", "Welnerio")
             System.Diagnostics.Process.Start(AppPath(True) & "logExportacionPDF.txt")
 
