@@ -48,8 +48,8 @@ Partial Public Class frmControlFactuWeb
 
         TipoReport = "FactML"
         pbr.Value = 0
-        ' The bar is scaled to the number of selected grid rows, and pbr.Value is set to I + 1
-        ' inside the loop.
+        ' The bar is first scaled to the number of selected grid rows and rescaled to the copied
+        ' rows once they are read, and pbr.Value is set to I + 1 inside the loop.
         pbr.Maximum = gridDatos.SelectedRows.Count
         PanelInformacion.Visible = True
         PanelInformacion.BringToFront()
@@ -72,6 +72,7 @@ Partial Public Class frmControlFactuWeb
         ' the table and cannot run while it exists.
         RPTNUevo = "TmpControlFactuWeb" & Datos.CodigoEmpresa.Trim & Datos.CodigoUsuario.Trim
         Datos.BorrarTabla(RPTNUevo)
+        Dim VistaUsuario As String = "consultarecibográfico" & Datos.CodigoEmpresa.Trim & Datos.CodigoUsuario.Trim
 
         Dim Condi As String = ""
 
@@ -147,7 +148,7 @@ Partial Public Class frmControlFactuWeb
         Sentencia = Sentencia & ",FacturaPeaje.ImportePagoTDAP1,FacturaPeaje.TextoPagoTDAP1,FacturaPeaje.ImportePagoTDAP2,FacturaPeaje.TextoPagoTDAP2,FacturaPeaje.ImportePagoTDAP3,FacturaPeaje.TextoPagoTDAP3,FacturaPeaje.ImportePagoTDAP4,FacturaPeaje.TextoPagoTDAP4,FacturaPeaje.ImportePagoTDAP5,FacturaPeaje.TextoPagoTDAP5,FacturaPeaje.ImportePagoTDAP6,FacturaPeaje.TextoPagoTDAP6 "
         Sentencia = Sentencia & ",FacturaPeaje.ImporteExcedenteBolsaP1,FacturaPeaje.ImporteExcedenteBolsaP2,FacturaPeaje.ImporteExcedenteBolsaP3,FacturaPeaje.ImporteExcedenteBolsaP4,FacturaPeaje.ImporteExcedenteBolsaP5,FacturaPeaje.ImporteExcedenteBolsaP6,FacturaPeaje.TextoExcedenteBolsaP1,FacturaPeaje.TextoExcedenteBolsaP2,FacturaPeaje.TextoExcedenteBolsaP3,FacturaPeaje.TextoExcedenteBolsaP4,FacturaPeaje.TextoExcedenteBolsaP5,FacturaPeaje.TextoExcedenteBolsaP6 "
         Sentencia = Sentencia & ",FacturaPeaje.precioajustegasp1,FacturaPeaje.precioajustegasp2,FacturaPeaje.precioajustegasp3,FacturaPeaje.precioajustegasp4,FacturaPeaje.precioajustegasp5,FacturaPeaje.precioajustegasp6 "
-        Sentencia = Sentencia & ",ReciboGrafico.BolsaPendienteP1,ReciboGrafico.BolsaPendienteP2,ReciboGrafico.BolsaPendienteP3,ReciboGrafico.BolsaPendienteP4,ReciboGrafico.BolsaPendienteP5,ReciboGrafico.BolsaPendienteP6,Abonados.IsAjusteCapGas,FacturaPeaje.precioajustegasp5,FacturaPeaje.precioajustegasp6    "
+        Sentencia = Sentencia & ",ReciboGrafico.BolsaPendienteP1,ReciboGrafico.BolsaPendienteP2,ReciboGrafico.BolsaPendienteP3,ReciboGrafico.BolsaPendienteP4,ReciboGrafico.BolsaPendienteP5,ReciboGrafico.BolsaPendienteP6,Abonados.IsAjusteCapGas    "
 
         ' FacturaPeaje is a left join, and Abonados is reached through FacturaPeaje. A
         ' ReciboGrafico row with no matching FacturaPeaje row therefore also gets NULL for every
@@ -181,6 +182,7 @@ Partial Public Class frmControlFactuWeb
         Dim DataTable1 As New DataTable
 
         DAT1.Fill(DataTable1)
+        pbr.Maximum = DataTable1.Rows.Count
 
         ' The company and invoice-text tables are read once and passed to the report for every
         ' invoice, as report tables 1 and 2.
@@ -206,11 +208,11 @@ Partial Public Class frmControlFactuWeb
                     ' selects FactML.
                     Dim SC As New SqlCommand("SELECT ISNULL(NOMBRETARIFA,'2.0A') AS TARIFA FROM ABONADOS A INNER JOIN TARIFAPEAJEs T ON A.EMPRESA=t.EMPRESA AND A.TARIFAPEAJE=T.CODIGO WHERE A.EMPRESA=@EMPRESA AND A.CODABONADO=@ABONADO", Datos.db)
                     SC.Parameters.Add("@EMPRESA", SqlDbType.Int).Value = Datos.CodigoEmpresa
-                    SC.Parameters.Add("@ABONADO", SqlDbType.Int).Value = DataTable1.Rows(I)("Cliente")
+                    SC.Parameters.Add("@ABONADO", SqlDbType.Int).Value = DataTable1.Rows(I)("CodAbonadoGrafico")
                     If Datos.db.State <> ConnectionState.Open Then
                         Datos.db.Open()
                     End If
-                    tt = SC.ExecuteScalar
+                    tt = System.Convert.ToString(SC.ExecuteScalar)
 
                     If tt.Length < 1 Then
                         TipoReport = "FactML"
@@ -244,6 +246,10 @@ Partial Public Class frmControlFactuWeb
                     lblProgreso.Text = "Cargando Plantilla de Factura " & IIf(AMTipo = 0, "Baja Tension", "Alta Tension") & "..."
                     PanelInformacion.Refresh()
                     RPTAnterior = TipoReport
+                    If RptAbono IsNot Nothing Then
+                        RptAbono.Close()
+                        RptAbono.Dispose()
+                    End If
                     RptAbono = New ReportDocument
                     RptAbono.Load(TipoReport)
                 End If
@@ -300,6 +306,10 @@ Partial Public Class frmControlFactuWeb
                     lblProgreso.Text = "Cargando Plantilla de Factura " & IIf(AMTipo = 0, "Baja Tension", "Alta Tension") & "..."
                     PanelInformacion.Refresh()
                     RPTAnterior = TipoReport
+                    If RptAbono IsNot Nothing Then
+                        RptAbono.Close()
+                        RptAbono.Dispose()
+                    End If
                     RptAbono = New ReportDocument
                     RptAbono.Load(TipoReport)
                 End If
@@ -313,8 +323,8 @@ Partial Public Class frmControlFactuWeb
             ' ErrorActual is cleared for each invoice and set only by L5. After the export it
             ' tells whether any step for this invoice failed.
             ErrorActual = False
-            NumFactura = DataTable1.Rows(I)("Factura")
-            Cliente = DataTable1.Rows(I)("Cliente")
+            NumFactura = DataTable1.Rows(I)("NumFacturaGrafico")
+            Cliente = DataTable1.Rows(I)("CodAbonadoGrafico")
             NIF = DataTable1.Rows(I)("NIF")
 
             ' L5 writes these two values to the log, so they are set before the steps that can
@@ -325,15 +335,15 @@ Partial Public Class frmControlFactuWeb
             pbr.Value = I + 1
             Label2.Refresh()
 
-            ' The view has a fixed name and is dropped before it is made again, because CREATE
-            ' VIEW fails if the view already exists.
-            BorrarVista("consultarecibográfico")
+            ' The view's name includes the company and user codes, and it is dropped before it is
+            ' made again, because CREATE VIEW fails if the view already exists.
+            BorrarVista(VistaUsuario)
 
             ' CodAbonado and NumFactura here are the FacturaPeaje columns of the copied table. A
             ' row whose ReciboGrafico had no matching FacturaPeaje row holds NULL in them, so no
             ' filter on them can select it.
             Sentencia = "Select * From " & RPTNUevo & " where CodAbonado=" & Cliente & " and Numfactura=" & NumFactura & ""
-            SDTM.CommandText = "CREATE VIEW consultarecibográfico AS " & Sentencia & ""
+            SDTM.CommandText = "CREATE VIEW " & VistaUsuario & " AS " & Sentencia & ""
             If db.State <> ConnectionState.Open Then db.Open()
             SDTM.CommandTimeout = 0
             SDTM.ExecuteNonQuery()
@@ -368,7 +378,7 @@ Partial Public Class frmControlFactuWeb
             ' so the export replaces it.
             If Dir(fichero) <> "" Then Kill(fichero)
 
-            Dim sqlAdaptador As New SqlClient.SqlCommand("SELECT * FROM CONSULTARECIBOGRÁFICO", Datos.db)
+            Dim sqlAdaptador As New SqlClient.SqlCommand("SELECT * FROM " & VistaUsuario, Datos.db)
             Dim DAT As New SqlDataAdapter(sqlAdaptador)
             Dim DatosReally As New DataTable
             DAT.Fill(DatosReally)
@@ -443,7 +453,7 @@ Partial Public Class frmControlFactuWeb
 
         ' The view and the per-user table are removed so the next run starts from nothing. The
         ' next run also drops the table before creating it.
-        BorrarVista("consultarecibográfico")
+        BorrarVista(VistaUsuario)
         BorrarTabla(RPTNUevo)
 
         If HayError Then
@@ -453,6 +463,7 @@ Partial Public Class frmControlFactuWeb
             Dim rr As String = DetErrores
             sw.WriteLine(rr)
             sw.Flush()
+            sw.Close()
             MessageBox.Show("Se produjo algún error durante el proceso, puede consultar el log en: " & AppPath(True) & "logExportacionPDF.txt" & "", "Welnerio")
             ' Opens the log with whatever program Windows has for .txt files.
             System.Diagnostics.Process.Start(AppPath(True) & "logExportacionPDF.txt")
