@@ -214,9 +214,9 @@ Err_:
                 e.Handled = True
                 txtHastaCliente.Focus()
             Else
-                ' Only the digits 0-9 (48-57) are accepted. Every other key, including Backspace,
-                ' is swallowed.
-                If Asc(e.KeyChar) < 48 Or Asc(e.KeyChar) > 57 Then
+                ' Only the digits 0-9 (48-57) and Backspace (8) are accepted. Every other key is
+                ' swallowed.
+                If Asc(e.KeyChar) <> 8 AndAlso (Asc(e.KeyChar) < 48 Or Asc(e.KeyChar) > 57) Then
                     e.Handled = True
                 End If
             End If
@@ -231,7 +231,7 @@ Err_:
                 e.Handled = True
                 txtDesdeCliente.Focus()
             Else
-                If Asc(e.KeyChar) < 48 Or Asc(e.KeyChar) > 57 Then
+                If Asc(e.KeyChar) <> 8 AndAlso (Asc(e.KeyChar) < 48 Or Asc(e.KeyChar) > 57) Then
                     e.Handled = True
                 End If
             End If
@@ -454,10 +454,14 @@ Err_:
         Dim FacturasCreadas = 0
         ' The loop is 1-based, hence the i - 1 index into SelectedRows.
         For i As Integer = 1 To gridDatos.SelectedRows.Count
-            Dim Factura As Integer = Me.dtDatos.Rows(gridDatos.SelectedRows(i - 1)).Item("Factura")
-            Dim FacturaE = New FacturaE(Factura, CreadaXMl, UTF8)
+            CreadaXMl = False
+            Dim Factura As Integer? = Nothing
+            Factura = Me.dtDatos.Rows(gridDatos.SelectedRows(i - 1)).Item("Factura")
+            If Factura.HasValue Then
+                Dim FacturaE = New FacturaE(Factura.Value, CreadaXMl, UTF8)
+            End If
 
-            ' CreadaXMl is declared once, outside the loop, and is not reset here. The count
+            ' CreadaXMl is declared once, outside the loop, and is reset before each invoice. The count
             ' depends on its value after each FacturaE construction.
             If CreadaXMl Then
                 FacturasCreadas += 1
