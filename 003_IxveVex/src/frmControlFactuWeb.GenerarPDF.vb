@@ -71,7 +71,7 @@ Partial Public Class frmControlFactuWeb
                 cmd11.Parameters.Add("@EMPRESA", SqlDbType.Int).Value = CodigoEmpresa
                 cmd11.Parameters.Add("@ABONADO", SqlDbType.Int).Value = dtDatos.Rows(gridDatos.SelectedRows(i1))("Cliente")
                 If db.State <> ConnectionState.Open Then db.Open()
-                tar = CStr(cmd11.ExecuteScalar())
+                tar = System.Convert.ToString(cmd11.ExecuteScalar())
                 If tar.Length < 1 Then
                     trp = "FactML"
                 Else
@@ -93,6 +93,7 @@ Partial Public Class frmControlFactuWeb
             End If
             ' The full path is GLB_RPTRUT followed by the name and ".rpt". For example, FactMLAT
             ' becomes GLB_RPTRUT & "FactMLAT.rpt".
+            If trp <> "FactML" Then Tipo = 1
             trp = GLB_RPTRUT & trp & ".rpt"
             lblProgreso.Text = "Cargando Plantilla de Factura " & IIf(Tipo = 0, "Baja Tension", "Alta Tension") & "..."
             PanelInformacion.Refresh()
@@ -163,7 +164,8 @@ Partial Public Class frmControlFactuWeb
 
         pbr.Value = i1 + 1
         Label2.Refresh()
-        BorrarVista("consultarecibográfico")
+        Dim VistaUsuario As String = "consultarecibográfico" & CodigoEmpresa.Trim & CodigoUsuario.Trim
+        BorrarVista(VistaUsuario)
 
             ' View columns must have unique names, so fields present in both ReciboGrafico and
             ' FacturaPeaje (CodAbonado, NumFactura, BaseImponible, Iva) are aliased with a Grafico
@@ -187,15 +189,20 @@ Partial Public Class frmControlFactuWeb
         ' written into the statement text. NumAbo and NumFac are Integer, so they appear as plain
         ' digits, for example "CodAbonado=1234 and NumFactura=56".
         sql = sql & " WHERE ReciboGrafico.empresa= " & CodigoEmpresa & " and ReciboGrafico.CodAbonado=" & NumAbo & " and ReciboGrafico.NumFactura=" & NumFac & " "
-        CmdVistas.CommandText = "CREATE VIEW consultarecibográfico AS " & sql & ""
+        CmdVistas.CommandText = "CREATE VIEW " & VistaUsuario & " AS " & sql & ""
         If db.State <> ConnectionState.Open Then
             db.Open()
         End If
         ' A timeout of 0 means the command waits with no time limit.
         CmdVistas.CommandTimeout = 0
         CmdVistas.ExecuteNonQuery()
+        If hayerror Then
+            MessageBox.Show(mensaje, "Welnerio")
+            If rp IsNot Nothing Then rp.Close() : rp.Dispose()
+            Exit Sub
+        End If
 
-        cmd = New SqlClient.SqlCommand("SELECT * FROM CONSULTARECIBOGRÁFICO", db)
+        cmd = New SqlClient.SqlCommand("SELECT * FROM " & VistaUsuario, db)
         dr = New SqlClient.SqlDataAdapter(cmd)
         dtRecibo = New DataTable
         dr.Fill(dtRecibo)
@@ -230,12 +237,18 @@ Partial Public Class frmControlFactuWeb
 
         rp.DataDefinition.FormulaFields("TIPO").Text = ""
         ' The viewer is docked to fill the form and brought in front of the progress panel.
+        Dim rpAnterior As CrystalDecisions.CrystalReports.Engine.ReportDocument = TryCast(crv.ReportSource, CrystalDecisions.CrystalReports.Engine.ReportDocument)
         crv.ReportSource = rp
+        If rpAnterior IsNot Nothing AndAlso rpAnterior IsNot rp Then
+            rpAnterior.Close()
+            rpAnterior.Dispose()
+        End If
         crv.Dock = DockStyle.Fill
         crv.BringToFront()
         crv.Visible = True
 
 
+        If hayerror Then MessageBox.Show(mensaje, "Welnerio")
         Exit Sub
 salir:
         hayerror = True
