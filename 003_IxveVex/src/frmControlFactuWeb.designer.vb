@@ -732,7 +732,7 @@ Partial Class frmControlFactuWeb
         '
         Me.PanelEnvio.BackColor = System.Drawing.Color.Navy
         Me.PanelEnvio.Controls.Add(Me.Panel3)
-        Me.PanelEnvio.Location = New System.Drawing.Point(211, 62)
+        Me.PanelEnvio.Location = New System.Drawing.Point(356, 262)
         Me.PanelEnvio.Name = "PanelEnvio"
         Me.PanelEnvio.Size = New System.Drawing.Size(377, 88)
         Me.PanelEnvio.TabIndex = 133
@@ -962,7 +962,6 @@ Partial Class frmControlFactuWeb
         Me.Panel5.Controls.Add(Me.txtSMTP)
         Me.Panel5.Controls.Add(Me.Label5)
         Me.Panel5.Controls.Add(Me.Label11)
-        Me.Panel5.Controls.Add(Me.PanelEnvio)
         Me.Panel5.Controls.Add(Me.txtPassword)
         Me.Panel5.Controls.Add(Me.Label12)
         Me.Panel5.Controls.Add(Me.txtUsuario)
@@ -2729,6 +2728,7 @@ Partial Class frmControlFactuWeb
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.BackColor = System.Drawing.Color.Gainsboro
         Me.ClientSize = New System.Drawing.Size(1204, 806)
+        Me.Controls.Add(Me.PanelEnvio)
         Me.Controls.Add(Me.PanelCuentaCorreo)
         Me.Controls.Add(Me.PanelCuentaCorreoIndiv)
         Me.Controls.Add(Me.PanelInfoColores)
