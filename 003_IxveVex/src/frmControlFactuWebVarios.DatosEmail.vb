@@ -251,9 +251,8 @@ Partial Public Class frmControlFactuWebVarios
 
     Private Sub MostrarDatos()
 
-        ' Any failure shows the message and Resume Next carries on with the statement after the
-        ' one that failed. A bad client number or date therefore drops only that filter clause,
-        ' and the query still runs.
+        ' Any failure shows the message and leaves the routine, so a bad client number or date
+        ' does not run the query without that filter clause.
         On Error GoTo err
 
         Dim vFiltrosnom As String = ""
@@ -303,7 +302,7 @@ Partial Public Class frmControlFactuWebVarios
                              " left join TablaClientes on FacturasPDFClientesVarios.empresa=TablaClientes.[cli-emp] and FacturasPDFClientesVarios.Cliente=TablaClientes.[cli-cli])" & _
                              " left join Abonados on FacturasPDFClientesVarios.empresa=Abonados.empresa and FacturasPDFClientesVarios.Cliente=Abonados.CodAbonado" & _
                              " left join Usuarios as UsuarioG on FacturasPDFClientesVarios.empresa=UsuarioG.empresa and FacturasPDFClientesVarios.GestorGenerado=UsuarioG.CodUsuario)" & _
-                             " left join Usuarios as UsuarioE on FacturasPDFClientesVarios.empresa=UsuarioE.Empresa and FacturasPDFClientesVarios.GestorGenerado=UsuarioE.CodUsuario" & _
+                             " left join Usuarios as UsuarioE on FacturasPDFClientesVarios.empresa=UsuarioE.Empresa and FacturasPDFClientesVarios.GestorEnviado=UsuarioE.CodUsuario" & _
                              " where " & vFiltrosnom & " ", db)
         dadatos = New SqlDataAdapter(cmd)
         dtdatos = New DataTable
@@ -313,7 +312,7 @@ Partial Public Class frmControlFactuWebVarios
         Exit Sub
 err:
         MessageBox.Show(Err.Description, "Welnerio")
-        Resume Next
+        Exit Sub
     End Sub
 
     Private Sub Siguiente_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Siguiente.Click
