@@ -119,6 +119,7 @@ Partial Public Class frmControlFactuWebVarios
             ' with the same template reuse the loaded document.
             If rptactual2 <> rptActual Then
                 rptactual2 = rptActual
+                If rpt IsNot Nothing Then rpt.Dispose()
                 rpt = New ReportDocument
                 rpt.Load(rptActual)
             End If
