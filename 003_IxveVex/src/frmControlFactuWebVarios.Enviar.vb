@@ -34,8 +34,8 @@ Partial Public Class frmControlFactuWebVarios
         Me.PanelEnvio.Visible = True
         Me.pbrEnvio.Maximum = gridDatos.SelectedRows.Count
 
-        ' One command is reused for every sent row. @EMAILORIGEN and @CCO are set once from the
-        ' type A fields, and only the per-row parameters are set again before each insert.
+        ' One command is reused for every sent row. The per-row parameters, @EMAILORIGEN and @CCO
+        ' included, are set again before each insert.
         Dim comando As New SqlCommand("INSERT INTO LOGENVIOEMAILPDF (EMPRESA,USUARIO,FECHA,EMAILORIGEN,EMAILDESTINO,DATOADJUNTO,FACTURA,CODABONADO,NOMBREABONADO,CCO) VALUES (@EMPRESA,@USUARIO,@FECHA,@EMAILORIGEN,@EMAILDESTINO,@DATOADJUNTO,@FACTURA,@CODABONADO,@NOMBREABONADO,@CCO)", Datos.db)
         comando.Parameters.Add("@EMPRESA", SqlDbType.BigInt).Value = Datos.CodigoEmpresa
         comando.Parameters.Add("@USUARIO", SqlDbType.BigInt).Value = Datos.CodigoUsuario
@@ -213,13 +213,15 @@ Partial Public Class frmControlFactuWebVarios
                         End If
                         Dim mensage As New MailMessage
                         ' Recipients are split on ";". An empty part, as left by a trailing ";",
-                        ' makes Add throw, and the Catch logs the row as failed.
+                        ' is skipped because Add rejects it with an exception.
                         Dim array_email As String() = email.Split(";")
                         For i As Integer = 0 To array_email.Length - 1
-                            mensage.[To].Add(array_email(i))
+                            If array_email(i).Trim <> "" Then mensage.[To].Add(array_email(i))
                         Next
                         Datos.objTransfer.correos = email
                         Dim arrayCCo As String() = Nothing
+                        Datos.objTransfer.correosCCO = ""
+                        Datos.objTransfer.correosBCO = ""
                         ' An individual sender address switches blind copies to txtCCOIndiv,
                         ' stored in correosBCO rather than correosCCO.
                         If Me.txtDireccionIndiv.Text <> "" Then
@@ -331,6 +333,7 @@ Partial Public Class frmControlFactuWebVarios
                         ' Waits at most 3,600,000 ms, which is 60 minutes. On timeout the loop
                         ' goes on, and the row is still judged by ErrorEnvio.
                         proces.WaitForExit(3600000)
+                        proces.Dispose()
 
                         ' Success is decided by Datos.ErrorEnvio for this client and invoice, not
                         ' by the mailer's exit code. Any non-empty text marks the row as failed
@@ -344,11 +347,14 @@ Partial Public Class frmControlFactuWebVarios
                             Log &= errorEn
                         End If
 
+                        mensage.Dispose()
                         mensage = Nothing
 
                         If enviado Then
 
                             comando.Parameters("@FECHA").Value = Now
+                            comando.Parameters("@EMAILORIGEN").Value = Datos.objTransfer.address
+                            comando.Parameters("@CCO").Value = If(arrayCCo Is Nothing, "", String.Join(";", arrayCCo))
                             comando.Parameters("@EMAILDESTINO").Value = email
                             comando.Parameters("@DATOADJUNTO").Value = path_file
                             comando.Parameters("@FACTURA").Value = dtdatos.Rows(gridDatos.SelectedRows.Item(elemento)).Item("Factura").ToString
