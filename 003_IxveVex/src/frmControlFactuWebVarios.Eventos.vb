@@ -225,12 +225,12 @@ L_ERROR:
     Private Sub txtDesdeCliente_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtDesdeCliente.KeyPress
         Try
 
-            ' Enter moves to the other client box. Otherwise only the digits 0-9 (codes 48-57) are
-            ' accepted.
+            ' Enter moves to the other client box. Otherwise only the digits 0-9 (codes 48-57) and
+            ' Backspace (8) are accepted.
             If Asc(e.KeyChar) = 13 Then
                 e.Handled = True
                 txtHastaCliente.Focus()
-            Else : If Asc(e.KeyChar) < 48 OrElse Asc(e.KeyChar) > 57 Then
+            Else : If Asc(e.KeyChar) <> 8 AndAlso (Asc(e.KeyChar) < 48 OrElse Asc(e.KeyChar) > 57) Then
                     e.Handled = True
                 End If
             End If
@@ -246,7 +246,7 @@ L_ERROR:
                 e.Handled = True
                 txtDesdeCliente.Focus()
             Else
-                If Asc(e.KeyChar) < 48 OrElse Asc(e.KeyChar) > 57 Then
+                If Asc(e.KeyChar) <> 8 AndAlso (Asc(e.KeyChar) < 48 OrElse Asc(e.KeyChar) > 57) Then
                     e.Handled = True
                 End If
             End If

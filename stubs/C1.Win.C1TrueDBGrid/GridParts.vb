@@ -63,6 +63,13 @@ Namespace C1.Win.C1TrueDBGrid
         Public Function CellText(row As Integer) As String
             Return grid.CellText(Me, row)
         End Function
+
+        ''' <summary>The unformatted field value of the current row.</summary>
+        Public ReadOnly Property Value As Object
+            Get
+                Return grid.FieldValue(Me, grid.Row)
+            End Get
+        End Property
     End Class
 
     Public Class C1DataColumnCollection
