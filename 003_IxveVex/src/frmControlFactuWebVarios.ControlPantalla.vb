@@ -12,7 +12,8 @@ Partial Public Class frmControlFactuWebVarios
 #Region "Funciones privadas"
 
     ''' <summary>
-    ''' Returns Nothing when the group's port or user is blank, or when TipoCliente is not A to V.
+    ''' Returns Nothing when the group's port or user is blank, when the port is not a number, or
+    ''' when TipoCliente is not A to V.
     ''' The caller's transfer object receives the same host, port, SSL and credentials as the
     ''' client.
     ''' </summary>
@@ -105,6 +106,7 @@ Partial Public Class frmControlFactuWebVarios
                 End If
             End If
         Catch ex As Exception
+            objSmtp = Nothing
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
 
@@ -138,6 +140,7 @@ Partial Public Class frmControlFactuWebVarios
 
             End If
         Catch ex As Exception
+            objSmtp = Nothing
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
 
@@ -369,9 +372,9 @@ Partial Public Class frmControlFactuWebVarios
             ' start date and the end date.
             Dim scomando As New SqlClient.SqlCommand("SELECT TablaClientes.[cli-cif] as Nif,Facturas_cabecera.fac_numero as NumFactura,Facturas_cabecera.fac_fechama as Fecha,Facturas_cabecera.fac_cliente as Cliente,FActuras_Pie.fap_totalfactura as Importe,Abonados.ImpresionFactura from (Facturas_Cabecera left join TablaClientes on Facturas_cabecera.fac_empresa=TablaClientes.[cli-emp] and Facturas_cabecera.fac_cliente=TablaClientes.[cli-cli]) left join facturas_pie on Facturas_cabecera.fac_empresa=Facturas_pie.fap_empresa and Facturas_cabecera.fac_numero=Facturas_pie.fap_numero left join Abonados on Facturas_cabecera.fac_empresa=Abonados.empresa and Facturas_cabecera.fac_cliente=abonados.codabonado WHERE Facturas_cabecera.fac_EMPRESA=@empresa and Facturas_cabecera.fac_fechama between @desde and @hasta and (Abonados.ImpresionFactura='E' or Abonados.ImpresionFactura='W' or isnull(Abonados.FacturaElectronicaOficial,'')='S' or isnull(Abonados.FacturaElectronicaManual,0)<>0)  ", db)
             scomando.Parameters.AddWithValue("@empresa", CodigoEmpresa.Trim)
-            ' The range is passed as dd/MM/yyyy text rather than as a date value.
-            scomando.Parameters.AddWithValue("@desde", Format(Date.Parse(TxtDesdeF.Text), "dd/MM/yyyy"))
-            scomando.Parameters.AddWithValue("@hasta", Format(Date.Parse(TxtHastaF.Text), "dd/MM/yyyy"))
+            ' The range is passed as date values rather than as text.
+            scomando.Parameters.Add("@desde", SqlDbType.DateTime).Value = Date.Parse(TxtDesdeF.Text).Date
+            scomando.Parameters.Add("@hasta", SqlDbType.DateTime).Value = Date.Parse(TxtHastaF.Text).Date
             Dim sAdaptador As New SqlDataAdapter(scomando)
             Dim sdatos As New DataTable
             sAdaptador.Fill(sdatos)
