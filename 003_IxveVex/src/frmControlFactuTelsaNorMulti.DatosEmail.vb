@@ -407,7 +407,7 @@ error_Renamed:
             dtDatosEmailIndiv.Rows(0).Item("Firma") = txtFirmaIndiv.Text
             daDatosEmailIndiv.Update(dtDatosEmailIndiv)
         Catch ex As Exception
-            MessageBox.Show(ex.Message, "Welnerio")
+            Throw
         End Try
     End Sub
 

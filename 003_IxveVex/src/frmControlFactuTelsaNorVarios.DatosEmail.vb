@@ -412,7 +412,7 @@ Partial Public Class frmControlFactuTelsaNorVarios
             daDatosEmailIndiv.Update(dtDatosEmailIndiv)
 
         Catch ex As Exception
-            MessageBox.Show(ex.Message, "Welnerio")
+            Throw
         End Try
 
     End Sub

@@ -54,8 +54,8 @@ Partial Public Class frmControlFactuWebVarios
                 Exit Sub
             End If
 
-            ' Save errors are shown inside GuardarDatosEmailIndiv and not rethrown, so the panel
-            ' is hidden after a failed save too.
+            ' Save errors are rethrown by GuardarDatosEmailIndiv and shown below, so the panel
+            ' stays visible after a failed save.
             GuardarDatosEmailIndiv()
             Me.PanelCuentaCorreoIndiv.Visible = False
         Catch ex As Exception
@@ -144,7 +144,7 @@ Partial Public Class frmControlFactuWebVarios
             ' The new row or the changed values are written back through the adapter.
             daDatosEmailIndiv.Update(dtDatosEmailIndiv)
         Catch ex As Exception
-            MessageBox.Show(ex.Message, "Welnerio")
+            Throw
         End Try
     End Sub
 
