@@ -29,8 +29,7 @@ Public Class frmExportacionRENNETIA
     Private Sub btnInstalacion_Click(sender As Object, e As EventArgs) Handles btnInstalacion.Click
         Try
             ' Empty code boxes are accepted only while the Excel panel is visible, and then the
-            ' list is used instead of the range. With both boxes empty, the comparison on the next
-            ' check is false and also lets the export through.
+            ' list is used instead of the range, and the order check on the next lines is skipped.
             If TxtCodDesde.Text = "" Or txtCodHasta.Text = "" Then
                 If pnlExcel.Visible Then
 
@@ -39,8 +38,8 @@ Public Class frmExportacionRENNETIA
                     Exit Sub
                 End If
             End If
-            ' Compares the texts, not the numbers, and is checked in list mode as well.
-            If TxtCodDesde.Text > txtCodHasta.Text Then
+            ' Compares the codes as numbers, and only in range mode.
+            If Not pnlExcel.Visible AndAlso Val(TxtCodDesde.Text) > Val(txtCodHasta.Text) Then
                 MessageBox.Show("El abonado final debe ser posterior al de inicio", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
                 Exit Sub
             End If
@@ -185,12 +184,11 @@ Public Class frmExportacionRENNETIA
                             Dim numero As Double = 0.0
                             ' When the value ends in a letter, the three characters before it are
                             ' read, so "230 V" becomes "230V" and gives 230. With exactly three
-                            ' characters, largo - 4 is negative, Substring throws, and the whole
-                            ' export stops in the Catch.
+                            ' characters, the two before the letter are read.
                             If Not IsNumeric(ten.ToString.Substring(ten.ToString.Length - 1, 1)) Then
                                 Dim largo As Integer = dr("Tension").ToString.Replace(" ", "").Length
-                                If Double.TryParse(dr("Tension").ToString.Replace(" ", "").Substring(largo - 4, 3), numero) Then
-                                    ten = Double.Parse(dr("Tension").ToString.Replace(" ", "").Substring(largo - 4, 3))
+                                If Double.TryParse(dr("Tension").ToString.Replace(" ", "").Substring(Math.Max(largo - 4, 0), Math.Min(largo - 1, 3)), numero) Then
+                                    ten = Double.Parse(dr("Tension").ToString.Replace(" ", "").Substring(Math.Max(largo - 4, 0), Math.Min(largo - 1, 3)))
                                 Else
                                     ten = ""
                                 End If
@@ -248,7 +246,7 @@ Public Class frmExportacionRENNETIA
                     Exit Sub
                 End If
             End If
-            If TxtCodDesde.Text > txtCodHasta.Text Then
+            If Not pnlExcel.Visible AndAlso Val(TxtCodDesde.Text) > Val(txtCodHasta.Text) Then
                 MessageBox.Show("El abonado final debe ser posterior al de inicio", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
                 Exit Sub
             End If
@@ -386,9 +384,9 @@ Public Class frmExportacionRENNETIA
                 ' way.
                 dw("CodigoContrato") = "ENL" & dr("CodigoContrato").ToString.PadLeft(9, "0")
                 dw("NombreTitular") = dr("nombretitular").ToString.ToUpper
-                ' Substring(0, 20) throws when the CUPS is shorter than 20 characters or empty,
-                ' and that stops the whole contract export.
-                dw("CUPSInstalacion") = dr("CUPS").ToString.Substring(0, 20)
+                ' Keeps at most the first 20 characters of the CUPS. A shorter or empty CUPS is
+                ' kept as it is.
+                dw("CUPSInstalacion") = Strings.Left(dr("CUPS").ToString, 20)
                 If dr("TipoContrato").ToString <> "" Then
                     If dr("TipoContrato").ToString = "S" Then
                         dw("TipoContrato") = "I"
@@ -475,16 +473,15 @@ Public Class frmExportacionRENNETIA
                         dw("FechaFinalContrato") = fecha.ToShortDateString()
                         dw("FechaFinalDefinitiva") = fecha.ToShortDateString()
                     Else
-                        ' IsDate on a Date variable is always true. Whenever the end date is
-                        ' missing or cannot be parsed, both end columns get fechaInicio plus one
-                        ' year, using whatever value that variable currently holds.
-                        If IsDate(fechaInicio) Then
+                        ' Whenever the end date is missing or cannot be parsed, both end columns
+                        ' get this row's start date plus one year, when that start date was read.
+                        If dw("FechaInicioContrato").ToString <> "" Then
                             dw("FechaFinalContrato") = fechaInicio.AddYears(1).ToShortDateString()
                             dw("FechaFinalDefinitiva") = fechaInicio.AddYears(1).ToShortDateString()
                         End If
                     End If
                 Else
-                    If IsDate(fechaInicio) Then
+                    If dw("FechaInicioContrato").ToString <> "" Then
                         dw("FechaFinalContrato") = fechaInicio.AddYears(1).ToShortDateString()
                         dw("FechaFinalDefinitiva") = fechaInicio.AddYears(1).ToShortDateString()
                     End If
@@ -562,7 +559,7 @@ Public Class frmExportacionRENNETIA
                     Exit Sub
                 End If
             End If
-            If TxtCodDesde.Text > txtCodHasta.Text Then
+            If Not pnlExcel.Visible AndAlso Val(TxtCodDesde.Text) > Val(txtCodHasta.Text) Then
                 MessageBox.Show("El abonado final debe ser posterior al de inicio", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
                 Exit Sub
             End If
@@ -627,8 +624,8 @@ Public Class frmExportacionRENNETIA
             Dim dw As DataRow = Nothing
             ' Builds one output row per supply point from several concept rows. Rows for the same
             ' codabonado must arrive one after another: a code that shows up again later starts a
-            ' second output row. The query has no ORDER BY, so that order comes from the server.
-            For Each dr As DataRow In dt.Rows
+            ' second output row. The rows are therefore read sorted by code and concept.
+            For Each dr As DataRow In dt.Select("", "codabonado, Concepto")
                 ' cod starts at 0, so the first row never adds the still-empty dw. A supply point
                 ' whose code is 0 would be merged into the first row read.
                 If dr("CodAbonado") <> cod Then
@@ -681,7 +678,7 @@ Public Class frmExportacionRENNETIA
                     Exit Sub
                 End If
             End If
-            If TxtCodDesde.Text > txtCodHasta.Text Then
+            If Not pnlExcel.Visible AndAlso Val(TxtCodDesde.Text) > Val(txtCodHasta.Text) Then
                 MessageBox.Show("El abonado final debe ser posterior al de inicio", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
                 Exit Sub
             End If
@@ -1255,7 +1252,7 @@ Public Class frmExportacionRENNETIA
                 e.Handled = True
             End If
         Catch ex As Exception
-            MessageBox.Show(e.KeyChar, "Welnerio")
+            MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
 
