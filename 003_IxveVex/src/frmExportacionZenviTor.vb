@@ -73,12 +73,12 @@ Public Class frmExportacionZenviTor
 
             Dim com = New SqlCommand(SqlSQL, db)
             com.Parameters.AddWithValue("@Empresa", CodigoEmpresa)
-            ' The dates reach SQL Server as text, in the dd/MM/yyyy form the LostFocus handlers
-            ' give them, and both ends of the range are inclusive.
-            com.Parameters.AddWithValue("@Desde", txtDesdeFecha.Text)
-            com.Parameters.AddWithValue("@Hasta", txtHastaFecha.Text)
+            ' The dates reach SQL Server as date values, read from the dd/MM/yyyy form the LostFocus
+            ' handlers give them, and both ends of the range are inclusive.
+            com.Parameters.AddWithValue("@Desde", Date.Parse(txtDesdeFecha.Text))
+            com.Parameters.AddWithValue("@Hasta", Date.Parse(txtHastaFecha.Text))
             Dim adaptador = New SqlDataAdapter(com)
-            Dim tabla As New DataTable
+            Dim tabla As New DataTable("Facturas")
 
             adaptador.Fill(tabla)
             ' The name carries a stamp down to the second, so two exports in the same second share
