@@ -206,15 +206,17 @@ Public Class frmExportarLecturasXML
             Dim dv As DataView = New DataView(dtLecturas)
             gridDatos.SetDataBinding(dv, "", True)
         Else
+            gridDatos.SetDataBinding(New DataView(dtLecturas), "", True)
             MessageBox.Show("No hay registros que mostrar", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End If
 
         Exit Sub
 
-' The message is shown and execution continues at the statement after the one that failed.
+' The message is shown, the export list is discarded and the preview stops.
 Err_btnPrevisualizar_Click:
         MessageBox.Show(Err.Description, "Welnerio")
-        Resume Next
+        listaRegistros = Nothing
+        Exit Sub
     End Sub
 
     Private Sub frmExportarLecturasXML_Load(sender As Object, e As EventArgs) Handles MyBase.Load
