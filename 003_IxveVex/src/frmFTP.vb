@@ -58,9 +58,10 @@ Public Class frmFTP
             ' PutFiles is called with remove = False, so the local files are kept after upload.
             enviarFichero(Datos.UrlFTP, Datos.RutaRemota, Datos.RutaLocal, Datos.UsuarioFTP, Datos.PasswordFTP, 0)
 
-            sesionSFTP.Dispose()
         Catch ex As Exception
             MessageBox.Show("Error descargando ficheros: " + ex.Message, "Welnerio")
+        Finally
+            If sesionSFTP IsNot Nothing Then sesionSFTP.Dispose()
         End Try
     End Sub
 
@@ -94,9 +95,10 @@ Public Class frmFTP
                 enviarFichero(Datos.UrlFTP, Datos.RutaRemota & "/" & filename.ToString + ".pdf", foundFile, Datos.UsuarioFTP, Datos.PasswordFTP, 0)
             Next
 
-            sesionSFTP.Dispose()
         Catch ex As Exception
             MessageBox.Show("Error descargando ficheros: " + ex.Message, "Welnerio")
+        Finally
+            If sesionSFTP IsNot Nothing Then sesionSFTP.Dispose()
         End Try
     End Sub
 
@@ -148,9 +150,10 @@ Public Class frmFTP
                 End If
             Next
 
-            sesionSFTP.Dispose()
         Catch ex As Exception
             MessageBox.Show("Error descargando ficheros: " + ex.Message, "Welnerio")
+        Finally
+            If sesionSFTP IsNot Nothing Then sesionSFTP.Dispose()
         End Try
     End Sub
 
@@ -171,10 +174,15 @@ Public Class frmFTP
             ' Files are moved to "tratados" only when every transfer succeeded. If one fails, all
             ' of them stay in place.
             If resultado Then
-                MoverFichero(host, rutaRemota, rutaLocal, usuario, pass, puerto, RutaCopias)
+                For Each transfer As TransferEventArgs In transferResult.Transfers
+                    MoverFichero(host, transfer.FileName, rutaLocal, usuario, pass, puerto, RutaCopias)
+                Next
+            Else
+                MessageBox.Show("Error descargando ficheros.")
             End If
         Catch ex As Exception
             resultado = False
+            MessageBox.Show("Error descargando ficheros: " + ex.Message, "Welnerio")
         End Try
 
         Return resultado
@@ -186,13 +194,15 @@ Public Class frmFTP
 
         Try
 
-            Dim remoto As String = rutaRemota & "/*.xml"
-            Dim destino As String = rutaRemota & "/tratados/"
+            Dim remoto As String = rutaRemota
+            Dim destino As String = rutaRemota.Substring(0, rutaRemota.LastIndexOf("/"c) + 1) & "tratados/"
 
             sesionSFTP.MoveFile(remoto, destino)
+            resultado = True
 
         Catch ex As Exception
             resultado = False
+            MessageBox.Show("Error moviendo ficheros: " + ex.Message, "Welnerio")
         End Try
 
         Return resultado
@@ -217,6 +227,7 @@ Public Class frmFTP
 
         Catch ex As Exception
             resultado = False
+            MessageBox.Show("Error subiendo Ficheros: " + ex.Message, "Welnerio")
         End Try
 
         Return resultado
@@ -272,9 +283,10 @@ Public Class frmFTP
 
             EliminarFichero(Datos.UrlFTP, Datos.RutaRemota, Datos.RutaLocal, Datos.UsuarioFTP, Datos.PasswordFTP, 0)
 
-            sesionSFTP.Dispose()
         Catch ex As Exception
             MessageBox.Show("Error descargando ficheros: " + ex.Message, "Welnerio")
+        Finally
+            If sesionSFTP IsNot Nothing Then sesionSFTP.Dispose()
         End Try
     End Sub
 
@@ -290,6 +302,7 @@ Public Class frmFTP
 
         Catch ex As Exception
             resultado = False
+            MessageBox.Show("Error borrando ficheros: " + ex.Message, "Welnerio")
         End Try
 
         Return resultado

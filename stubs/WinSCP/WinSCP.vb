@@ -41,14 +41,27 @@ Namespace WinSCP
         End Sub
     End Class
 
+    ''' <summary>One file transferred: FileName is its source path.</summary>
+    Public Class TransferEventArgs
+        Public Property FileName As String
+    End Class
+
     Public Class TransferOperationResult
         Friend ReadOnly Failures As New List(Of Exception)
+        Public ReadOnly Property Transfers As New List(Of TransferEventArgs)
 
         Public ReadOnly Property IsSuccess As Boolean
             Get
                 Return Failures.Count = 0
             End Get
         End Property
+
+        ''' <summary>Throws the first failure, as a SessionRemoteException.</summary>
+        Public Sub Check()
+            If IsSuccess Then Return
+            If TypeOf Failures(0) Is SessionRemoteException Then Throw Failures(0)
+            Throw New SessionRemoteException(Failures(0).Message, Failures(0))
+        End Sub
     End Class
 
     Public Class RemovalOperationResult
@@ -104,6 +117,7 @@ Namespace WinSCP
                 Dim destino As String = DestinoRemoto(remotePath, Path.GetFileName(origen), esCarpeta, EsMascara(nombre))
                 Try
                     Subir(origen, destino, esCarpeta)
+                    resultado.Transfers.Add(New TransferEventArgs With {.FileName = origen})
                     If remove Then
                         If esCarpeta Then Directory.Delete(origen, True) Else File.Delete(origen)
                     End If
@@ -133,6 +147,7 @@ Namespace WinSCP
                 End If
                 Try
                     Bajar(origen.Ruta, destino, origen.EsCarpeta)
+                    resultado.Transfers.Add(New TransferEventArgs With {.FileName = origen.Ruta})
                     If remove Then remoto.Borrar(origen.Ruta, origen.EsCarpeta)
                 Catch ex As Exception
                     resultado.Failures.Add(ex)
