@@ -83,8 +83,7 @@ Public Class frmFTPBloque
                         Url = ""
                     End If
                 Else
-                    ' With an empty Url, WebRequest.Create throws below. The Catch then skips the
-                    ' session dispose and the drop table.
+                    ' With an empty Url the update script is not called.
                     Url = ""
                 End If
                 ' For other operations the session is still opened and the web script is still
@@ -102,22 +101,22 @@ Public Class frmFTPBloque
 
                 End If
 
-                Dim request As System.Net.HttpWebRequest
-                Dim textoURL As String
-                textoURL = Url
+                If Url <> "" Then
+                    Dim request As System.Net.HttpWebRequest
+                    Dim textoURL As String
+                    textoURL = Url
 
-                ' This setting is process-wide and affects every later web request.
-                System.Net.ServicePointManager.SecurityProtocol =
-               System.Net.SecurityProtocolType.Tls12
+                    ' This setting is process-wide and affects every later web request.
+                    System.Net.ServicePointManager.SecurityProtocol =
+                   System.Net.SecurityProtocolType.Tls12
 
-                request = DirectCast(System.Net.WebRequest.Create(textoURL), System.Net.HttpWebRequest)
-                ' Milliseconds: 80,000,000 ms is about 22.2 hours.
-                request.Timeout = 80000000
-                ' The call only triggers the script; the response content is not read.
-                request.GetResponse()
+                    request = DirectCast(System.Net.WebRequest.Create(textoURL), System.Net.HttpWebRequest)
+                    ' Milliseconds: 80,000,000 ms is about 22.2 hours.
+                    request.Timeout = 80000000
+                    ' The call only triggers the script; the response content is not read.
+                    request.GetResponse().Close()
+                End If
 
-
-                sesionSFTP.Dispose()
             End If
             adapter.Dispose()
             tabla.Dispose()
@@ -129,6 +128,8 @@ Public Class frmFTPBloque
         Catch ex As Exception
             MessageBox.Show("Error subiendo ficheros: " & ex.Message, "Welnerio")
 
+        Finally
+            If sesionSFTP IsNot Nothing Then sesionSFTP.Dispose()
         End Try
 
 
@@ -168,7 +169,7 @@ Public Class frmFTPBloque
 
     ''' <summary>
     ''' Only the session and the two paths are used; the other arguments are ignored. Any exception
-    ''' returns False with no message.
+    ''' shows a message and returns False.
     ''' </summary>
     Private Function recibirFichero(ByVal host As String, ByVal rutaRemota As String, ByVal rutaLocal As String, ByVal usuario As String, ByVal pass As String, ByVal puerto As String, ByVal RutaCopias As String) As Boolean
 
@@ -185,6 +186,7 @@ Public Class frmFTPBloque
             End If
 
         Catch ex As Exception
+            MessageBox.Show("Error descargando ficheros: " & ex.Message, "Welnerio")
             recibirFichero = False
         End Try
     End Function
@@ -196,7 +198,7 @@ Public Class frmFTPBloque
 
             Dim remotePath As String = rutaRemota
             Dim localPath As String = rutaLocal
-            ' A failed transfer shows a message, but an exception returns False silently.
+            ' A failed transfer or an exception shows a message.
             Dim resultadoSubida As WinSCP.TransferOperationResult = sesionSFTP.PutFiles(localPath, remotePath)
 
             enviarFichero = resultadoSubida.IsSuccess
@@ -207,7 +209,7 @@ Public Class frmFTPBloque
 
 
         Catch ex As Exception
-
+            MessageBox.Show("Error subiendo Ficheros: " & ex.Message, "Welnerio")
             enviarFichero = False
         End Try
     End Function
@@ -266,11 +268,12 @@ Public Class frmFTPBloque
         Try
             Dim remotePath As String = rutaRemota
 
-            ' Any exception returns False.
+            ' Any exception shows a message and returns False.
             Resultado = sesionSFTP.RemoveFiles(remotePath).IsSuccess
 
 
         Catch ex As Exception
+            MessageBox.Show("Error borrando ficheros: " & ex.Message, "Welnerio")
             Resultado = False
 
         End Try
