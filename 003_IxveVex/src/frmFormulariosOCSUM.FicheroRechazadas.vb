@@ -110,11 +110,11 @@ Partial Public Class frmFormulariosOCSUM
             End If
 
             comm.ExecuteNonQuery()
-            ' The key leaves out fechasolicitud and version, so two rows that differ only in those
-            ' columns cannot both be stored. SqlCommandBuilder, further down, needs this key to
+            ' The key covers every selected column, fechasolicitud and version included, so each
+            ' request row is unique. SqlCommandBuilder, further down, needs this key to
             ' generate the UPDATE that writes the reasons back. This step must therefore come
             ' before that one.
-            comm.CommandText = "ALTER TABLE " & sql & " ADD CONSTRAINT PK_" & sql & " PRIMARY KEY CLUSTERED " & "(Empresa, empresaemisora, empresadestino, codigoproceso, codigopaso, codigosolicitud," & "secuenciasolicitud, codigocups" &
+            comm.CommandText = "ALTER TABLE " & sql & " ADD CONSTRAINT PK_" & sql & " PRIMARY KEY CLUSTERED " & "(Empresa, empresaemisora, empresadestino, codigoproceso, codigopaso, codigosolicitud," & "secuenciasolicitud, codigocups, fechasolicitud, [version]" &
                     ")"
             comm.ExecuteNonQuery()
             If NuevosFormatosXML() = 0 Then
@@ -254,7 +254,7 @@ Partial Public Class frmFormulariosOCSUM
             constructor = New SqlCommandBuilder(adap)
             tabla = New DataTable
             adap.Fill(tabla)
-            For i = 1 To 3
+            For i = 1 To 1
                 For Each row As DataRow In tabla.Rows
                     ' Fetches every control message of the same request, matched by company,
                     ' process, request code, first 20 CUPS characters and version. It orders them
@@ -427,7 +427,7 @@ Partial Public Class frmFormulariosOCSUM
                         TMSolDat.TMSolicitudesRechazadas = 0
                     End If
                     TMSolDat.NumSolicitudesRechazadas = row2("TotalSolicitudes").ToString
-                    TMSolDat.MotivoRechazo = row2("CodigoMotivo")
+                    TMSolDat.MotivoRechazo = row2("CodigoMotivo").ToString
                     ' Each grouped row becomes its own entry with exactly one detail. Rows that
                     ' share a province, distributor or tariff are not merged.
                     TMSol.DetalleRechazadas = New List(Of IxveVex.MensajeSolicitudesRealizadasDatosSolicitudesDetalleRechazadas)
@@ -444,10 +444,10 @@ Partial Public Class frmFormulariosOCSUM
                 Dim ficherofinal1 As String = AppPath(True) & "FicherosOCSUM\" & nombre1 & ".xml"
                 ' The FicherosOCSUM folder under AppPath must already exist. StreamWriter
                 ' overwrites a file of the same name.
-                Dim objStreamWriter As New StreamWriter(ficherofinal1)
+                Using objStreamWriter As New StreamWriter(ficherofinal1)
                 Dim x As New XmlSerializer(Mensaje.GetType)
                 x.Serialize(objStreamWriter, Mensaje)
-                objStreamWriter.Close()
+                End Using
             Next
         Catch ex As Exception
             ' Any failure shows only its message. Nothing already written to the database is
