@@ -42,10 +42,9 @@ Partial Public Class frmFormulariosOCSUM
 
             comand.ExecuteNonQuery()
             ' The primary key is needed because the SqlCommandBuilder below can only generate the
-            ' UPDATE used by da.Update when the selected table has a key. Fechasolicitud and
-            ' version are left out of the key, so two grouped rows that differ only in those
-            ' columns make this ALTER fail, and the outer Catch then ends the whole run.
-            comand.CommandText = "ALTER TABLE " & cadenaTemp & " ADD CONSTRAINT PK_" & cadenaTemp & " PRIMARY KEY CLUSTERED (Empresa, empresaemisora, empresadestino, codigoproceso, codigopaso, codigosolicitud,secuenciasolicitud, codigocups)"
+            ' UPDATE used by da.Update when the selected table has a key. The key holds every
+            ' grouped column, fechasolicitud and version included, so each grouped row is unique.
+            comand.CommandText = "ALTER TABLE " & cadenaTemp & " ADD CONSTRAINT PK_" & cadenaTemp & " PRIMARY KEY CLUSTERED (Empresa, empresaemisora, empresadestino, codigoproceso, codigopaso, codigosolicitud,secuenciasolicitud, codigocups, fechasolicitud, [version])"
             comand.ExecuteNonQuery()
             ' Removes requests already activated: those with any process's step 05, or C2 step 07,
             ' whose Fecha or FechaActivacion is on or before @FechaFin. Only the Abonados join
@@ -163,9 +162,11 @@ Partial Public Class frmFormulariosOCSUM
                             If Not IsDBNull(rowc!Valor) Then
                                 If IsDate(rowc!Valor) Then
                                     If rowc!Descripcion = "FechaUltimaLectura" Or rowc!Descripcion = "FechaUltimaLecturaFirme" Then
+                                        Dim FechaLecturaPrevia As Object = row!FechaLectura
                                         row!FechaLectura = rowc!Valor
-                                        ' Years outside 1900 to 3000 are treated as no date.
-                                        If Year(row!FechaLectura) < 1900 Or Year(row!FechaLectura) > 3000 Then row!FechaLectura = System.DBNull.Value
+                                        ' Years outside 1900 to 3000 are treated as no date, and the
+                                        ' earlier reading, if any, is kept.
+                                        If Year(row!FechaLectura) < 1900 Or Year(row!FechaLectura) > 3000 Then row!FechaLectura = FechaLecturaPrevia
                                     Else
                                         row!FechaAceptacion = rowc!Valor
                                         If Year(row!FechaAceptacion) < 1900 Or Year(row!FechaAceptacion) > 3000 Then row!FechaAceptacion = System.DBNull.Value
@@ -179,7 +180,7 @@ Partial Public Class frmFormulariosOCSUM
                     ' Steps are ordered by fechasolicitud and then CodigoPaso, so the last row is
                     ' the latest step. Requests with a 05 dated on or before @FechaFin were
                     ' already deleted, so a dated 05 seen here lies after @FechaFin. TM is then
-                    ' measured up to that date instead of up to today.
+                    ' measured up to that date instead of up to @FechaFin.
                     If dtp.Rows(dtp.Rows.Count - 1)!CodigoPaso = "05" Then
                         Dim Cmd05 As SqlCommand = New SqlCommand("Select valor from FicherosXMLDatos where empresa=@Empresa and EmpresaEmisora=@EmpresaEmisora and EmpresaDestino=@EmpresaDestino and Codigoproceso=@CodigoProceso and CodigoPaso=@CodigoPaso and CodigoSolicitud=@CodigoSolicitud and SecuenciaSolicitud=@SecuenciaSolicitud and codigocups=@CodigoCups and FechaSolicitud=@FechaSolicitud and version=@Version and (Descripcion='Fecha') ORDER BY DESCRIPCION", db)
                         Cmd05.Parameters.AddWithValue("@Empresa", CodigoEmpresa)
@@ -218,12 +219,11 @@ Partial Public Class frmFormulariosOCSUM
                                             Dim dtPot As New DataTable
                                             dP.Fill(dtPot)
                                             If dtPot.Rows.Count <> 0 Then
-                                                ' The test here is < 15, while TipoCliente in the
-                                                ' final query uses <= 15. A point of exactly 15 kW
-                                                ' is therefore type 5 but gets the 31-day term. A
+                                                ' The test here is <= 15, as TipoCliente in the
+                                                ' final query, so a type 5 point gets 62 days. A
                                                 ' request with no matching subscriber still returns
                                                 ' a row with Potencia 0, so it gets 62 days.
-                                                If dtPot.Rows(0)!Potencia < 15 Then
+                                                If dtPot.Rows(0)!Potencia <= 15 Then
                                                     row!DiasPlazo = 62
                                                 Else
                                                     row!DiasPlazo = 31
@@ -270,23 +270,23 @@ Partial Public Class frmFormulariosOCSUM
                                 Dim dtPot As New DataTable
                                 dP.Fill(dtPot)
                                 If dtPot.Rows.Count <> 0 Then
-                                    If dtPot.Rows(0)!Potencia < 15 Then
+                                    If dtPot.Rows(0)!Potencia <= 15 Then
                                         row!DiasPlazo = 62
                                     Else
                                         row!DiasPlazo = 31
                                     End If
                                 End If
-                                ' For a request that is still open, TM counts days up to today.
-                                ' Formatting Now as a date drops the time of day. For example, a
-                                ' request made 40 days ago with a 15-day term gets Retraso 3.
-                                row!TM = Math.Abs(DateDiff("d", row!FechaSolicitud, Format(Now, "dd/MM/yyyy")))
+                                ' For a request that is still open, TM counts days up to the
+                                ' cut-off fechaFin. For example, a request made 40 days before it
+                                ' with a 15-day term gets Retraso 3.
+                                row!TM = Math.Abs(DateDiff("d", row!FechaSolicitud, Format(CDate(fechaFin), "dd/MM/yyyy")))
                             ElseIf Not IsDBNull(row!FechaSolicitud) Then
-                                row!TM = Math.Abs(DateDiff("d", row!FechaSolicitud, Format(Now, "dd/MM/yyyy")))
+                                row!TM = Math.Abs(DateDiff("d", row!FechaSolicitud, Format(CDate(fechaFin), "dd/MM/yyyy")))
                                 row!DiasPlazo = 15
                             End If
                         Else
                             If Not IsDBNull(row!FechaSolicitud) Then
-                                row!TM = Math.Abs(DateDiff("d", row!FechaSolicitud, Format(Now, "dd/MM/yyyy")))
+                                row!TM = Math.Abs(DateDiff("d", row!FechaSolicitud, Format(CDate(fechaFin), "dd/MM/yyyy")))
                                 row!DiasPlazo = 15
                             End If
                         End If
@@ -371,10 +371,10 @@ Partial Public Class frmFormulariosOCSUM
             titulo = "SI_" & Entidad & "_E_" & DateTime.Parse(fechaFin).ToString("yyyyMM") & "_PendientesActivacion"
             Dim FicheroXML As String = AppPath(True) & "FicherosOCSUM\" & titulo & ".xml"
 
-            Dim writer As StreamWriter = New StreamWriter(FicheroXML)
+            Using writer As StreamWriter = New StreamWriter(FicheroXML)
             Dim serializer As XmlSerializer = New XmlSerializer(mensaje.GetType)
             serializer.Serialize(writer, mensaje)
-            writer.Close()
+            End Using
 
 
         Catch ex As Exception
