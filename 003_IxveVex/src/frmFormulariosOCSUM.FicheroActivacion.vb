@@ -45,10 +45,9 @@ Partial Public Class frmFormulariosOCSUM
             sqlinsert.Parameters.Clear()
 
             ' SqlCommandBuilder can only generate the UPDATE used by sSQL.Update when the source
-            ' table has a primary key. FechaSolicitud and Version are not part of this key, so two
-            ' grouped rows that differ only in those columns stop the constraint from being
-            ' created, and the whole run ends in the outer handler.
-            sqlinsert.CommandText = "ALTER TABLE " + TablaTemporal + " ADD CONSTRAINT PK_" + TablaTemporal + " PRIMARY KEY CLUSTERED (Empresa, empresaemisora, empresadestino, codigoproceso, codigopaso, codigosolicitud,secuenciasolicitud, codigocups)"
+            ' table has a primary key. The key covers every grouping column, FechaSolicitud and
+            ' Version included, so each grouped row is unique.
+            sqlinsert.CommandText = "ALTER TABLE " + TablaTemporal + " ADD CONSTRAINT PK_" + TablaTemporal + " PRIMARY KEY CLUSTERED (Empresa, empresaemisora, empresadestino, codigoproceso, codigopaso, codigosolicitud,secuenciasolicitud, codigocups, fechasolicitud, [version])"
             sqlinsert.ExecuteNonQuery()
 
             sqlinsert.CommandText = "Alter table " + TablaTemporal + " add FechaAceptacion datetime"
@@ -136,10 +135,12 @@ Partial Public Class frmFormulariosOCSUM
                             If Not IsDBNull(rowFechaLectura("Valor")) Then
                                 If IsDate(rowFechaLectura("Valor")) Then
                                     If rowFechaLectura("Descripcion") = "FechaUltimaLectura" Or rowFechaLectura("Descripcion") = "FechaUltimaLecturaFirme" Then
+                                        Dim FechaLecturaPrevia As Object = row("FechaLectura")
                                         row("FechaLectura") = rowFechaLectura("Valor")
-                                        ' Years outside 1900 to 3000 are treated as no date.
+                                        ' Years outside 1900 to 3000 are treated as no date, and the
+                                        ' earlier reading, if any, is kept.
                                         If Year(row("FechaLectura")) < 1900 Or Year(row("FechaLectura")) > 3000 Then
-                                            row("FechaLectura") = DBNull.Value
+                                            row("FechaLectura") = FechaLecturaPrevia
                                         End If
                                     Else
                                         row("FechaAceptacion") = rowFechaLectura("Valor")
@@ -175,10 +176,10 @@ Partial Public Class frmFormulariosOCSUM
                                         SconDatos.Fill(TablaPotencia)
 
                                         If TablaPotencia.Rows.Count <> 0 Then
-                                            ' Firm-reading activations get 62 days below 15 kW and
-                                            ' 31 days from 15 kW up. If no customer row is found,
+                                            ' Firm-reading activations get 62 days up to 15 kW and
+                                            ' 31 days above. If no customer row is found,
                                             ' DiasPlazo keeps its previous value.
-                                            If TablaPotencia.Rows(0)("Potencia") < 15 Then
+                                            If TablaPotencia.Rows(0)("Potencia") <= 15 Then
                                                 row("DiasPlazo") = 62
                                             Else
                                                 row("DiasPlazo") = 31
@@ -308,13 +309,13 @@ Partial Public Class frmFormulariosOCSUM
             ' The FicherosOCSUM folder must already exist under the application path. An existing
             ' file with the same name is overwritten.
             Dim fichero As String = AppPath(True) + "FicherosOCSUM\" + FicheroAct + ".xml"
-            Dim sw As New System.IO.StreamWriter(fichero)
+            Using sw As New System.IO.StreamWriter(fichero)
 
             Dim ser As New System.Xml.Serialization.XmlSerializer(ficheroSolicitud.GetType)
 
             ser.Serialize(sw, ficheroSolicitud)
 
-            sw.Close()
+            End Using
         Catch ex As Exception
             ' Any failure only shows its message, and the work table stays until the next run.
             MessageBox.Show(ex.Message)
