@@ -18,7 +18,9 @@ Partial Public Class frmFormulariosOCSUM
         errorValidacion = False
         Dim settings As New XmlReaderSettings()
         Dim sPath As String = System.IO.Path.Combine(Datos.AppPath(True) & "FicherosXSD\SolicitudesRealizadas_V1.0.xsd")
-        settings.Schemas.Add(Nothing, XmlReader.Create(sPath))
+        Using schemaReader As XmlReader = XmlReader.Create(sPath)
+            settings.Schemas.Add(Nothing, schemaReader)
+        End Using
         settings.ValidationType = ValidationType.Schema
         ' ReportValidationWarnings routes schema warnings to the handler too, so a warning also
         ' marks the file invalid.
