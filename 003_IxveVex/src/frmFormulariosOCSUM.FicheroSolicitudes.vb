@@ -195,13 +195,13 @@ Partial Public Class frmFormulariosOCSUM
                 ' equivalent one, falls through to filtering on Abonados.ProvinciaSum.
                 If CampoProvincia = "isnull(TablaProvincias.CodigoIne,'0')" Then
                     If Not IsDBNull(rwDatos.Item("ProvinciaSum")) Then
-                        filtro = " and Tablaprovincias.codigoine=@ProvinciaSum"
+                        filtro = " and isnull(TablaProvincias.CodigoIne,'0')=@ProvinciaSum"
                     Else
                         filtro = " and TablaProvincias.codigoine is null"
                     End If
                 Else
                     If Not IsDBNull(rwDatos.Item("ProvinciaSum")) Then
-                        filtro = " and Abonados.ProvinciaSum=@ProvinciaSum"
+                        filtro = " and isnull(Abonados.ProvinciaSum,0)=@ProvinciaSum"
                     Else
                         filtro = " and Abonados.ProvinciaSum is null"
                     End If
@@ -380,9 +380,9 @@ Partial Public Class frmFormulariosOCSUM
                     datosSolicitudes.Distribuidor = rwDatos.Item("Distribuidor").ToString
                     datosSolicitudes.Comer_entrante = rwDatos.Item("CEntrada").ToString
 
-                    ' Tested on the raw TipoCambio before mapping: C4 and E1 have no outgoing
+                    ' Tested on the raw TipoCambio before mapping: A3, C4 and E1 have no outgoing
                     ' retailer.
-                    If rwDatos.Item("TipoCambio").ToString = "C4" Or rwDatos.Item("TipoCambio").ToString = "E1" Then
+                    If rwDatos.Item("TipoCambio").ToString = "A3" Or rwDatos.Item("TipoCambio").ToString = "C4" Or rwDatos.Item("TipoCambio").ToString = "E1" Then
                         datosSolicitudes.Comer_saliente = "0"
                     Else
                         datosSolicitudes.Comer_saliente = rwDatos.Item("CSalida").ToString
@@ -462,11 +462,11 @@ Partial Public Class frmFormulariosOCSUM
 
             ' The writer is closed before the file is reopened by eliminarEtiquetasVacias and
             ' validarXML below.
-            Dim sw As New StreamWriter(Fichero)
+            Using sw As New StreamWriter(Fichero)
             Dim xmlHelper As New XmlHelper()
             Dim serializedXML As String = xmlHelper.Serialize(New XmlSerializer(mensaje.GetType()), mensaje, Encoding.UTF8)
             sw.Write(serializedXML)
-            sw.Close()
+            End Using
 
             ' Runs before validation, so the file that is checked is the one that stays on disk.
             eliminarEtiquetasVacias(Fichero)
