@@ -16,7 +16,6 @@ Partial Public Class frmFormulariosOCSUM
         Try
             ' The view is built only when dvPendientes is Nothing. Later calls just change its
             ' filter, so the counts keep the @FechaFin of the call that built it.
-            ' getPendientesDirectas also assigns dvPendientes, with a different set of columns.
             If dvPendientes Is Nothing Then
                 Dim Tabla As String
                 'cargar coleccion
@@ -45,7 +44,7 @@ Partial Public Class frmFormulariosOCSUM
                 cmdTmpElec.CommandText = "Select distinct ficherosxmlcontrolsolicitud.EMPRESA,ficherosxmlcontrolsolicitud.empresaemisora ,ficherosxmlcontrolsolicitud.empresadestino," _
                                                        & "FicherosXMLControlSolicitud.CodigoProceso, ficherosxmlcontrolsolicitud.codigopaso,ficherosxmlcontrolsolicitud.codigosolicitud ," _
                                                        & " ficherosxmlcontrolsolicitud.secuenciasolicitud , ficherosxmlcontrolsolicitud.codigocups ,ficherosxmlcontrolsolicitud.fechasolicitud," _
-                                                       & " ficherosxmlcontrolsolicitud.[version],'" & Now.ToShortDateString & "' as FechaAcepta into " & Tabla & " from FicherosXMLControlSolicitud " _
+                                                       & " ficherosxmlcontrolsolicitud.[version],'" & Now.ToString("dd/MM/yyyy", Globalization.CultureInfo.InvariantCulture) & "' as FechaAcepta into " & Tabla & " from FicherosXMLControlSolicitud " _
                                                        & "left join Abonados on FicherosXMLControlSolicitud.empresa=Abonados.empresa and FicherosXMLControlSolicitud.CodigoCliente=Abonados.Codabonado " _
                                                        & "left join [abonados historico] on ficherosxmlcontrolsolicitud.empresa=[abonados historico].empresa and [abonados historico].cambiotd=1 and ficherosxmlcontrolsolicitud.codigocliente=[abonados historico].codabonado and ficherosxmlcontrolsolicitud.fechasolicitud<[abonados historico].fechatraspaso " _
                                                        & "left join TablaProvincias on Abonados.empresa=TablaProvincias.[prov-emp] and Abonados.Provinciasum=TablaProvincias.[prov-cod] " _
@@ -123,7 +122,8 @@ Partial Public Class frmFormulariosOCSUM
             For i As Integer = 1 To 3
                 Dim SS As New MensajeSolicitudesRealizadasDatosSolicitudesDetallePendientesRespuesta
 
-                ' Only the first matching row's TotalSolicitudes is taken for each band.
+                ' Rows of the band that differ only in names or tariff texts outside the filter are
+                ' added up.
                 Filtro = "ProvinciaSum = '" & Provincia & "' and Entidad = '" & Distribuidor & "' and EmpresaEmisora = '" & ComerEntrante & _
                 "' and CodigoProceso = '" & TipoCambio & "' and TipoCliente = '" & TipoPunto & "' and TarifaXML = '" & Tarifa & "' and Retraso=" & i & ""
 
@@ -137,7 +137,7 @@ Partial Public Class frmFormulariosOCSUM
                     Else
                         SS.TipoRetraso = "15"
                     End If
-                    SS.NumSolicitudesPendientes = dvPendientes.ToTable.Rows(0).Item("TotalSolicitudes").ToString
+                    SS.NumSolicitudesPendientes = dvPendientes.Table.Compute("Sum(TotalSolicitudes)", Filtro).ToString
                     CS.Add(SS)
                 End If
             Next
@@ -164,7 +164,7 @@ Partial Public Class frmFormulariosOCSUM
             ' Requests without FechaAceptacion have their waiting time measured up to this moment.
             ' The same value is used in every band expression so that the select list and the
             ' group by match.
-            Dim fech As Date = Now
+            Dim fech As String = Now.ToString("yyyyMMdd HH:mm:ss", Globalization.CultureInfo.InvariantCulture)
             Dim cmTotales As SqlClient.SqlCommand
             ' The tipo values counted depend on the flags. With AltaDirecta and CambiosSuministros
             ' both 1, all tipo values count. With only AltaDirecta, tipo 1 is left out. Otherwise
@@ -200,8 +200,8 @@ Partial Public Class frmFormulariosOCSUM
             Dim dap = New SqlClient.SqlDataAdapter(cmTotales)
             Dim Sol = New DataTable
             dap.Fill(Sol)
-            ' Rebuilt on every call, replacing the view getPendientes keeps in dvPendientes.
-            dvPendientes = New DataView(Sol)
+            ' Rebuilt on every call, kept apart from the view getPendientes keeps in dvPendientes.
+            Dim dvPendientes As New DataView(Sol)
 
             Dim Filtro As String
 
