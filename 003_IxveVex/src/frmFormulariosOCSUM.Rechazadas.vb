@@ -16,7 +16,7 @@ Partial Public Class frmFormulariosOCSUM
                 End Try
                 cmdtmp.CommandText = "Select distinct ficherosxmlcontrolsolicitud.EMPRESA,ficherosxmlcontrolsolicitud.empresaemisora ,ficherosxmlcontrolsolicitud.empresadestino,ficherosxmlcontrolsolicitud.codigoproceso, ficherosxmlcontrolsolicitud.codigopaso,ficherosxmlcontrolsolicitud.codigosolicitud , ficherosxmlcontrolsolicitud.secuenciasolicitud , ficherosxmlcontrolsolicitud.codigocups ,ficherosxmlcontrolsolicitud.fechasolicitud, ficherosxmlcontrolsolicitud.[version] into " & NombreTabla & " from FicherosXMLControlSolicitud inner JOIN FicherosXMLControl as ControlA on FicherosXMLControlSolicitud.Empresa=ControlA.Empresa and FicherosXMLControlSolicitud.Codigoproceso=ControlA.CodigoProceso and FicherosXMLControlSolicitud.CodigoSolicitud=ControlA.CodigoSolicitud and left(FicherosXMLControlSolicitud.codigocups,20)=left(ControlA.CodigoCups,20) and FicherosXMLControlSolicitud.[version]=ControlA.[Version] left join Abonados on FicherosXMLControlSolicitud.empresa=Abonados.empresa and FicherosXMLControlSolicitud.CodigoCliente=Abonados.Codabonado left join [abonados historico] on ficherosxmlcontrolsolicitud.empresa=[abonados historico].empresa and [abonados historico].cambiotd=1 and ficherosxmlcontrolsolicitud.codigocliente=[abonados historico].codabonado and ficherosxmlcontrolsolicitud.fechasolicitud<[abonados historico].fechatraspaso left join TablaProvincias on Abonados.empresa=TablaProvincias.[prov-emp] and Abonados.Provinciasum=TablaProvincias.[prov-cod] inner join FicherosXMLDatos as DatosA on ControlA.empresa=DatosA.empresa and ControlA.codigoproceso=DatosA.codigoproceso and ControlA.codigopaso=DatosA.codigopaso and ControlA.codigosolicitud=DatosA.codigosolicitud and ControlA.secuenciasolicitud=DatosA.secuenciasolicitud and left(ControlA.codigocups,20)=left(DatosA.codigocups,20) and ControlA.FechaSolicitud=DatosA.FechaSolicitud and ControlA.Version=DatosA.Version  where FicherosXMLControlSolicitud.empresa=" & Datos.CodigoEmpresa & " and (FicherosXMLControlSolicitud.CodigoProceso='C1' or FicherosXMLControlSolicitud.CodigoProceso='C2' or FicherosXMLControlSolicitud.CodigoProceso='A3' or ficherosxmlcontrolsolicitud.codigoproceso='E1' ) and (FicherosXMLControlSolicitud.CodigoProceso <> 'A3' or abonados.suspensionsuministro is null or (ficherosxmlcontrolsolicitud.fechasolicitud<abonados.fechainisuspensionsuministro or (abonados.fechafinsuspensionsuministro is not null and FicherosXMLControlSolicitud.fechasolicitud>abonados.fechafinsuspensionsuministro))) and ControlA.CodigoPaso='02' and convert(datetime,SUBSTRING(DatosA.valor,9,2) + '/' + SUBSTRING(DatosA.valor,6,2) + '/' + left(DatosA.valor,4)) between '" & Datos.fechaIni & "' and  '" & Datos.fechaFin & "' and (DatosA.Descripcion='Fecha' or DatosA.Descripcion='FechaRechazo') and convert(nvarchar(10),DatosA.EmpresaEmisora) + '-' + convert(nvarchar(10),DatosA.EmpresaDestino) + '-' + DatosA.CodigoProceso + '-' + DatosA.CodigoPaso + '-' + Datosa.CodigoSolicitud + '-' + DatosA.SecuenciaSolicitud + '-' + convert(nvarchar(10),DatosA.FechaSolicitud,103) + '-' + DatosA.Version  in (Select convert(nvarchar(10),DatosM.EmpresaEmisora) + '-' + convert(nvarchar(10),DatosM.EmpresaDestino) + '-' + DatosM.CodigoProceso + '-' + DatosM.CodigoPaso + '-' + DatosM.CodigoSolicitud + '-' + DatosM.SecuenciaSolicitud + '-' + convert(nvarchar(10),DatosM.FechaSolicitud,103) + '-' + DatosM.Version from FicherosXMLControlSolicitud inner JOIN FicherosXMLControl as ControlM on FicherosXMLControlSolicitud.Empresa=ControlM.Empresa and FicherosXMLControlSolicitud.Codigoproceso=ControlM.CodigoProceso and FicherosXMLControlSolicitud.CodigoSolicitud=ControlM.CodigoSolicitud and left(FicherosXMLControlSolicitud.codigocups,20)=left(ControlM.CodigoCups,20) and FicherosXMLControlSolicitud.[version]=ControlM.[Version] inner join FicherosXMLDatos as DatosM on ControlM.empresa=DatosM.empresa and ControlM.codigoproceso=DatosM.codigoproceso and ControlM.codigopaso=DatosM.codigopaso and ControlM.codigosolicitud=DatosM.codigosolicitud and ControlM.secuenciasolicitud=DatosM.secuenciasolicitud and left(ControlM.codigocups,20)=left(DatosM.codigocups,20) and ControlM.FechaSolicitud=DatosM.FechaSolicitud and ControlM.Version=DatosM.Version  where FicherosXMLControlSolicitud.empresa=" & Datos.CodigoEmpresa & " and (FicherosXMLControlSolicitud.CodigoProceso='C1' or FicherosXMLControlSolicitud.CodigoProceso='C2' or FicherosXMLControlSolicitud.CodigoProceso='A3' or ficherosxmlcontrolsolicitud.codigoproceso='E1' ) and ControlM.CodigoPaso='02' and DatosM.Descripcion='CodigoMotivo') "
                 cmdtmp.ExecuteNonQuery()
-                cmdtmp.CommandText = "ALTER TABLE " & NombreTabla & " ADD CONSTRAINT PK_" & NombreTabla & " PRIMARY KEY CLUSTERED (Empresa, empresaemisora, empresadestino, codigoproceso, codigopaso, codigosolicitud,secuenciasolicitud, codigocups)"
+                cmdtmp.CommandText = "ALTER TABLE " & NombreTabla & " ADD CONSTRAINT PK_" & NombreTabla & " PRIMARY KEY CLUSTERED (Empresa, empresaemisora, empresadestino, codigoproceso, codigopaso, codigosolicitud,secuenciasolicitud, codigocups, fechasolicitud, [version])"
                 cmdtmp.ExecuteNonQuery()
 
                 cmdtmp.CommandText = "insert into " & NombreTabla & " Select distinct ficherosxmlcontrolsolicitud.EMPRESA,ficherosxmlcontrolsolicitud.empresaemisora ,ficherosxmlcontrolsolicitud.empresadestino,FicherosXMLControlSolicitud.CodigoProceso, ficherosxmlcontrolsolicitud.codigopaso,ficherosxmlcontrolsolicitud.codigosolicitud , ficherosxmlcontrolsolicitud.secuenciasolicitud , ficherosxmlcontrolsolicitud.codigocups ,ficherosxmlcontrolsolicitud.fechasolicitud, ficherosxmlcontrolsolicitud.[version] from FicherosXMLControlSolicitud left join Abonados on FicherosXMLControlSolicitud.empresa=Abonados.empresa and FicherosXMLControlSolicitud.CodigoCliente=Abonados.Codabonado left join [abonados historico] on ficherosxmlcontrolsolicitud.empresa=[abonados historico].empresa and [abonados historico].cambiotd=1 and ficherosxmlcontrolsolicitud.codigocliente=[abonados historico].codabonado and ficherosxmlcontrolsolicitud.fechasolicitud<[abonados historico].fechatraspaso left join TablaProvincias on Abonados.empresa=TablaProvincias.[prov-emp] and Abonados.Provinciasum=TablaProvincias.[prov-cod] left join EmpresasDistribuidoras on Abonados.empresa=EmpresasDistribuidoras.empresa and Abonados.EmpPeaje=EmpresasDistribuidoras.codigo  inner JOIN FicherosXMLControl on FicherosXMLControlSolicitud.Empresa=FicherosXMLControl.Empresa and FicherosXMLControlSolicitud.Codigoproceso=FicherosXMLControl.CodigoProceso and FicherosXMLControlSolicitud.CodigoSolicitud=FicherosXMLControl.CodigoSolicitud and left(FicherosXMLControlSolicitud.codigocups,20)=left(FicherosXMLControl.CodigoCups,20) and FicherosXMLControlSolicitud.[version]=FicherosXMLControl.[Version] inner join FicherosXMLDatos on FicherosXMLDatos.empresa=FicherosXMLControl.empresa and FicherosXMLDatos.codigoproceso=FicherosXMLControl.codigoproceso and FicherosXMLDatos.codigopaso=ficherosxmlcontrol.codigopaso and FicherosXMLDatos.codigosolicitud=FicherosXMLControl.codigosolicitud and FicherosXMLDatos.secuenciasolicitud=ficherosxmlcontrol.secuenciasolicitud and left(FicherosXMLDatos.codigocups,20)=left(FicherosXMLControl.codigocups,20) and FicherosXMLDatos.FechaSolicitud=FicherosXMLControl.FechaSolicitud and FicherosXMLDatos.Version=FicherosXMLControl.Version  left join Comercializadoras on FicherosXMLControlSolicitud.empresa=Comercializadoras.empresa and FicherosXMLControlSolicitud.empresaEmisora=Comercializadoras.codigo left join TarifasPeajes on (case isnull([abonados historico].empresa,0) when 0 then Abonados.empresa else [abonados historico].empresa end)=TarifasPeajes.empresa and (case isnull([abonados historico].empresa,0) when 0 then Abonados.tarifapeaje else [abonados historico].tarifapeaje end)=TarifasPeajes.Codigo left join TarifasAccesoCNE on TarifasPeajes.empresa=TarifasAccesoCNE.empresa and TarifasPeajes.Codigo=TarifasAccesoCNE.Codigo left join " & NombreTabla & " on ficherosxmlcontrolsolicitud.EMPRESA=" & NombreTabla & ".empresa and ficherosxmlcontrolsolicitud.empresaemisora=" & NombreTabla & ".empresaemisora and ficherosxmlcontrolsolicitud.empresadestino=" & NombreTabla & ".empresadestino and ficherosxmlcontrolsolicitud.codigoproceso=" & NombreTabla & ".codigoproceso and ficherosxmlcontrolsolicitud.codigopaso=" & NombreTabla & ".codigopaso and ficherosxmlcontrolsolicitud.codigosolicitud=" & NombreTabla & ".codigosolicitud and ficherosxmlcontrolsolicitud.secuenciasolicitud=" & NombreTabla & ".secuenciasolicitud and ficherosxmlcontrolsolicitud.codigocups=" & NombreTabla & ".codigocups  and ficherosxmlcontrolsolicitud.fechasolicitud=" & NombreTabla & ".fechasolicitud and ficherosxmlcontrolsolicitud.[version]=" & NombreTabla & ".version where " & NombreTabla & ".empresa is null and FicherosXMLControlSolicitud.empresa=" & Datos.CodigoEmpresa & " and (FicherosXMLControlSolicitud.CodigoProceso='C1' or FicherosXMLControlSolicitud.CodigoProceso='C2' or FicherosXMLControlSolicitud.CodigoProceso='A3' or ficherosxmlcontrolsolicitud.codigoproceso='E1' ) and (FicherosXMLControlSolicitud.CodigoProceso <> 'A3' or abonados.suspensionsuministro is null or (ficherosxmlcontrolsolicitud.fechasolicitud<abonados.fechainisuspensionsuministro or (abonados.fechafinsuspensionsuministro is not null and FicherosXMLControlSolicitud.fechasolicitud>abonados.fechafinsuspensionsuministro))) and ( (FicherosXMLControl.CodigoProceso='A3' and FicherosXMLControl.CodigoPaso='04') or (FicherosXMLControl.CodigoProceso='A3' and FicherosXMLControl.CodigoPaso='06') or (FicherosXMLControl.CodigoProceso='C2' and FicherosXMLControl.CodigoPaso='04') or (FicherosXMLControl.CodigoProceso='C1' and FicherosXMLControl.CodigoPaso='08') or (FicherosXMLControl.CodigoProceso='C2' and FicherosXMLControl.CodigoPaso='08') or (FicherosXMLControl.CodigoProceso='C1' and FicherosXMLControl.CodigoPaso='10') or (FicherosXMLControl.CodigoProceso='C2' and FicherosXMLControl.CodigoPaso='10')) and convert(datetime,substring(FicherosXMLDatos.valor,9,2) + '/' + SUBSTRING(FicherosXMLDatos.valor,6,2) + '/' + left(FicherosXMLDatos.valor,4)) between '" & Datos.fechaIni & "' and  '" & Datos.fechaFin & "' and (FicherosXMLDatos.Descripcion='Fecha' or FicherosXMLDatos.Descripcion='FechaRechazo' ) "
@@ -114,37 +114,39 @@ Partial Public Class frmFormulariosOCSUM
             For Retraso As Integer = 1 To 3
                 Dim StrFil As String = "ProvinciaSum = '" & Provincia & "' and Entidad = '" & Distribuidor & "' and EmpresaEmisora = '" & ComerEntrante & "' and CodigoProceso = '" & TipoCambio & "' and TipoCliente = '" & TipoPunto & "' and TarifaXML = '" & Tarifa & "' and retraso=" & Retraso & " "
                 dvRechazadas.RowFilter = StrFil
-                Dim Tmpdv = New MensajeSolicitudesRealizadasDatosSolicitudesDetalleRechazadas
                 If dvRechazadas.ToTable.Rows.Count = 0 Then
                     Continue For
                 End If
-                If dvRechazadas.ToTable.Rows(0).Item("Retraso") = 1 Then
-                    Tmpdv.TipoRetraso = "00"
-                Else
-                    If dvRechazadas.ToTable.Rows(0).Item("Retraso") = 2 Then
-                        Tmpdv.TipoRetraso = "05"
+                For Each dtrFil As DataRow In dvRechazadas.ToTable.Rows
+                    Dim Tmpdv = New MensajeSolicitudesRealizadasDatosSolicitudesDetalleRechazadas
+                    If dtrFil.Item("Retraso") = 1 Then
+                        Tmpdv.TipoRetraso = "00"
                     Else
-                        Tmpdv.TipoRetraso = "15"
-                    End If
-                End If
-
-                If dvRechazadas.ToTable.Rows(0).Item("TotalSolicitudes") > 0 Then
-
-                    If dvRechazadas.ToTable.Rows(0).Item("Retraso") = 1 Then
-                        Tmpdv.TMSolicitudesRechazadas = 0
-                    Else
-                        If dvRechazadas.ToTable.Rows(0).Item("TM") > 0 Then
-                            Tmpdv.TMSolicitudesRechazadas = RoundSys(Math.Abs(dvRechazadas.ToTable.Rows(0).Item("TM")) / dvRechazadas.ToTable.Rows(0).Item("TotalSolicitudes"), 0)
+                        If dtrFil.Item("Retraso") = 2 Then
+                            Tmpdv.TipoRetraso = "05"
                         Else
-                            Tmpdv.TMSolicitudesRechazadas = 0
+                            Tmpdv.TipoRetraso = "15"
                         End If
                     End If
-                Else
-                    Tmpdv.TMSolicitudesRechazadas = 0
-                End If
-                Tmpdv.NumSolicitudesRechazadas = dvRechazadas.ToTable.Rows(0).Item("TotalSolicitudes").ToString
-                Tmpdv.MotivoRechazo = dvRechazadas.ToTable.Rows(0).Item("CodigoMotivo").ToString
-                list.Add(Tmpdv)
+
+                    If dtrFil.Item("TotalSolicitudes") > 0 Then
+
+                        If dtrFil.Item("Retraso") = 1 Then
+                            Tmpdv.TMSolicitudesRechazadas = 0
+                        Else
+                            If dtrFil.Item("TM") > 0 Then
+                                Tmpdv.TMSolicitudesRechazadas = RoundSys(Math.Abs(dtrFil.Item("TM")) / dtrFil.Item("TotalSolicitudes"), 0)
+                            Else
+                                Tmpdv.TMSolicitudesRechazadas = 0
+                            End If
+                        End If
+                    Else
+                        Tmpdv.TMSolicitudesRechazadas = 0
+                    End If
+                    Tmpdv.NumSolicitudesRechazadas = dtrFil.Item("TotalSolicitudes").ToString
+                    Tmpdv.MotivoRechazo = dtrFil.Item("CodigoMotivo").ToString
+                    list.Add(Tmpdv)
+                Next
             Next
 
             If Not (list.Any()) Then
