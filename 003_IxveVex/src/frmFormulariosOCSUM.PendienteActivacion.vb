@@ -71,9 +71,9 @@ Partial Public Class frmFormulariosOCSUM
                 ' The key has to exist before the SELECT * below, because SqlCommandBuilder can
                 ' only generate the UPDATE used by da.Update when the table has a primary key.
                 cmd.CommandText = "ALTER TABLE " + NombreTabla + " ADD CONSTRAINT " & _
-               "PK_" + NombreTabla + " PRIMARY KEY CLUSTERED (Empresa, empresaemisora, empresadestino, codigoproceso, codigopaso, codigosolicitud,secuenciasolicitud, codigocups)"
-                ' This fails, and the whole report falls into the Catch, if two kept requests
-                ' share all eight key columns but differ in FechaSolicitud or Version.
+               "PK_" + NombreTabla + " PRIMARY KEY CLUSTERED (Empresa, empresaemisora, empresadestino, codigoproceso, codigopaso, codigosolicitud,secuenciasolicitud, codigocups, fechasolicitud, [version])"
+                ' The key holds every grouped column, FechaSolicitud and Version included, so
+                ' each kept request is unique.
                 cmd.ExecuteNonQuery()
                 ' Removes requests that are already activated: any process with a step-05 Fecha or
                 ' FechaActivacion, or C2 with a step-07 one, dated on or before @FechaFin.
@@ -269,8 +269,8 @@ Partial Public Class frmFormulariosOCSUM
                             da2.Fill(dtfechasolicitud)
                             ' Rows arrive sorted by Descripcion, and FechaUltimaLecturaFirme sorts
                             ' after FechaUltimaLectura. When both are present, the Firme value is
-                            ' written last and wins. If it falls outside the accepted years, it
-                            ' clears a valid plain reading too.
+                            ' written last and wins. If it falls outside the accepted years, the
+                            ' earlier plain reading is kept.
                             For Each rfechasolicitud As DataRow In dtfechasolicitud.Rows
                                 If Not IsDBNull(rfechasolicitud("Valor")) Then
                                     ' Text that VB cannot parse as a date under the current
@@ -278,12 +278,13 @@ Partial Public Class frmFormulariosOCSUM
                                     ' holds.
                                     If IsDate(rfechasolicitud("Valor")) Then
                                         If rfechasolicitud("Descripcion") = "FechaUltimaLectura" Or rfechasolicitud("Descripcion") = "FechaUltimaLecturaFirme" Then
+                                            Dim FechaLecturaPrevia As Object = rSolicitudes("FechaLectura")
                                             rSolicitudes("FechaLectura") = rfechasolicitud("Valor")
-                                            ' A year outside 1900–3000 is stored as null, so the
-                                            ' FechaLectura checks below treat the reading as
-                                            ' missing.
+                                            ' A year outside 1900–3000 restores the earlier value,
+                                            ' null when there was none, so the FechaLectura checks
+                                            ' below treat the reading as missing.
                                             If Year(CDate(rSolicitudes("FechaLectura"))) < 1900 Or Year(CDate(rSolicitudes("FechaLectura"))) > 3000 Then
-                                                rSolicitudes("FechaLectura") = DBNull.Value
+                                                rSolicitudes("FechaLectura") = FechaLecturaPrevia
                                             End If
                                         Else
                                             rSolicitudes("FechaAceptacion") = rfechasolicitud("Valor")
@@ -344,11 +345,10 @@ Partial Public Class frmFormulariosOCSUM
                                                 ' With no result row, DiasPlazo stays at its
                                                 ' previous value, normally the default of 15.
                                                 If dtPotencia.Rows.Count <> 0 Then
-                                                    ' The cut here is strictly below 15 kW, while
-                                                    ' TipoCliente in the final query puts exactly 15 kW
-                                                    ' in class 5. A 15 kW point therefore gets 31 days
-                                                    ' here but is grouped as class 5.
-                                                    If dtPotencia.Rows(0).Item("Potencia") < 15 Then
+                                                    ' The cut here includes exactly 15 kW, matching
+                                                    ' TipoCliente in the final query, which puts 15 kW
+                                                    ' in class 5.
+                                                    If dtPotencia.Rows(0).Item("Potencia") <= 15 Then
                                                         rSolicitudes("DiasPlazo") = 62
                                                     Else
                                                         rSolicitudes("DiasPlazo") = 31
@@ -380,8 +380,7 @@ Partial Public Class frmFormulariosOCSUM
                             End If
                         Else
                             ' The latest step is not 05, so the request is still open. TM is
-                            ' measured up to today's date, not up to @FechaFin, which means the
-                            ' same month yields different TM values depending on the run date.
+                            ' measured up to @FechaFin.
                             If cambiotd Then
                                 If Not IsDBNull(rSolicitudes.Item("FechaLectura")) Then
                                     Dim cmdPotencia As New SqlCommand("Select Abonados.codabonado,isnull(Abonados.pckw_ab,0) as Potencia  from " + NombreTabla + " inner join FicherosXMLControlSolicitud on " + NombreTabla + ".empresa=FicherosXMLControlSolicitud.empresa and " + NombreTabla + ".Empresaemisora=FicherosXMLControlSolicitud.empresaemisora and " + NombreTabla + ".empresadestino=FicherosXMLControlSolicitud.empresadestino and " + NombreTabla + ".codigoproceso=FicherosXMLControlSolicitud.codigoproceso and " + NombreTabla + ".codigopaso=FicherosXMLControlSolicitud.codigopaso and " _
@@ -403,26 +402,26 @@ Partial Public Class frmFormulariosOCSUM
                                     Dim dtPotencia As New DataTable
                                     da2.Fill(dtPotencia)
                                     If dtPotencia.Rows.Count <> 0 Then
-                                        If dtPotencia.Rows(0).Item("Potencia") < 15 Then
+                                        If dtPotencia.Rows(0).Item("Potencia") <= 15 Then
                                             rSolicitudes("DiasPlazo") = 62
                                         Else
                                             rSolicitudes("DiasPlazo") = 31
                                         End If
                                     End If
-                                    ' Now is formatted day first and parsed back through the
+                                    ' The cut-off is formatted day first and parsed back through the
                                     ' current culture, which drops the time so only whole days are
                                     ' compared.
-                                    rSolicitudes("TM") = Math.Abs(DateDiff("d", rSolicitudes.Item("FechaSolicitud"), Format(Now, "dd/MM/yyyy")))
+                                    rSolicitudes("TM") = Math.Abs(DateDiff("d", rSolicitudes.Item("FechaSolicitud"), Format(CDate(fechaFin), "dd/MM/yyyy")))
                                 ElseIf Not IsDBNull(rSolicitudes.Item("FechaSolicitud")) Then
-                                    rSolicitudes("TM") = Math.Abs(DateDiff("d", rSolicitudes.Item("FechaSolicitud"), Format(Now, "dd/MM/yyyy")))
+                                    rSolicitudes("TM") = Math.Abs(DateDiff("d", rSolicitudes.Item("FechaSolicitud"), Format(CDate(fechaFin), "dd/MM/yyyy")))
                                     rSolicitudes("DiasPlazo") = 15
                                 End If
                             Else
                                 If Not IsDBNull(rSolicitudes.Item("FechaSolicitud")) Then
-                                    ' Without Math.Abs, a request date after today gives a
+                                    ' Without Math.Abs, a request date after the cut-off gives a
                                     ' negative TM. DiasPlazo - TM is then positive, so the request
                                     ' lands in band 1.
-                                    rSolicitudes("TM") = DateDiff("d", rSolicitudes.Item("FechaSolicitud"), Format(Now, "dd/MM/yyyy"))
+                                    rSolicitudes("TM") = DateDiff("d", rSolicitudes.Item("FechaSolicitud"), Format(CDate(fechaFin), "dd/MM/yyyy"))
                                     rSolicitudes("DiasPlazo") = 15
                                 End If
                             End If
@@ -485,9 +484,8 @@ Partial Public Class frmFormulariosOCSUM
                 If dvPendientesActivacion.ToTable.Rows.Count = 0 Then
                     Continue For
                 End If
-                ' Only the first matching row is reported. Several rows can match when grouped
-                ' columns outside the filter differ, such as province name, retailer name or
-                ' tariff text.
+                ' Several rows can match when grouped columns outside the filter differ, such as
+                ' province name, retailer name or tariff text. Their totals are added up.
                 If dvPendientesActivacion.ToTable.Rows(0).Item("Retraso") = 1 Then
                     env.TipoRetraso = "00"
                 ElseIf dvPendientesActivacion.ToTable.Rows(0).Item("Retraso") = 2 Then
@@ -495,7 +493,7 @@ Partial Public Class frmFormulariosOCSUM
                 Else
                     env.TipoRetraso = "15"
                 End If
-                env.NumSolicitudesPdteActivacion = dvPendientesActivacion.ToTable.Rows(0).Item("TotalSolicitudes").ToString
+                env.NumSolicitudesPdteActivacion = dvPendientesActivacion.Table.Compute("Sum(TotalSolicitudes)", filtro).ToString
                 ' No incident count is derived, so it is always 0.
                 env.NumIncidencias = 0
                 MiMensaje.Add(env)
