@@ -44,44 +44,49 @@ Partial Public Class frmFormulariosOCSUM
     ''' <summary>
     ''' Accepted requests of the distributor's own table (TablaPropia) for one combination of the
     ''' seven keys, accepted between fechaIni and fechaFin and not rejected, with the same tipo
-    ''' filters as GetActivacionDirectas. The first matching band is returned, or an empty item.
+    ''' filters as GetActivacionDirectas. One item per delay band that has rows, or none.
     ''' </summary>
-    Function GetAceptadasDirectas(ByVal Provincia As String, ByVal Distribuidor As String, ByVal CEntrada As String, ByVal CSalida As String, ByVal TipoCambio As String, ByVal TipoPunto As String, ByVal Tarifa As String) As MensajeSolicitudesRealizadasDatosSolicitudesDetalleAceptadas
+    Function GetAceptadasDirectas(ByVal Provincia As String, ByVal Distribuidor As String, ByVal CEntrada As String, ByVal CSalida As String, ByVal TipoCambio As String, ByVal TipoPunto As String, ByVal Tarifa As String) As List(Of MensajeSolicitudesRealizadasDatosSolicitudesDetalleAceptadas)
+        Dim list As New List(Of MensajeSolicitudesRealizadasDatosSolicitudesDetalleAceptadas)
         Try
-            Dim fila As DataRow = FilaPropia("FechaAceptacion", "Rechazadas=0", Provincia, Distribuidor, CEntrada, CSalida, TipoCambio, TipoPunto, Tarifa)
-            If fila Is Nothing Then Return New MensajeSolicitudesRealizadasDatosSolicitudesDetalleAceptadas
-            Return DetalleAceptadas(fila("Retraso"), fila("Solicitudes"), fila("TM"))
+            For Each fila As DataRow In FilasPropia("FechaAceptacion", "Rechazadas=0", Provincia, Distribuidor, CEntrada, CSalida, TipoCambio, TipoPunto, Tarifa)
+                list.Add(DetalleAceptadas(fila("Retraso"), fila("Solicitudes"), fila("TM")))
+            Next
+            Return list
         Catch ex As Exception
             MessageBox.Show(ex.Message)
-            Return New MensajeSolicitudesRealizadasDatosSolicitudesDetalleAceptadas
+            Return New List(Of MensajeSolicitudesRealizadasDatosSolicitudesDetalleAceptadas)
         End Try
     End Function
 
     ''' <summary>
     ''' Rejected requests of TablaPropia for one combination of the seven keys, rejected between
-    ''' fechaIni and fechaFin. The first matching band is returned, or an empty item.
+    ''' fechaIni and fechaFin. One item per delay band that has rows, or none.
     ''' </summary>
-    Function GetRechazadasDirectas(ByVal Provincia As String, ByVal Distribuidor As String, ByVal CEntrada As String, ByVal CSalida As String, ByVal TipoCambio As String, ByVal TipoPunto As String, ByVal Tarifa As String) As MensajeSolicitudesRealizadasDatosSolicitudesDetalleRechazadas
+    Function GetRechazadasDirectas(ByVal Provincia As String, ByVal Distribuidor As String, ByVal CEntrada As String, ByVal CSalida As String, ByVal TipoCambio As String, ByVal TipoPunto As String, ByVal Tarifa As String) As List(Of MensajeSolicitudesRealizadasDatosSolicitudesDetalleRechazadas)
+        Dim list As New List(Of MensajeSolicitudesRealizadasDatosSolicitudesDetalleRechazadas)
         Try
-            Dim fila As DataRow = FilaPropia("FechaRechazo", "Rechazadas<>0", Provincia, Distribuidor, CEntrada, CSalida, TipoCambio, TipoPunto, Tarifa)
-            Dim item As New MensajeSolicitudesRealizadasDatosSolicitudesDetalleRechazadas
-            If fila Is Nothing Then Return item
-            item.TipoRetraso = TipoRetraso(fila("Retraso"))
-            item.TMSolicitudesRechazadas = TMBanda(fila("Retraso"), fila("Solicitudes"), fila("TM"))
-            item.NumSolicitudesRechazadas = fila("Solicitudes").ToString
-            Return item
+            For Each fila As DataRow In FilasPropia("FechaRechazo", "Rechazadas<>0", Provincia, Distribuidor, CEntrada, CSalida, TipoCambio, TipoPunto, Tarifa)
+                Dim item As New MensajeSolicitudesRealizadasDatosSolicitudesDetalleRechazadas
+                item.TipoRetraso = TipoRetraso(fila("Retraso"))
+                item.TMSolicitudesRechazadas = TMBanda(fila("Retraso"), fila("Solicitudes"), fila("TM"))
+                item.NumSolicitudesRechazadas = fila("Solicitudes").ToString
+                list.Add(item)
+            Next
+            Return list
         Catch ex As Exception
             MessageBox.Show(ex.Message)
-            Return New MensajeSolicitudesRealizadasDatosSolicitudesDetalleRechazadas
+            Return New List(Of MensajeSolicitudesRealizadasDatosSolicitudesDetalleRechazadas)
         End Try
     End Function
 
     ''' <summary>
     ''' Groups TablaPropia by the seven keys and the delay band of the days from fechasolicitud to
     ''' the given date column (up to 5 days band 1, up to 15 band 2, else band 3), for rows whose
-    ''' date falls between fechaIni and fechaFin, and returns the first row of the combination.
+    ''' date falls between fechaIni and fechaFin, and returns the combination's rows, one per band,
+    ''' in band order.
     ''' </summary>
-    Private Function FilaPropia(ByVal columnaFecha As String, ByVal condicion As String, ByVal Provincia As String, ByVal Distribuidor As String, ByVal CEntrada As String, ByVal CSalida As String, ByVal TipoCambio As String, ByVal TipoPunto As String, ByVal Tarifa As String) As DataRow
+    Private Function FilasPropia(ByVal columnaFecha As String, ByVal condicion As String, ByVal Provincia As String, ByVal Distribuidor As String, ByVal CEntrada As String, ByVal CSalida As String, ByVal TipoCambio As String, ByVal TipoPunto As String, ByVal Tarifa As String) As DataRow()
         Dim dias As String = "datediff(D,fechasolicitud," & columnaFecha & ")"
         Dim banda As String = "(case when " & dias & " <= 5 then 1 else (case when " & dias & " <= 15 then 2 else 3 end) end)"
         Dim filtroTipo As String = ""
@@ -107,8 +112,7 @@ Partial Public Class frmFormulariosOCSUM
         Dim tabla As New DataTable
         Dim adaptador As New SqlDataAdapter(Comando)
         adaptador.Fill(tabla)
-        If tabla.Rows.Count = 0 Then Return Nothing
-        Return tabla.Rows(0)
+        Return tabla.Select("", "Retraso")
     End Function
 
     Private Function DetalleAceptadas(ByVal retraso As Object, ByVal total As Object, ByVal tm As Object) As MensajeSolicitudesRealizadasDatosSolicitudesDetalleAceptadas

@@ -16,7 +16,8 @@ Partial Public Class frmFormulariosOCSUM
     Inherits System.Windows.Forms.Form
 
 
-    Function GetActivacionDirectas(ByVal Provincia As String, ByVal Distribuidor As String, ByVal CEntrada As String, ByVal CSalida As String, ByVal TipoCambio As String, ByVal TipoPunto As String, ByVal Tarifa As String) As MensajeSolicitudesRealizadasDatosSolicitudesDetalleActivadas
+    Function GetActivacionDirectas(ByVal Provincia As String, ByVal Distribuidor As String, ByVal CEntrada As String, ByVal CSalida As String, ByVal TipoCambio As String, ByVal TipoPunto As String, ByVal Tarifa As String) As List(Of MensajeSolicitudesRealizadasDatosSolicitudesDetalleActivadas)
+        GetActivacionDirectas = New List(Of MensajeSolicitudesRealizadasDatosSolicitudesDetalleActivadas)
         Try
             Dim Comando As SqlCommand
             ' The three queries differ only in the tipo filter. With both flags set there is no
@@ -46,54 +47,47 @@ Partial Public Class frmFormulariosOCSUM
             Dim ElFiltro As String
             ' The filter must match all seven keys exactly as they are stored in the query result.
             ElFiltro = "Provincia = '" & Provincia & "' and Distribuidor = '" & Distribuidor & "' and CEntrada = '" & CEntrada & "' and CSalida='" & CSalida & "' and TipoCambio = '" & TipoCambio & "' and TipoPunto = '" & TipoPunto & "' and Tarifa = '" & Tarifa & "' "
-            dvActivadas.RowFilter = ElFiltro
-            ' With no matching rows, an object with default values is returned.
-            If dvActivadas.ToTable.Rows.Count = 0 Then
-                GetActivacionDirectas = New MensajeSolicitudesRealizadasDatosSolicitudesDetalleActivadas
-                Exit Function
+            ' One entry per delay band that has rows, in band order, with the band's rows added
+            ' up: Retraso 1 gives "00", 2 gives "05" and any other value "15". No match gives no
+            ' entry.
+            For x As Integer = 1 To 3
+                dvActivadas.RowFilter = ElFiltro & " and " & If(x < 3, "Retraso=" & x, "Retraso<>1 and Retraso<>2")
+                If dvActivadas.Count = 0 Then Continue For
+                Dim Detalle As New MensajeSolicitudesRealizadasDatosSolicitudesDetalleActivadas
+                Detalle.TipoRetraso = TipoRetraso(x)
+                Dim Salientes = Datatable.Compute("Sum(Salientes)", dvActivadas.RowFilter)
 
-            End If
-            GetActivacionDirectas = New MensajeSolicitudesRealizadasDatosSolicitudesDetalleActivadas
+                If Salientes <> 0 Then
+                    If x = 1 Then
+                        Detalle.TMActivacion = 0
+                    Else
+                        ' Average days is the absolute TMRetraso sum divided by Salientes, passed to
+                        ' RoundSys with 0 decimals. For example, 47 over 5 requests is 9.4 before
+                        ' rounding.
+                        Detalle.TMActivacion = RoundSys(Math.Abs(Datatable.Compute("Sum(TMRetraso)", dvActivadas.RowFilter)) / Salientes, 0)
 
-            ' Only the first row that passes the filter is read. Any other band rows for the same
-            ' combination do not reach the result.
-            If dvActivadas.ToTable.Rows(0).Item("Retraso") = 1 Then
-                GetActivacionDirectas.TipoRetraso = "00"
-            ElseIf dvActivadas.ToTable.Rows(0).Item("Retraso") = 2 Then
-                GetActivacionDirectas.TipoRetraso = "05"
-            Else
-                GetActivacionDirectas.TipoRetraso = "15"
-            End If
-
-            If dvActivadas.ToTable.Rows(0).Item("Salientes") <> 0 Then
-                If dvActivadas.ToTable.Rows(0).Item("Retraso") = 1 Then
-                    GetActivacionDirectas.TMActivacion = 0
-                Else
-                    ' Average days is the absolute TMRetraso sum divided by Salientes, passed to
-                    ' RoundSys with 0 decimals. For example, 47 over 5 requests is 9.4 before
-                    ' rounding.
-                    GetActivacionDirectas.TMActivacion = RoundSys(Math.Abs(dvActivadas.ToTable.Rows(0).Item("TMRetraso")) / dvActivadas.ToTable.Rows(0).Item("Salientes"), 0)
-
-                    ' Keeps the average consistent with its band. A band 2 average above 15 is
-                    ' capped at 15, and a band 3 average of 15 or less is raised to 16. For
-                    ' example, band 3 with TMRetraso 70 over 5 requests gives 14, which is
-                    ' reported as 16.
-                    If dvActivadas.ToTable.Rows(0).Item("Retraso") = 2 And GetActivacionDirectas.TMActivacion > 15 Then
-                        GetActivacionDirectas.TMActivacion = 15
-                    ElseIf dvActivadas.ToTable.Rows(0).Item("Retraso") = 3 And GetActivacionDirectas.TMActivacion <= 15 Then
-                        GetActivacionDirectas.TMActivacion = 16
+                        ' Keeps the average consistent with its band. A band 2 average above 15 is
+                        ' capped at 15, and a band 3 average of 15 or less is raised to 16. For
+                        ' example, band 3 with TMRetraso 70 over 5 requests gives 14, which is
+                        ' reported as 16.
+                        If x = 2 And Detalle.TMActivacion > 15 Then
+                            Detalle.TMActivacion = 15
+                        ElseIf x = 3 And Detalle.TMActivacion <= 15 Then
+                            Detalle.TMActivacion = 16
+                        End If
                     End If
+                Else
+                    Detalle.TMActivacion = 0
                 End If
-            Else
-                GetActivacionDirectas.TMActivacion = 0
-            End If
-            GetActivacionDirectas.NumSolicitudesActivadas = dvActivadas.ToTable.Rows(0).Item("Salientes").ToString
-            GetActivacionDirectas.NumIncidencias = 0
+                Detalle.NumSolicitudesActivadas = Salientes.ToString
+                Detalle.NumIncidencias = 0
+                GetActivacionDirectas.Add(Detalle)
+            Next
 
         Catch ex As Exception
-            ' Errors show a message and return the same empty object as the no-data case.
+            ' Errors show a message and return no entry, as the no-data case.
             MessageBox.Show(ex.Message)
-            GetActivacionDirectas = New MensajeSolicitudesRealizadasDatosSolicitudesDetalleActivadas
+            GetActivacionDirectas = New List(Of MensajeSolicitudesRealizadasDatosSolicitudesDetalleActivadas)
         End Try
     End Function
 

@@ -408,47 +408,26 @@ Partial Public Class frmFormulariosOCSUM
 
                     datosSolicitudes.NumImpagados = rwDatos.Item("Impagados").ToString
 
+                    ' Each direct lookup returns one item per delay band with data, or none, so a
+                    ' section with no data stays empty.
                     If Datos.tipoFichero.Contains("2") Then
-                        Dim item = getPendientesDirectas(rwDatos.Item("Provincia"), rwDatos.Item("Distribuidor"), rwDatos.Item("CEntrada"), rwDatos.Item("CSalida"), rwDatos.Item("TipoCambio"), rwDatos.Item("TipoPunto"), rwDatos.Item("Tarifa"))
-                        ' Each direct lookup returns a single item. The list is created only when
-                        ' its count is not null, so a section with no data is left as Nothing.
-                        If Not IsNothing(item.NumSolicitudesPendientes) Then
-                            datosSolicitudes.DetallePendientesRespuesta = New List(Of MensajeSolicitudesRealizadasDatosSolicitudesDetallePendientesRespuesta)
-                            datosSolicitudes.DetallePendientesRespuesta.Add(item)
-                        End If
-
+                        datosSolicitudes.DetallePendientesRespuesta = getPendientesDirectas(rwDatos.Item("Provincia"), rwDatos.Item("Distribuidor"), rwDatos.Item("CEntrada"), rwDatos.Item("CSalida"), rwDatos.Item("TipoCambio"), rwDatos.Item("TipoPunto"), rwDatos.Item("Tarifa"))
                     End If
 
                     If Datos.tipoFichero.Contains("3") Then
-                        Dim item = GetAceptadasDirectas(rwDatos.Item("Provincia"), rwDatos.Item("Distribuidor"), rwDatos.Item("CEntrada"), rwDatos.Item("CSalida"), rwDatos.Item("TipoCambio"), rwDatos.Item("TipoPunto"), rwDatos.Item("Tarifa"))
-                        If Not IsNothing(item.NumSolicitudesAceptadas) Then
-                            datosSolicitudes.DetalleAceptadas = New List(Of MensajeSolicitudesRealizadasDatosSolicitudesDetalleAceptadas)
-                            datosSolicitudes.DetalleAceptadas.Add(item)
-                        End If
+                        datosSolicitudes.DetalleAceptadas = GetAceptadasDirectas(rwDatos.Item("Provincia"), rwDatos.Item("Distribuidor"), rwDatos.Item("CEntrada"), rwDatos.Item("CSalida"), rwDatos.Item("TipoCambio"), rwDatos.Item("TipoPunto"), rwDatos.Item("Tarifa"))
                     End If
 
                     If Datos.tipoFichero.Contains("4") Then
-                        Dim item = GetRechazadasDirectas(rwDatos.Item("Provincia"), rwDatos.Item("Distribuidor"), rwDatos.Item("CEntrada"), rwDatos.Item("CSalida"), rwDatos.Item("TipoCambio"), rwDatos.Item("TipoPunto"), rwDatos.Item("Tarifa"))
-                        If Not IsNothing(item.NumSolicitudesRechazadas) Then
-                            datosSolicitudes.DetalleRechazadas = New List(Of MensajeSolicitudesRealizadasDatosSolicitudesDetalleRechazadas)
-                            datosSolicitudes.DetalleRechazadas.Add(item)
-                        End If
+                        datosSolicitudes.DetalleRechazadas = GetRechazadasDirectas(rwDatos.Item("Provincia"), rwDatos.Item("Distribuidor"), rwDatos.Item("CEntrada"), rwDatos.Item("CSalida"), rwDatos.Item("TipoCambio"), rwDatos.Item("TipoPunto"), rwDatos.Item("Tarifa"))
                     End If
 
                     If Datos.tipoFichero.Contains("5") Then
-                        Dim item = GetPendienteActivacionDirectas(rwDatos.Item("Provincia"), rwDatos.Item("Distribuidor"), rwDatos.Item("CEntrada"), rwDatos.Item("CSalida"), rwDatos.Item("TipoCambio"), rwDatos.Item("TipoPunto"), rwDatos.Item("Tarifa"))
-                        If Not IsNothing(item.NumSolicitudesPdteActivacion) Then
-                            datosSolicitudes.DetallePdteActivacion = New List(Of MensajeSolicitudesRealizadasDatosSolicitudesDetallePdteActivacion)
-                            datosSolicitudes.DetallePdteActivacion.Add(item)
-                        End If
+                        datosSolicitudes.DetallePdteActivacion = GetPendienteActivacionDirectas(rwDatos.Item("Provincia"), rwDatos.Item("Distribuidor"), rwDatos.Item("CEntrada"), rwDatos.Item("CSalida"), rwDatos.Item("TipoCambio"), rwDatos.Item("TipoPunto"), rwDatos.Item("Tarifa"))
                     End If
 
                     If Datos.tipoFichero.Contains("6") Then
-                        Dim item = GetActivacionDirectas(rwDatos.Item("Provincia"), rwDatos.Item("Distribuidor"), rwDatos.Item("CEntrada"), rwDatos.Item("CSalida"), rwDatos.Item("TipoCambio"), rwDatos.Item("TipoPunto"), rwDatos.Item("Tarifa"))
-                        If Not IsNothing(item.NumSolicitudesActivadas) Then
-                            datosSolicitudes.DetalleActivadas = New List(Of MensajeSolicitudesRealizadasDatosSolicitudesDetalleActivadas)
-                            datosSolicitudes.DetalleActivadas.Add(item)
-                        End If
+                        datosSolicitudes.DetalleActivadas = GetActivacionDirectas(rwDatos.Item("Provincia"), rwDatos.Item("Distribuidor"), rwDatos.Item("CEntrada"), rwDatos.Item("CSalida"), rwDatos.Item("TipoCambio"), rwDatos.Item("TipoPunto"), rwDatos.Item("Tarifa"))
                     End If
                     mensaje.SolicitudesRealizadas.Add(datosSolicitudes)
 

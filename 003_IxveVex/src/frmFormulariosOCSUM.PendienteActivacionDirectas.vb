@@ -6,7 +6,8 @@ Imports SybeVio
 
 Partial Public Class frmFormulariosOCSUM
 
-    Function GetPendienteActivacionDirectas(ByVal Provincia As String, ByVal Distribuidor As String, ByVal CEntrada As String, ByVal CSalida As String, ByVal TipoCambio As String, ByVal TipoPunto As String, ByVal Tarifa As String) As IxveVex.MensajeSolicitudesRealizadasDatosSolicitudesDetallePdteActivacion
+    Function GetPendienteActivacionDirectas(ByVal Provincia As String, ByVal Distribuidor As String, ByVal CEntrada As String, ByVal CSalida As String, ByVal TipoCambio As String, ByVal TipoPunto As String, ByVal Tarifa As String) As List(Of IxveVex.MensajeSolicitudesRealizadasDatosSolicitudesDetallePdteActivacion)
+        Dim lista As New List(Of IxveVex.MensajeSolicitudesRealizadasDatosSolicitudesDetallePdteActivacion)
         Try
 
             Dim consulta As SqlCommand
@@ -26,36 +27,30 @@ Partial Public Class frmFormulariosOCSUM
             Dim da As New SqlDataAdapter(consulta)
             Dim ds As New DataTable
             da.Fill(ds)
-            dvPendientesActivacion = New DataView(ds)
+            ' A view of its own, kept apart from the one GetPendienteActivacion keeps in
+            ' dvPendientesActivacion.
+            Dim dvPendientesActivacion As New DataView(ds)
             ' Exact match on all seven values, so an empty argument matches only rows whose column
             ' is empty.
             Dim filtro As String = "Provincia = '" & Provincia & "' and Distribuidor = '" & Distribuidor & "' and CEntrada = '" & CEntrada & "' and CSalida='" & CSalida & "' and TipoCambio = '" & TipoCambio & "' and TipoPunto = '" & TipoPunto & "' and Tarifa = '" & Tarifa & "' "
-            dvPendientesActivacion.RowFilter = filtro
-            If dvPendientesActivacion.ToTable.Rows.Count = 0 Then
-                ' No match returns a message with default field values.
-                Return New IxveVex.MensajeSolicitudesRealizadasDatosSolicitudesDetallePdteActivacion
-            Else
+            ' Rows are also grouped by RetrasoActivadas: one entry per delay band that has rows, in
+            ' band order, with the band's rows added up. Retraso 1 gives "00", 2 gives "05", and
+            ' any other value gives "15". No match gives no entry.
+            For x As Integer = 1 To 3
+                dvPendientesActivacion.RowFilter = filtro & " and " & If(x < 3, "Retraso=" & x, "Retraso<>1 and Retraso<>2")
+                If dvPendientesActivacion.Count = 0 Then Continue For
                 Dim mPend As New IxveVex.MensajeSolicitudesRealizadasDatosSolicitudesDetallePdteActivacion
-                ' Rows are also grouped by RetrasoActivadas, so one filter match can give several
-                ' rows; only the first is read.
-                If dvPendientesActivacion.ToTable.Rows(0)("Retraso") = 1 Then
-                    ' Retraso 1 gives "00", 2 gives "05", and any other value gives "15".
-                    mPend.TipoRetraso = "00"
-                ElseIf dvPendientesActivacion.ToTable.Rows(0)("Retraso") = 2 Then
-                    mPend.TipoRetraso = "05"
-                Else
-                    mPend.TipoRetraso = "15"
-                End If
-                mPend.NumSolicitudesPdteActivacion = dvPendientesActivacion.ToTable.Rows(0)("PdteActivacion").ToString
+                mPend.TipoRetraso = TipoRetraso(x)
+                mPend.NumSolicitudesPdteActivacion = ds.Compute("Sum(PdteActivacion)", dvPendientesActivacion.RowFilter).ToString
                 ' Incidents are always reported as 0 here.
                 mPend.NumIncidencias = 0
-                Return mPend
-            End If
+                lista.Add(mPend)
+            Next
         Catch ex As Exception
-            ' Any error is shown to the user, and a default message is returned so the caller gets
-            ' a value either way.
+            ' Any error is shown to the user, and no entry is returned.
             MessageBox.Show(ex.Message)
-            Return New IxveVex.MensajeSolicitudesRealizadasDatosSolicitudesDetallePdteActivacion
+            lista = New List(Of IxveVex.MensajeSolicitudesRealizadasDatosSolicitudesDetallePdteActivacion)
         End Try
+        Return lista
     End Function
 End Class

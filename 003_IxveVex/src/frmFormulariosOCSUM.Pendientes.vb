@@ -155,11 +155,12 @@ Partial Public Class frmFormulariosOCSUM
     End Function
 
     ''' <summary>
-    ''' Returns the pending total from Datos.TablaPropia for one combination of province,
-    ''' distributor, incoming and outgoing retailer, change type, point type and tariff.
+    ''' Returns the pending totals from Datos.TablaPropia for one combination of province,
+    ''' distributor, incoming and outgoing retailer, change type, point type and tariff, one
+    ''' per delay band that has rows.
     ''' </summary>
-    Function getPendientesDirectas(ByVal Provincia As String, ByVal Distribuidor As String, ByVal CEntrada As String, ByVal CSalida As String, ByVal TipoCambio As String, ByVal TipoPunto As String, ByVal Tarifa As String) As MensajeSolicitudesRealizadasDatosSolicitudesDetallePendientesRespuesta
-
+    Function getPendientesDirectas(ByVal Provincia As String, ByVal Distribuidor As String, ByVal CEntrada As String, ByVal CSalida As String, ByVal TipoCambio As String, ByVal TipoPunto As String, ByVal Tarifa As String) As List(Of MensajeSolicitudesRealizadasDatosSolicitudesDetallePendientesRespuesta)
+        Dim lista As New List(Of MensajeSolicitudesRealizadasDatosSolicitudesDetallePendientesRespuesta)
         Try
             ' Requests without FechaAceptacion have their waiting time measured up to this moment.
             ' The same value is used in every band expression so that the select list and the
@@ -205,34 +206,25 @@ Partial Public Class frmFormulariosOCSUM
 
             Dim Filtro As String
 
-            ' Retraso is not part of the filter. When rows for several delay bands match, only the
-            ' first row's band and total are returned.
+            ' Each delay band with rows gives one entry, in band order, with the band's rows added
+            ' up. No match gives no entry.
             Filtro = "Provincia = '" & Provincia & "' and Distribuidor = '" & Distribuidor & "' and CEntrada = '" & CEntrada & "' and CSalida='" & CSalida & "' and TipoCambio = '" & TipoCambio & "' and TipoPunto = '" & TipoPunto & "' and Tarifa = '" & Tarifa & "' "
 
-            dvPendientes.RowFilter = Filtro
-            ' No match returns a default-constructed response, the same result as an exception.
-            If dvPendientes.ToTable.Rows.Count = 0 Then
-                Return New MensajeSolicitudesRealizadasDatosSolicitudesDetallePendientesRespuesta
-
-            Else
+            For x As Integer = 1 To 3
+                dvPendientes.RowFilter = Filtro & " and Retraso=" & x
+                If dvPendientes.Count = 0 Then Continue For
                 Dim SS As New MensajeSolicitudesRealizadasDatosSolicitudesDetallePendientesRespuesta
-                If dvPendientes.ToTable.Rows(0).Item("Retraso") = 1 Then
-                    SS.TipoRetraso = "00"
-                ElseIf dvPendientes.ToTable.Rows(0).Item("Retraso") = 2 Then
-                    SS.TipoRetraso = "05"
-                Else
-                    SS.TipoRetraso = "15"
-                End If
-                SS.NumSolicitudesPendientes = dvPendientes.ToTable.Rows(0).Item("PdteRespuesta").ToString
-                Return SS
-            End If
+                SS.TipoRetraso = TipoRetraso(x)
+                SS.NumSolicitudesPendientes = Sol.Compute("Sum(PdteRespuesta)", dvPendientes.RowFilter).ToString
+                lista.Add(SS)
+            Next
 
         Catch ex As Exception
             MessageBox.Show(ex.Message)
-            Return New MensajeSolicitudesRealizadasDatosSolicitudesDetallePendientesRespuesta
+            lista = New List(Of MensajeSolicitudesRealizadasDatosSolicitudesDetallePendientesRespuesta)
 
         End Try
-
+        Return lista
     End Function
 
 
