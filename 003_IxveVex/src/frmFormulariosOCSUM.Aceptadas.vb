@@ -28,8 +28,8 @@ Partial Public Class frmFormulariosOCSUM
             For Retraso As Integer = 1 To 3
                 dvAceptadas.RowFilter = "ProvinciaSum = '" & Provincia & "' and Entidad = '" & Distribuidor & "' and EmpresaEmisora = '" & ComerEntrante & "' and CodigoProceso = '" & TipoCambio & "' and TipoCliente = '" & TipoPunto & "' and TarifaXML = '" & Tarifa & "' and retraso=" & Retraso & " "
                 If dvAceptadas.Count = 0 Then Continue For
-                Dim fila As DataRowView = dvAceptadas(0)
-                list.Add(DetalleAceptadas(fila("Retraso"), fila("TotalSolicitudes"), fila("TM")))
+                ' Rows that differ only in names or tariff texts outside the filter are added up.
+                list.Add(DetalleAceptadas(Retraso, dvAceptadas.Table.Compute("Sum(TotalSolicitudes)", dvAceptadas.RowFilter), dvAceptadas.Table.Compute("Sum(TM)", dvAceptadas.RowFilter)))
             Next
             If Not (list.Any()) Then
                 list.Add(New MensajeSolicitudesRealizadasDatosSolicitudesDetalleAceptadas)

@@ -60,7 +60,7 @@ Partial Public Class frmFormulariosOCSUM
 
                 comandomio.ExecuteNonQuery()
 
-                comandomio.CommandText = "ALTER TABLE " & tabla & " ADD CONSTRAINT PK_" & tabla & " PRIMARY KEY CLUSTERED (Empresa, empresaemisora, empresadestino, codigoproceso, codigopaso, codigosolicitud,secuenciasolicitud, codigocups)"
+                comandomio.CommandText = "ALTER TABLE " & tabla & " ADD CONSTRAINT PK_" & tabla & " PRIMARY KEY CLUSTERED (Empresa, empresaemisora, empresadestino, codigoproceso, codigopaso, codigosolicitud,secuenciasolicitud, codigocups, fechasolicitud, [version])"
                 comandomio.ExecuteNonQuery()
 
                 comandomio.CommandText = "Alter table " & tabla & " add FechaAceptacion datetime"
@@ -144,9 +144,10 @@ Partial Public Class frmFormulariosOCSUM
                                 If Not IsDBNull(row8("Valor")) Then
                                     If IsDate(row8("Valor")) Then
                                         If row8("Descripcion") = "FechaUltimaLectura" Or row8("Descripcion") = "FechaUltimaLecturaFirme" Then
+                                            Dim FechaLecturaPrevia As Object = rowActivadas("FechaLectura")
                                             rowActivadas("FechaLectura") = row8("Valor")
                                             If Year(CDate(rowActivadas("FechaLectura"))) < 1900 Or Year(CDate(rowActivadas("FechaLectura"))) > 3000 Then
-                                                rowActivadas("FechaLectura") = DBNull.Value
+                                                rowActivadas("FechaLectura") = FechaLecturaPrevia
                                             End If
                                         Else
                                             rowActivadas("FechaAceptacion") = row8("Valor")
@@ -183,7 +184,7 @@ Partial Public Class frmFormulariosOCSUM
                                             dataAdapterMio.Fill(tablaMio3)
 
                                             If tablaMio3.Rows.Count <> 0 Then
-                                                If tablaMio3.Rows(0)("Potencia") < 15 Then
+                                                If tablaMio3.Rows(0)("Potencia") <= 15 Then
                                                     rowActivadas("DiasPlazo") = 62
                                                 Else
                                                     rowActivadas("DiasPlazo") = 31
@@ -252,6 +253,13 @@ Partial Public Class frmFormulariosOCSUM
                     Continue For
                 End If
 
+                Dim totalSolicitudes As Integer = 0
+                Dim totalTMRetraso As Double = 0
+                For Each filaActivada As DataRowView In dvActivadas
+                    totalSolicitudes += Convert.ToInt32(filaActivada("TotalSolicitudes"))
+                    totalTMRetraso += Convert.ToDouble(filaActivada("TMRetraso"))
+                Next
+
                 If dvActivadas.ToTable.Rows(0)("Retraso") = 1 Then
                     rowDatosSolicitudesDetalle.TipoRetraso = "00"
                 ElseIf dvActivadas.ToTable.Rows(0)("Retraso") = 2 Then
@@ -259,12 +267,12 @@ Partial Public Class frmFormulariosOCSUM
                 Else
                     rowDatosSolicitudesDetalle.TipoRetraso = "15"
                 End If
-                If dvActivadas.ToTable.Rows(0)("TotalSolicitudes") <> 0 Then
+                If totalSolicitudes <> 0 Then
 
                     If dvActivadas.ToTable.Rows(0)("Retraso") = 1 Then
                         rowDatosSolicitudesDetalle.TMActivacion = 0
                     Else
-                        rowDatosSolicitudesDetalle.TMActivacion = RoundSys(Math.Abs(dvActivadas.ToTable.Rows(0)("TMRetraso")) / dvActivadas.ToTable.Rows(0)("TotalSolicitudes"), 0)
+                        rowDatosSolicitudesDetalle.TMActivacion = RoundSys(Math.Abs(totalTMRetraso) / totalSolicitudes, 0)
                         If dvActivadas.ToTable.Rows(0)("Retraso") = 2 And rowDatosSolicitudesDetalle.TMActivacion > 15 Then
                             rowDatosSolicitudesDetalle.TMActivacion = 15
                         ElseIf dvActivadas.ToTable.Rows(0)("Retraso") = 3 And rowDatosSolicitudesDetalle.TMActivacion <= 15 Then
@@ -275,7 +283,7 @@ Partial Public Class frmFormulariosOCSUM
                     rowDatosSolicitudesDetalle.TMActivacion = 0
                 End If
 
-                rowDatosSolicitudesDetalle.NumSolicitudesActivadas = dvActivadas.ToTable.Rows(0)("TotalSolicitudes").ToString
+                rowDatosSolicitudesDetalle.NumSolicitudesActivadas = totalSolicitudes.ToString
                 rowDatosSolicitudesDetalle.NumIncidencias = 0
 
                 lista.Add(rowDatosSolicitudesDetalle)
