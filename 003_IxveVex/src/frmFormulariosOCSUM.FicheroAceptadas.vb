@@ -41,8 +41,9 @@ Partial Public Class frmFormulariosOCSUM
             DataAdapter.Fill(Datatable)
 
 
-            ' The query runs again on every call, and this shared view is replaced each time.
-            dvActivadas = New DataView(Datatable)
+            ' The query runs again on every call, into a view of its own, kept apart from the one
+            ' GetActivacion keeps in dvActivadas.
+            Dim dvActivadas As New DataView(Datatable)
 
             Dim ElFiltro As String
             ' The filter must match all seven keys exactly as they are stored in the query result.
@@ -172,11 +173,12 @@ Partial Public Class frmFormulariosOCSUM
             Dim filename As String = AppPath(True) & "FicherosOCSUM\" & NombreFichero & ".xml"
             ' An existing file with the same name is overwritten. The FicherosOCSUM folder must
             ' already exist under the application path.
-            Dim writer As New StreamWriter(filename)
+            Using writer As New StreamWriter(filename)
             Dim serializer As New  _
             XmlSerializer(Mensaje.GetType)
             serializer.Serialize(writer, Mensaje)
             writer.Close()
+            End Using
 
             Exit Sub
         Catch ex As Exception

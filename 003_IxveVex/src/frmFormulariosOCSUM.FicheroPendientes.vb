@@ -52,10 +52,10 @@ Partial Public Class frmFormulariosOCSUM
             ' The reader must release the file before it is reopened for writing below.
             sr.Close()
             ' Passing False truncates the file, so only the edited text remains.
-            Dim sw As StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(fichero, False)
+            Using sw As StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(fichero, False)
             sw.Flush()
             sw.Write(txt)
-            sw.Close()
+            End Using
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
         End Try
@@ -245,11 +245,11 @@ Partial Public Class frmFormulariosOCSUM
             ' under FicherosOCSUM in the application path.
             Dim ficheroXML1 As String = "SI_" + Entidad + "_E_" + Date.Parse(fechaFin).ToString("yyyyMM") + "_PendientesRespuesta"
             ficheroXML = AppPath(True) + "FicherosOCSUM\" + ficheroXML1 + ".xml"
-            Dim myWriter1 As StreamWriter = New StreamWriter(ficheroXML)
+            Using myWriter1 As StreamWriter = New StreamWriter(ficheroXML)
             xmlSerializer = New XmlSerializer(Solicitudes.GetType)
 
             xmlSerializer.Serialize(myWriter1, Solicitudes)
-            myWriter1.Close()
+            End Using
 
         Catch ex As Exception
             MessageBox.Show(ex.Message)
