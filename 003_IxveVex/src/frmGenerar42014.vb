@@ -295,7 +295,7 @@ L0:
                                 rowrecibo1.Item("reactiva") = DBNull.Value
                             End If
 
-                            rowrecibo1.Item("año") = "2014"
+                            rowrecibo1.Item("año") = Now.Year - 1
 
                             Tabla1.Rows.Add(rowrecibo1)
                         End If
@@ -308,7 +308,7 @@ L0:
 
             ' Each output file goes to the application folder and is overwritten. Its name uses
             ' the distributor code and the current year.
-            Dim sw1 As New StreamWriter(AppPath(True) & "\CIR4_2014_1_" & CodigoDistribuidora & "_" & Now.Year & ".txt", False)
+            Using sw1 As New StreamWriter(AppPath(True) & "\CIR4_2014_1_" & CodigoDistribuidora & "_" & Now.Year & ".txt", False)
 
             ' Every field is followed by ";", including the last field on each line. Empty values
             ' are written as NULL.
@@ -337,7 +337,8 @@ L0:
                 sw1.Write(IIf(row1.Item("municipio").ToString <> "", row1.Item("municipio").ToString, "NULL") & ";")
                 sw1.Write(IIf(row1.Item("provincia").ToString <> "", row1.Item("provincia").ToString, "NULL") & ";")
                 sw1.Write(IIf(row1.Item("conexion").ToString <> "", row1.Item("conexion").ToString, "NULL") & ";")
-                If row1.Item("tension").ToString <> "" Then
+                Dim tensionNum As Double
+                If Double.TryParse(row1.Item("tension").ToString, tensionNum) Then
                     sw1.Write(IIf(row1.Item("tension").ToString <> "", Format(Double.Parse(row1.Item("tension")), "0.000").Replace(",", "."), "NULL") & ";")
                 Else
                     sw1.Write("NULL;")
@@ -372,6 +373,7 @@ L0:
             Next
 
             sw1.Close()
+            End Using
 
             MessageBox.Show("Formulario 1 - Fichero creado correctamente", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
         Catch ex As Exception
@@ -475,7 +477,7 @@ L0:
                     rowrecibo1.Item("cambio") = "0"
                 End If
 
-                rowrecibo1.Item("año") = "2014"
+                rowrecibo1.Item("año") = Now.Year - 1
 
                 Tabla1.Rows.Add(rowrecibo1)
             Next
@@ -575,12 +577,12 @@ L0:
                 rowrecibo1.Item("salidasMaximas") = row.Item("NumeroSalidas")
                 rowrecibo1.Item("COD_DIS") = CodigoDistribuidora
                 rowrecibo1.Item("porcentaje") = row.Item("Propiedad")
-                rowrecibo1.Item("año") = "2014"
+                rowrecibo1.Item("año") = Now.Year - 1
 
                 Tabla1.Rows.Add(rowrecibo1)
             Next
 
-            Dim sw1 As New StreamWriter(AppPath(True) & "\CIR4_2014_11_" & CodigoDistribuidora & "_" & Now.Year & ".txt", False)
+            Using sw1 As New StreamWriter(AppPath(True) & "\CIR4_2014_11_" & CodigoDistribuidora & "_" & Now.Year & ".txt", False)
 
             For Each row1 As DataRow In Tabla1.Rows
                 sw1.Write(IIf(row1.Item("nudo").ToString <> "", row1.Item("nudo").ToString, "NULL") & ";")
@@ -642,6 +644,7 @@ L0:
             Next
 
             sw1.Close()
+            End Using
 
             MessageBox.Show("Formulario 11 - Fichero creado correctamente", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
         Catch ex As Exception
@@ -1085,16 +1088,8 @@ L0:
 
             Cursor = Cursors.WaitCursor
 
-            ' The delete fails when the table is missing and the create fails when it already
-            ' exists. Each error is ignored, so either way an empty table is left to fill.
-            Try
-                Dim sSql As String = "delete from MunicipiosINE"
-                Dim comando As New SqlClient.SqlCommand(sSql, db)
-                comando.ExecuteNonQuery()
-            Catch ex As Exception
-                ':::that´s life
-            End Try
-
+            ' The create fails when the table already exists and the delete below fails when it
+            ' is missing. Each error is ignored, so either way an empty table is left to fill.
             Try
                 Dim sSql As String = "CREATE TABLE [dbo].[MunicipiosINE]([Provincia] [nvarchar](2) NULL,[Municipio] [nvarchar](3) NULL,[DC] [int] NULL,[Nombre] [nvarchar](80) NULL) ON [PRIMARY]"
                 Dim comando As New SqlClient.SqlCommand(sSql, db)
@@ -1137,6 +1132,14 @@ L0:
                 rowDatosExcel.Item("Nombre") = row(4).ToString
                 TablaConsultaOriginal.Rows.Add(rowDatosExcel)
             Next
+
+            Try
+                Dim sSql As String = "delete from MunicipiosINE"
+                Dim comando As New SqlClient.SqlCommand(sSql, db)
+                comando.ExecuteNonQuery()
+            Catch ex As Exception
+                ':::that´s life
+            End Try
 
             'hay que guardar las escrituras y las lecturas del archivo
             adaptadorTablaOriginal.Update(TablaConsultaOriginal)
