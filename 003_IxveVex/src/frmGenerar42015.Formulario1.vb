@@ -132,16 +132,17 @@ Partial Public Class frmGenerar42015
                     Dim ta31 As New DataTable
                     da31.Fill(ta31)
 
-                    If ta3.Rows.Count = 0 Then
+                    If ta31.Rows.Count = 0 Then
                         Continue For
                     Else
-                        MessageBox.Show("ddd")
+                        ta3 = ta31
                     End If
                 End If
 
                 ' Adscribed power falls back to the latest contracted power when the subscriber
                 ' value is empty or "0". For example, potenciaadscrita 0 and pckw_ab 15 give 15.
-                nRow("potadscrita") = IIf(ta2.Rows(0)("potenciaadscrita").ToString = "" Or ta2.Rows(0)("potenciaadscrita").ToString = "0", ta3.Rows(0)("pckw_ab").ToString, ta2.Rows(0)("potenciaadscrita").ToString)
+                Dim potads As String = IIf(ta2.Rows(0)("potenciaadscrita").ToString = "" Or ta2.Rows(0)("potenciaadscrita").ToString = "0", ta3.Rows(0)("pckw_ab").ToString, ta2.Rows(0)("potenciaadscrita").ToString).ToString
+                nRow("potadscrita") = IIf(potads <> "", potads, DBNull.Value)
 
                 nRow("CUPS") = row("CUPS")
                 nRow("COD_DIS") = CodEmp
@@ -217,7 +218,7 @@ Partial Public Class frmGenerar42015
                                                     " and r.añolectura=f.año and r.bimlectura=f.mes and r.codabonado=f.codabonado and r.numfactura=f.numfactura" & _
                                                     " where f.empresa=@empresa and left(CUPS,20) = @cups and year(fecha) = " & Now.Year - 1 & " order by Mes desc", db)
 
-                co5.Parameters.Add("@cups", SqlDbType.NVarChar).Value = row("CUPS").ToString.Substring(0, 20)
+                co5.Parameters.Add("@cups", SqlDbType.NVarChar).Value = row("CUPS").ToString
                 co5.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
                 co5.CommandTimeout = 0
                 Dim da5 As New SqlClient.SqlDataAdapter(co5)
@@ -256,7 +257,7 @@ Partial Public Class frmGenerar42015
             Next
             ' The file goes in the application folder and is overwritten (append False). It is
             ' written only after every row has been built.
-            Dim fichero As New StreamWriter(AppPath(True) & "\CIR4_2015_1_" & CodEmp & "_" & Now.Year - 1 & ".txt", False)
+            Using fichero As New StreamWriter(AppPath(True) & "\CIR4_2015_1_" & CodEmp & "_" & Now.Year - 1 & ".txt", False)
             For Each r2 As DataRow In taLineas.Rows
                 ' There are 21 fields, separated by semicolons and written in the order of the
                 ' work table columns.
@@ -331,7 +332,7 @@ Partial Public Class frmGenerar42015
                 fichero.Write((IIf(r2("año").ToString <> "", r2("año").ToString, "")) & vbNewLine)
 
             Next
-            fichero.Close()
+            End Using
             MessageBox.Show("Formulario 1 - Fichero creado correctamente", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Information)
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Error)

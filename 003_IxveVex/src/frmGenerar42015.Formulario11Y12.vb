@@ -156,7 +156,7 @@ Partial Public Class frmGenerar42015
             ' Arithmetic binds tighter than &, so the year is subtracted before the file name is
             ' joined. A run in year N writes "_N-1.txt" and replaces any file of that name, since
             ' append is False.
-            Dim sw As New StreamWriter(Datos.AppPath(True) & "\CIR4_2015_11_" & codigoEmpresaR1 & "_" & Now.Year - 1 & ".txt", False)
+            Using sw As New StreamWriter(Datos.AppPath(True) & "\CIR4_2015_11_" & codigoEmpresaR1 & "_" & Now.Year - 1 & ".txt", False)
             ' This write order is the file layout:
             ' nudo;ct;cini;x;y;z;municipio;provincia;tension;tipo;potencia;energia;picoActiva;picoReactiva;salidasUtilizadas;salidasMaximas;COD_DIS;perteneceCompañia;maquinas;año.
             ' Maquinas comes before año here, unlike the table.
@@ -236,7 +236,7 @@ Partial Public Class frmGenerar42015
                 sw.Write(IIf(fila("año").ToString <> "", fila("año").ToString, "") & vbNewLine)
 
             Next
-            sw.Close()
+            End Using
             MessageBox.Show("Formulario 11 - Fichero creado correctamente", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
