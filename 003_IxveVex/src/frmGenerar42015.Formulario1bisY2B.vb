@@ -73,7 +73,9 @@ Partial Public Class frmGenerar42015
 
                 ' This query uses the same empresa, CUPS prefix and year filter as the outer list,
                 ' and every join is a left join from recibografico, so it returns at least one row
-                ' and Rows(0) exists. Only the first row is used when there are several.
+                ' for any non-NULL CUPS. A NULL CUPS matches no row and is left out. Only the first
+                ' row is used when there are several.
+                If dtcontador.Rows.Count = 0 Then Continue For
                 NuevaFila.Item("CINI") = getCINI(dtcontador.Rows(0).Item("alquiler").ToString, dtcontador.Rows(0).Item("potencia").ToString, dtcontador.Rows(0).Item("tarifa").ToString, dtcontador.Rows(0).Item("numeroserie").ToString, dtcontador.Rows(0).Item("fases").ToString, dtcontador.Rows(0).Item("Acfactura").ToString, dtcontador.Rows(0).Item("AD").ToString, dtcontador.Rows(0).Item("descripcion").ToString, dtcontador.Rows(0).Item("Telefono").ToString)
                 Dim dia As String = ""
                 Dim mes As String = ""
@@ -134,9 +136,7 @@ Partial Public Class frmGenerar42015
                     sqlcomanAB = New SqlCommand("Select r.CUPS, r.cnae,r.pckw_ab,r.potenciafacturar, t.CodigoCNE As tarifa from recibografico r left join TarifasAccesoCNE t On r.empresa = t.Empresa " & _
                 " And r.tarifa = t.Codigo where r.empresa=@empresa And left(CUPS,20)=@cups And year(fecha) = " & Now.Year - 1 & " " & _
                 " order by r.bimlectura desc", db)
-                    ' Substring(0, 20) requires at least 20 characters. A shorter CUPS throws, and
-                    ' the outer Catch ends the run.
-                    sqlcomanAB.Parameters.Add("@cups", SqlDbType.NVarChar).Value = FilaAbonado.Item("CUPS").ToString.Substring(0, 20)
+                    sqlcomanAB.Parameters.Add("@cups", SqlDbType.NVarChar).Value = FilaAbonado.Item("CUPS").ToString
                     sqlcomanAB.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
                     sqlcomanAB.CommandTimeout = 0
                     Dim sqladaptAB2 As New SqlDataAdapter(sqlcomanAB)
@@ -154,7 +154,7 @@ Partial Public Class frmGenerar42015
                    " inner join FacturaPeaje f On r.empresa=f.empresa " & _
                    " And r.añolectura=f.año And r.bimlectura=f.mes And r.codabonado=f.codabonado And r.numfactura=f.numfactura" & _
                    " where f.empresa=@empresa And left(CUPS,20) = @cups And year(fecha) = " & Now.Year - 1 & " order by Mes desc", db)
-                sqlcomanestruct.Parameters.Add("@cups", SqlDbType.NVarChar).Value = FilaAbonado.Item("CUPS").ToString.Substring(0, 20)
+                sqlcomanestruct.Parameters.Add("@cups", SqlDbType.NVarChar).Value = FilaAbonado.Item("CUPS").ToString
                 sqlcomanestruct.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
 
                 sqlcomanestruct.CommandTimeout = 0
@@ -182,8 +182,8 @@ Partial Public Class frmGenerar42015
                     NuevaFila.Item("baja") = "0"
                 End If
 
-                sqlcomanestruct1 = New SqlCommand("Select distinct NombreAbonado from ReciboGrafico where Empresa = " & CodigoEmpresa & " And year(fecha) = " & Now.Year - 1 & " And cups = @CUPS", db)
-                sqlcomanestruct1.Parameters.Add("@CUPS", SqlDbType.NVarChar).Value = FilaAbonado.Item("CUPS").ToString.Substring(0, 20)
+                sqlcomanestruct1 = New SqlCommand("Select distinct NombreAbonado from ReciboGrafico where Empresa = " & CodigoEmpresa & " And year(fecha) = " & Now.Year - 1 & " And left(cups,20) = @CUPS", db)
+                sqlcomanestruct1.Parameters.Add("@CUPS", SqlDbType.NVarChar).Value = FilaAbonado.Item("CUPS").ToString
                 sqladaptestruct1 = New SqlDataAdapter(sqlcomanestruct1)
                 dtestruct1 = New DataTable
                 sqladaptestruct1.Fill(dtestruct1)
