@@ -73,9 +73,11 @@ Partial Public Class frmGenerar42015
 
                 Fila2.Item("cups") = fila.Item("Cups")
 
-                ' TabCliente always has at least one row, because this CUPS came from the same
-                ' recibografico filter and the joins are left joins. Only the first row is used,
-                ' so when a CUPS maps to several abonados or centres, the one returned first wins.
+                ' TabCliente has at least one row for any non-NULL CUPS, because it came from the
+                ' same recibografico filter and the joins are left joins. A NULL CUPS matches no
+                ' row and is left out. Only the first row is used, so when a CUPS maps to several
+                ' abonados or centres, the one returned first wins.
+                If TabCliente.Rows.Count = 0 Then Continue For
                 If TabCliente.Rows(0)("CodigoCINI") Is DBNull.Value Or TabCliente.Rows(0)("CodigoCINI").ToString = "" Then
                     Fila2.Item("cini") = getCINIFrm11(TabCliente.Rows(0)("Potencia").ToString, TabCliente.Rows(0)("TipoInstalacion").ToString, TabCliente.Rows(0)("Tension").ToString)
                 Else
@@ -124,9 +126,8 @@ Partial Public Class frmGenerar42015
 
                 Dim cmdPeajes As New SqlClient.SqlCommand("select potfactp1,potfactp2,potfactp3,potfactp4,potfactp5,potfactp6 from recibografico r inner join FacturaPeaje f on r.empresa=f.empresa  and r.añolectura=f.año and r.bimlectura=f.mes and r.codabonado=f.codabonado and r.numfactura=f.numfactura " & _
                                                           "where f.empresa=@empresa and left(CUPS,20) = @cups and year(fecha) = " & Now.Year - 1 & " order by Mes desc", db)
-                ' Substring(0, 20) requires a CUPS of at least 20 characters. A shorter one
-                ' raises, and the outer Catch ends the whole run before any file is written.
-                cmdPeajes.Parameters.Add("@cups", SqlDbType.NVarChar).Value = fila.Item("CUPS").ToString.Substring(0, 20)
+                ' CUPS already holds left(CUPS,20) from the first query, so it is passed as is.
+                cmdPeajes.Parameters.Add("@cups", SqlDbType.NVarChar).Value = fila.Item("CUPS")
                 cmdPeajes.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
                 cmdPeajes.CommandTimeout = 0
                 Dim adPeajes As New SqlClient.SqlDataAdapter(cmdPeajes)
