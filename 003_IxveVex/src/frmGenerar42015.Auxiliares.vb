@@ -174,6 +174,7 @@ L0:
         If chkF20.Checked = True Then
             cargando20.Visible = True
             bgf20 = New System.ComponentModel.BackgroundWorker
+            bgf20.RunWorkerAsync()
         End If
 
         If chkF26D.Checked = True Then
@@ -329,16 +330,8 @@ L0:
 
                 Me.Cursor = Cursors.WaitCursor
 
-                Try
-                    ' Clearing the table first stops a re-import from duplicating rows. The error
-                    ' is ignored so that a missing table does not stop the import.
-                    Dim com As New SqlClient.SqlCommand("delete from MunicipiosINE", db)
-                    com.ExecuteNonQuery()
-                Catch ex As Exception
-
-                End Try
-                ' CREATE fails when the table already exists and that error is ignored. Delete
-                ' followed by create therefore covers both an existing table and a missing one.
+                ' CREATE fails when the table already exists and that error is ignored. Create
+                ' followed by the delete below therefore covers both an existing table and a missing one.
                 Try
                     Dim sqlStr As String
                     sqlStr = "CREATE TABLE [dbo].[MunicipiosINE]([Provincia] [nvarchar](2) NULL,[Municipio] [nvarchar](3) NULL,[DC] [int] NULL,[Nombre] [nvarchar](80) NULL) ON [PRIMARY]"
@@ -386,6 +379,15 @@ L0:
                     drt("Nombre") = row(4).ToString
                     dt.Rows.Add(drt)
                 Next
+
+                Try
+                    ' Clearing the table before the insert stops a re-import from duplicating rows. The error
+                    ' is ignored so that a missing table does not stop the import.
+                    Dim com As New SqlClient.SqlCommand("delete from MunicipiosINE", db)
+                    com.ExecuteNonQuery()
+                Catch ex As Exception
+
+                End Try
 
                 ' One INSERT is sent per added row, built by the SqlCommandBuilder from the select
                 ' above.

@@ -22,16 +22,8 @@ Partial Public Class frmGenerar82022
 
             Me.Cursor = Cursors.WaitCursor
 
-            Try
-                ' Errors are ignored here so a missing table falls through to the CREATE below.
-                Dim Command As SqlCommand = New SqlCommand("delete from MunicipiosINE", Datos.db)
-                Command.ExecuteNonQuery()
-            Catch ex As Exception
-
-            End Try
-
-            ' CREATE fails when the table already exists, and that error is ignored, so after both
-            ' steps the table exists and is empty.
+            ' CREATE fails when the table already exists, and that error is ignored, so the table
+            ' exists; it is emptied only after the sheet's rows have been read.
             Try
                 Dim sSQLCreateTable As String = "CREATE TABLE [dbo].[MunicipiosINE]" &
                   "([Provincia] [nvarchar](2) NULL," &
@@ -76,6 +68,14 @@ Partial Public Class frmGenerar82022
                 re("Nombre") = r(4).ToString
                 table2.Rows.Add(re)
             Next
+
+            Try
+                ' Errors are ignored here so a missing table does not stop the import.
+                Dim Command As SqlCommand = New SqlCommand("delete from MunicipiosINE", Datos.db)
+                Command.ExecuteNonQuery()
+            Catch ex As Exception
+
+            End Try
 
             adapter2.Update(table2)
 
