@@ -64,9 +64,8 @@ Partial Public Class frmGenerar82022
                 ' give several rows. Only Rows(0), the lowest CUPS, is used below.
                 Dim SERIE1 As String = "SELECT  left(recibografico.CUPS,22) as CUPS,max(isnull(recibografico.autoconsumo,'')) as Autoconsumo,max(ReciboGrafico.TipoAutoconsumo) as TipoAutoconsumo,abonados.fechabaja, " & fechaAlta & ", abonados.potenciaadscrita,  Abonados.Longitud, Abonados.Latitud, Abonados.Altitud, recibografico.CodAbonado, Ciudades.CodigoINE as Municipio,  Tablaprovincias.CodigoINE AS Provincia, ten.DESCRIPCION as tension, Abonados.Condabo  FROM recibografico left join abonados on recibografico.empresa=abonados.empresa and recibografico.codabonado=abonados.codabonado  left JOIN  Ciudades ON abonados.Ciudad = Ciudades.codigo AND Abonados.empresa = Ciudades.empresa  left JOIN tablaprovincias ON Abonados.empresa=tablaprovincias.[prov-emp]  AND ciudades.provincia=tablaprovincias.[prov-cod]  left join TENSIONSUMINISTRO ten on  Abonados.empresa=ten.Empresa and  Abonados.tensión=ten.CODIGO   WHERE recibografico.Empresa=" & CodigoEmpresa & " and left(recibografico.cups,20) = @cups and year(recibografico.fecha)=" & Now.Year - 1 & " group by left(recibografico.CUPS,22) ,abonados.fechabaja, " & fechaAlta & ", abonados.potenciaadscrita,  Abonados.Longitud, Abonados.Latitud, Abonados.Altitud, recibografico.CodAbonado, Ciudades.CodigoINE ,  Tablaprovincias.CodigoINE , ten.DESCRIPCION , Abonados.Condabo order by cups"
                 Dim COM4 As New SqlClient.SqlCommand(SERIE1, db)
-                ' A CUPS shorter than 20 characters makes Substring throw, which ends the run
-                ' through the outer Catch.
-                COM4.Parameters.Add("@cups", SqlDbType.NVarChar).Value = ROW1("CUPS").ToString.Substring(0, 20)
+                ' A CUPS shorter than 20 characters is kept whole.
+                COM4.Parameters.Add("@cups", SqlDbType.NVarChar).Value = ROW1("CUPS").ToString.Substring(0, Math.Min(20, ROW1("CUPS").ToString.Length))
                 COM4.CommandTimeout = 0
                 Dim ADP4 As New SqlClient.SqlDataAdapter(COM4)
                 Dim TABLA4S1 As New DataTable
@@ -77,7 +76,7 @@ Partial Public Class frmGenerar82022
                 ' CodCentro. With no transformer centre, the 20-character prefix is used.
                 Dim SERIE11 As String = "SELECT  Centros.CodCentro,Centros.Nudo  FROM abonados inner join centros on abonados.empresa = centros.empresa and abonados.centrotransformacion = centros.codcentro   WHERE abonados.Empresa=" & CodigoEmpresa & "  and left(abonados.cups,20) = @cups  order by condabo"
                 Dim COM44 As New SqlClient.SqlCommand(SERIE11, db)
-                COM44.Parameters.Add("@cups", SqlDbType.NVarChar).Value = ROW1("CUPS").ToString.Substring(0, 20)
+                COM44.Parameters.Add("@cups", SqlDbType.NVarChar).Value = ROW1("CUPS").ToString.Substring(0, Math.Min(20, ROW1("CUPS").ToString.Length))
                 COM44.CommandTimeout = 0
                 Dim ADP44 As New SqlClient.SqlDataAdapter(COM44)
                 Dim TABLA4S11 As New DataTable
@@ -89,7 +88,7 @@ Partial Public Class frmGenerar82022
                         WTABLASC4("nudo") = TABLA4S11.Rows(0)("Nudo")
                     End If
                 Else
-                    WTABLASC4("nudo") = ROW1("CUPS").ToString.Substring(0, 20)
+                    WTABLASC4("nudo") = ROW1("CUPS").ToString.Substring(0, Math.Min(20, ROW1("CUPS").ToString.Length))
                 End If
                 WTABLASC4("x") = TABLA4S1.Rows(0)("Longitud")
                 WTABLASC4("y") = TABLA4S1.Rows(0)("Latitud")
@@ -116,7 +115,7 @@ Partial Public Class frmGenerar82022
                 ADP1.Fill(TABLA4S)
                 If TABLA4S.Rows.Count = 0 Then
                     COM1 = New SqlClient.SqlCommand("select r.CUPS,r.cnae,abs(r.pckw_ab) as pckw_ab,abs(r.potenciafacturar) as potenciafacturar, t.CodigoCNE as tarifa from recibografico r left join TarifasAccesoCNE t on r.empresa = t.Empresa  And r.tarifa = t.Codigo where r.empresa=@empresa And left(CUPS,20)=@cups And year(fecha) = " & Now.Year - 1 & "  order by r.bimlectura desc", db)
-                    COM1.Parameters.Add("@cups", SqlDbType.NVarChar).Value = ROW1("CUPS").ToString.Substring(0, 20)
+                    COM1.Parameters.Add("@cups", SqlDbType.NVarChar).Value = ROW1("CUPS").ToString.Substring(0, Math.Min(20, ROW1("CUPS").ToString.Length))
                     COM1.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
                     COM1.CommandTimeout = 0
                     Dim ADP5 As New SqlClient.SqlDataAdapter(COM1)
@@ -130,7 +129,8 @@ Partial Public Class frmGenerar82022
 
                 ' IIf evaluates both branches. Contracted power from the latest receipt replaces
                 ' an adscribed power that is empty or "0".
-                WTABLASC4("potadscrita") = IIf(TABLA4S1.Rows(0)("potenciaadscrita").ToString = "" Or TABLA4S1.Rows(0)("potenciaadscrita").ToString = "0", TABLA4S.Rows(0)("pckw_ab").ToString, TABLA4S1.Rows(0)("potenciaadscrita").ToString)
+                Dim potads As String = IIf(TABLA4S1.Rows(0)("potenciaadscrita").ToString = "" Or TABLA4S1.Rows(0)("potenciaadscrita").ToString = "0", TABLA4S.Rows(0)("pckw_ab").ToString, TABLA4S1.Rows(0)("potenciaadscrita").ToString).ToString
+                WTABLASC4("potadscrita") = IIf(potads <> "", potads, DBNull.Value)
                 ' The full code chosen by max(r.cups) is stored, not the prefix.
                 WTABLASC4("CUPS") = ROW1("CUPS")
                 ' abonados.empresa - abonados.empresa + 1 is always 1 when empresa is set, so only
@@ -139,7 +139,7 @@ Partial Public Class frmGenerar82022
                 ' toll tariff instead of the current account.
                 Dim SERIE2 As String = "SELECT distinct left(recibografico.CUPS,22) as CUPS,m.descripcion,con.telefono, abonados.codabonado,(case isnull([abonados historico].empresa,0) when 0 then Abonados.acfactura else [abonados historico].acfactura end) as Acfactura, AD, ten.Fases as fases, alq.PrecioActual as alquiler, Abonados.PCKW_AB as potencia, con.numeroserie, tar.Descripcion as tarifa, Abonados." & fechaAlta & " as Ainstalacion, (case isdate(con.instal) when 0 then '' else con.instal end) as Cinstalacion,isnull(con.situaciontg,0) as SituacionTG  FROM recibografico left join abonados on recibografico.empresa=abonados.empresa and recibografico.codabonado=abonados.codabonado left join [abonados historico] on recibografico.empresa=[abonados historico].empresa and [abonados historico].cambiotd=1 and recibografico.codabonado=[abonados historico].codabonado and recibografico.fecha<[abonados historico].fechatraspaso  left join contadores con on Abonados.empresa = con.empresa and con.abonado = Abonados.CodAbonado  and abonados.empresa - abonados.empresa +1 = con.tipoaparato and abonados.empresa - abonados.empresa +1 = con.claseaparato  left join [TIPOS Alquiler] alq on Abonados.empresa = alq.Empresa and Abonados.TAlqReac = alq.CodAlquiler  left join EstructuraTarifasPeajes tar on (case isnull([abonados historico].empresa,0) when 0 then Abonados.empresa else [abonados historico].empresa end) = tar.Empresa and (case isnull([abonados historico].empresa,0) when 0 then Abonados.tarifapeaje else [abonados historico].tarifapeaje end) = tar.Tarifa   left join TENSIONSUMINISTRO ten on ten.Empresa = Abonados.empresa and ten.CODIGO = Abonados.tensión left join marcas m on con.marca = m.codigo  WHERE recibografico.Empresa= " & CodigoEmpresa & " and left(recibografico.cups,20) = @cups AND YEAR(recibografico.fecha) = " & Now.Year - 1 & " group by abonados.codabonado, (case isnull([abonados historico].empresa,0) when 0 then Abonados.acfactura else [abonados historico].acfactura end), AD, recibografico.cups,m.descripcion,con.telefono, ten.Fases, alq.PrecioActual, Abonados.PCKW_AB, con.numeroserie, tar.Descripcion, con.instal, abonados." & fechaAlta & ",isnull(con.situaciontg,0) "
                 Dim COM As New SqlClient.SqlCommand(SERIE2, db)
-                COM.Parameters.Add("@cups", SqlDbType.NVarChar).Value = ROW1("CUPS").ToString.Substring(0, 20)
+                COM.Parameters.Add("@cups", SqlDbType.NVarChar).Value = ROW1("CUPS").ToString.Substring(0, Math.Min(20, ROW1("CUPS").ToString.Length))
                 Dim ADAPTADOR As New SqlClient.SqlDataAdapter(COM)
                 Dim TABLASC As New DataTable
                 ADAPTADOR.Fill(TABLASC)
@@ -180,7 +180,7 @@ Partial Public Class frmGenerar82022
                 ' starts with the prefix, using reading year rather than invoice date.
                 Dim Com22 As New SqlClient.SqlCommand("SELECT count(*) as lecturas FROM lecturas inner join Abonados on lecturas.empresa=abonados.empresa and lecturas.codabonado=abonados.codabonado WHERE lecturas.EMPRESA = @empresa And lecturas.añolectura = " & Now.Year - 1 & " And  left(abonados.cups,20) = @cups ", db)
                 Com22.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
-                Com22.Parameters.Add("@cups", SqlDbType.NVarChar).Value = ROW1("CUPS").ToString.Substring(0, 20)
+                Com22.Parameters.Add("@cups", SqlDbType.NVarChar).Value = ROW1("CUPS").ToString.Substring(0, Math.Min(20, ROW1("CUPS").ToString.Length))
                 Com22.CommandTimeout = 0
                 Dim Adp22 As New SqlClient.SqlDataAdapter(Com22)
                 Dim TABLASCCC As New DataTable
@@ -195,7 +195,7 @@ Partial Public Class frmGenerar82022
                 ' holds DBNull and the writer prints 0.
                 Dim COMs As New SqlClient.SqlCommand("select sum(isnull(-excedentep1,0)+isnull(-excedentep2,0)+isnull(-excedentep3,0)+isnull(-excedentep4,0)+isnull(-excedentep5,0)+isnull(-excedentep6,0)) as Excedente, sum(isnull(AutoconsumoP1,0)+isnull(AutoconsumoP2,0)+isnull(AutoconsumoP3,0)+isnull(AutoconsumoP4,0)+isnull(AutoconsumoP5,0)+isnull(AutoconsumoP6,0)) as Autoconsumo  from recibografico r inner join FacturaPeaje f on r.empresa=f.empresa  and r.añolectura=f.año and r.bimlectura=f.mes and r.codabonado=f.codabonado and r.numfactura=f.numfactura  WHERE r.Empresa=@empresa and left(r.cups,20) = @cups and year(r.fecha)=" & Now.Year - 1 & " ", db)
                 COMs.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
-                COMs.Parameters.Add("@cups", SqlDbType.NVarChar).Value = ROW1("CUPS").ToString.Substring(0, 20)
+                COMs.Parameters.Add("@cups", SqlDbType.NVarChar).Value = ROW1("CUPS").ToString.Substring(0, Math.Min(20, ROW1("CUPS").ToString.Length))
                 COMs.CommandTimeout = 0
                 Dim ADPs As New SqlClient.SqlDataAdapter(COMs)
                 Dim TABLAs As New DataTable
@@ -211,7 +211,7 @@ Partial Public Class frmGenerar82022
                 ' Any type-10 order closed in the reported year on an account with this prefix
                 ' marks baja=1.
                 Dim Com21 As New SqlClient.SqlCommand("Select ordenesclientes.* from OrdenesClientes left join abonados on ordenesclientes.empresa=abonados.empresa and ordenesclientes.abonado=abonados.codabonado where ordenesclientes.Empresa = " & CodigoEmpresa & " And ordenesclientes.tipo = 10 And year(ordenesclientes.FechaCierre) = " & Now.Year - 1 & " And  left(abonados.cups,20) = @cups", db)
-                Com21.Parameters.Add("@cups", SqlDbType.NVarChar).Value = ROW1("CUPS").ToString.Substring(0, 20)
+                Com21.Parameters.Add("@cups", SqlDbType.NVarChar).Value = ROW1("CUPS").ToString.Substring(0, Math.Min(20, ROW1("CUPS").ToString.Length))
                 Dim Adp21 As New SqlClient.SqlDataAdapter(Com21)
                 Dim TABLAS21 As New DataTable
                 Adp21.Fill(TABLAS21)
@@ -298,7 +298,7 @@ Partial Public Class frmGenerar82022
                 ' though most of its fields were already filled. FacturasTotal is the number of
                 ' these invoices.
                 COMs = New SqlClient.SqlCommand("select abs(potfactp1) as potfactp1,abs(potfactp2) as potfactp2,abs(potfactp3) as potfactp3,abs(potfactp4) as potfactp4,abs(potfactp5) as potfactp5,abs(potfactp6) as potfactp6 from recibografico r inner join FacturaPeaje f on r.empresa=f.empresa  and r.añolectura=f.año and r.bimlectura=f.mes and r.codabonado=f.codabonado and r.numfactura=f.numfactura where f.empresa=@empresa and left(CUPS,20) = @cups and year(fecha) = " & Now.Year - 1 & " order by Mes desc", db)
-                COMs.Parameters.Add("@cups", SqlDbType.NVarChar).Value = ROW1("CUPS").ToString.Substring(0, 20)
+                COMs.Parameters.Add("@cups", SqlDbType.NVarChar).Value = ROW1("CUPS").ToString.Substring(0, Math.Min(20, ROW1("CUPS").ToString.Length))
                 COMs.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
                 COMs.CommandTimeout = 0
                 Dim ADPT As New SqlClient.SqlDataAdapter(COMs)
@@ -311,7 +311,7 @@ Partial Public Class frmGenerar82022
                 ' This counts the same invoices restricted to señal 'ESTIMADA'. With none, the
                 ' column stays null and the writer prints 0.
                 COMs = New SqlClient.SqlCommand("select abs(potfactp1) as potfactp1,abs(potfactp2) as potfactp2,abs(potfactp3) as potfactp3,abs(potfactp4) as potfactp4,abs(potfactp5) as potfactp5,abs(potfactp6) as potfactp6 from recibografico r inner join FacturaPeaje f on r.empresa=f.empresa  and r.añolectura=f.año and r.bimlectura=f.mes and r.codabonado=f.codabonado and r.numfactura=f.numfactura where f.empresa=@empresa and left(CUPS,20) = @cups and year(fecha) = " & Now.Year - 1 & " and r.señal='ESTIMADA' order by Mes desc", db)
-                COMs.Parameters.Add("@cups", SqlDbType.NVarChar).Value = ROW1("CUPS").ToString.Substring(0, 20)
+                COMs.Parameters.Add("@cups", SqlDbType.NVarChar).Value = ROW1("CUPS").ToString.Substring(0, Math.Min(20, ROW1("CUPS").ToString.Length))
                 COMs.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
                 COMs.CommandTimeout = 0
                 Dim adptestim As New SqlClient.SqlDataAdapter(COMs)
@@ -339,7 +339,7 @@ Partial Public Class frmGenerar82022
                             ' For the listed TipoAutoconsumo codes, the CAU found above is
                             ' blanked.
                             Select Case TABLA4S1.Rows(0)("TipoAutoconsumo").ToString
-                                Case 32, 33, 42, 43, 52, 55, 56, 57, 58, 63, 64, 73, 74
+                                Case "32", "33", "42", "43", "52", "55", "56", "57", "58", "63", "64", "73", "74"
                                     WTABLASC4("cau") = ""
                             End Select
 
