@@ -14,7 +14,7 @@ Partial Public Class frmGenerar82022
             ' The inner join on ContadoresGeneracionCAU means installations with no CAU row are
             ' never listed.
             Dim ComandoLecturas As New SqlClient.SqlCommand("select ContadoresGeneracion.*,Ciudades.CodigoINE as Municipio,Tablaprovincias.CodigoINE " & _
-                ",ten.DESCRIPCION as tension,ContadoresGeneracionCAU.Cau as CAUGener " & _
+                ",ten.DESCRIPCION as TensionDesc,ContadoresGeneracionCAU.Cau as CAUGener " & _
                 " from contadoresgeneracion left JOIN  Ciudades ON contadoresgeneracion.Ciudad = Ciudades.codigo AND contadoresgeneracion.empresa = Ciudades.empresa " & _
                 " left JOIN tablaprovincias ON contadoresgeneracion.empresa=tablaprovincias.[prov-emp] AND contadoresgeneracion.provincia=tablaprovincias.[prov-cod] " & _
                 " inner join ContadoresGeneracionCAU on ContadoresGeneracion.numero=ContadoresGeneracionCau.numero " & _
@@ -93,9 +93,8 @@ Partial Public Class frmGenerar82022
                 Else
 
                     ' Without a generation CAU, the node is the first 20 characters of the CUPS. A
-                    ' CUPS shorter than 20 characters throws here, which aborts the entire file,
-                    ' not just this row.
-                    NuevaFila("nudo") = Fila("CUPS").ToString.Substring(0, 20)
+                    ' CUPS shorter than 20 characters is kept whole.
+                    NuevaFila("nudo") = Fila("CUPS").ToString.Substring(0, Math.Min(20, Fila("CUPS").ToString.Length))
 
                 End If
 
@@ -125,24 +124,24 @@ Partial Public Class frmGenerar82022
                 NuevaFila("conexion") = "A"
 
                 Dim tension As String = ""
-                If Fila("Tension").ToString <> "" Then
-                    If Fila.ToString.ToUpper.Contains("X") Then
-                        Dim posX As Integer = Fila("Tension").ToString.Length
+                If Fila("TensionDesc").ToString <> "" Then
+                    If Fila("TensionDesc").ToString.ToUpper.Contains("X") Then
+                        Dim posX As Integer = Fila("TensionDesc").ToString.Length
                         ' Takes the last three characters as volts and converts to kV. For
                         ' example, "3x230/400" gives "400", written as 0.400.
-                        tension = Fila("Tension").ToString.Substring(posX - 3, 3)
+                        tension = Fila("TensionDesc").ToString.Substring(posX - 3, 3)
                         Dim aux As Double
                         If Double.TryParse(tension, aux) Then
                             tension = FormatNumber(aux / 1000, 3)
                         End If
                     Else
-                        tension = Fila("Tension")
+                        tension = Fila("TensionDesc")
                         ' Values of up to two characters are kept whole, so "15" becomes 0.015.
                         ' Longer values keep only their last three characters, so "230" becomes
                         ' 0.230.
                         If tension.Length > 2 Then
-                            Dim posX As Integer = Fila("Tension").ToString.Length
-                            tension = Fila("Tension").ToString.Substring(posX - 3, 3)
+                            Dim posX As Integer = Fila("TensionDesc").ToString.Length
+                            tension = Fila("TensionDesc").ToString.Substring(posX - 3, 3)
                         End If
                         Dim aux As Double
                         If Double.TryParse(tension, aux) Then
@@ -157,10 +156,10 @@ Partial Public Class frmGenerar82022
                 End If
 
                 If Fila("cau").ToString <> "" Then
-                    Dim ComandoLecturas2 As New SqlClient.SqlCommand("SELECT  top 1 abonados.cups,sum(isnull(lecturas.GenNetaP1,0)+isnull(lecturas.GenNetaP2,0)+isnull(lecturas.GenNetaP3,0)+isnull(lecturas.GenNetaP4,0)+isnull(lecturas.GenNetaP5,0)+isnull(lecturas.GenNetaP6,0)) as Generada " & _
+                    Dim ComandoLecturas2 As New SqlClient.SqlCommand("SELECT  sum(isnull(lecturas.GenNetaP1,0)+isnull(lecturas.GenNetaP2,0)+isnull(lecturas.GenNetaP3,0)+isnull(lecturas.GenNetaP4,0)+isnull(lecturas.GenNetaP5,0)+isnull(lecturas.GenNetaP6,0)) as Generada " & _
                                                                 " FROM lecturas inner join abonados on lecturas.empresa=abonados.empresa and lecturas.codabonado=abonados.codabonado " & _
                                                                 " inner join AbonadosCau on Abonados.codabonado=Abonadoscau.codabonado " & _
-                                                                " WHERE lecturas.Empresa=@empresa  and year(lecturas.fechalectura)=" & Now.Year - 1 & " and abonadoscau.cau=@cau group by abonados.cups ", Datos.db)
+                                                                " WHERE lecturas.Empresa=@empresa  and year(lecturas.fechalectura)=" & Now.Year - 1 & " and abonadoscau.cau=@cau ", Datos.db)
                     ComandoLecturas2.Parameters.Add("@empresa", SqlDbType.Int).Value = Datos.CodigoEmpresa
                     ComandoLecturas2.Parameters.AddWithValue("@cau", Fila("cau").ToString)
                     ComandoLecturas2.CommandTimeout = 0
@@ -174,19 +173,18 @@ Partial Public Class frmGenerar82022
                     NuevaFila("Autoconsumo") = 1
 
                     If TablaLecturas2.Rows.Count = 0 Then
-                        ' If a self-consumption installation has no readings for last year,
-                        ' Continue For skips Rows.Add. The installation is then left out of the
-                        ' file.
-                        Continue For
+                        ' If a self-consumption installation has no readings for last year, its
+                        ' generated energy is reported as 0.
+                        NuevaFila("EnergiaActivaProducida") = 0
+                    Else
+                        NuevaFila("EnergiaActivaProducida") = TablaLecturas2.Rows(0)("Generada")
                     End If
 
-                    NuevaFila("EnergiaActivaProducida") = TablaLecturas2.Rows(0)("Generada")
 
-
-                    ComandoLecturas2 = New SqlClient.SqlCommand("SELECT   abonados.cups,sum(isnull(lecturas.P1ActivaConsumo,0)+isnull(lecturas.P2ActivaConsumo,0)+isnull(lecturas.P3ActivaConsumo,0)+isnull(lecturas.P4ActivaConsumo,0)+isnull(lecturas.P5ActivaConsumo,0)+isnull(lecturas.P6ActivaConsumo,0)) as Consumida " & _
+                    ComandoLecturas2 = New SqlClient.SqlCommand("SELECT   sum(isnull(lecturas.P1ActivaConsumo,0)+isnull(lecturas.P2ActivaConsumo,0)+isnull(lecturas.P3ActivaConsumo,0)+isnull(lecturas.P4ActivaConsumo,0)+isnull(lecturas.P5ActivaConsumo,0)+isnull(lecturas.P6ActivaConsumo,0)) as Consumida " & _
                                                                 " FROM lecturas inner join abonados on lecturas.empresa=abonados.empresa and lecturas.codabonado=abonados.codabonado " & _
                                                                 " inner join AbonadosCau on Abonados.codabonado=Abonadoscau.codabonado " & _
-                                                                " WHERE lecturas.Empresa=@empresa  and year(lecturas.fechalectura)=" & Now.Year - 1 & " and abonadoscau.cau=@cau group by abonados.cups ", Datos.db)
+                                                                " WHERE lecturas.Empresa=@empresa  and year(lecturas.fechalectura)=" & Now.Year - 1 & " and abonadoscau.cau=@cau ", Datos.db)
                     ComandoLecturas2.Parameters.Add("@empresa", SqlDbType.Int).Value = Datos.CodigoEmpresa
                     ComandoLecturas2.Parameters.AddWithValue("@cau", Fila("cau").ToString)
                     ComandoLecturas2.CommandTimeout = 0
@@ -195,9 +193,10 @@ Partial Public Class frmGenerar82022
 
                     AdaptadorLecturas2.Fill(TablaLecturas3)
                     If TablaLecturas3.Rows.Count = 0 Then
-                        Continue For
+                        NuevaFila("EnergiaActivaConsumida") = 0
+                    Else
+                        NuevaFila("EnergiaActivaConsumida") = TablaLecturas3.Rows(0)("Consumida")
                     End If
-                    NuevaFila("EnergiaActivaConsumida") = TablaLecturas3.Rows(0)("Consumida")
                 Else
                     NuevaFila("Autoconsumo") = 0
                     NuevaFila("EnergiaActivaProducida") = 0
