@@ -94,7 +94,8 @@ Partial Public Class frmGenerar42015
 
                 ' Falls back to the receipt's contracted power only when the subscriber's value is
                 ' empty or exactly the text "0".
-                r.Item("potadscrita") = IIf(row.Item("potenciaadscrita").ToString = "" Or row.Item("potenciaadscrita").ToString = "0", dt22.Rows(0).Item("pckw_ab").ToString, row.Item("potenciaadscrita").ToString)
+                Dim potads As String = IIf(row.Item("potenciaadscrita").ToString = "" Or row.Item("potenciaadscrita").ToString = "0", dt22.Rows(0).Item("pckw_ab").ToString, row.Item("potenciaadscrita").ToString).ToString
+                r.Item("potadscrita") = IIf(potads <> "", potads, DBNull.Value)
                 r.Item("CUPS") = row.Item("CUPS")
 
                 r.Item("COD_DIS") = CodigoDistribuidora

@@ -113,7 +113,8 @@ Partial Public Class frmGenerar82022
                 End If
                 ' If the subscriber's assigned power is empty or "0", the contracted power from
                 ' the latest receipt is used instead.
-                ddr("potadscrita") = IIf(dr("potenciaadscrita").ToString = "" Or dr("potenciaadscrita").ToString = "0", dt3.Rows(0)("pckw_ab").ToString, dr("potenciaadscrita").ToString)
+                Dim potads As String = IIf(dr("potenciaadscrita").ToString = "" Or dr("potenciaadscrita").ToString = "0", dt3.Rows(0)("pckw_ab").ToString, dr("potenciaadscrita").ToString).ToString
+                ddr("potadscrita") = IIf(potads <> "", potads, DBNull.Value)
                 ddr("CUPS") = dr("CUPS")
                 ddr("COD_DIS") = empresaR1
                 ' A 5-character INE code is used as it is, and a 6-character code is cut to 5. Any
