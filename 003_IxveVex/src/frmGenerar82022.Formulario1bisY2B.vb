@@ -15,7 +15,7 @@ Partial Public Class frmGenerar82022
             Dim Codemp As String = CodigoEmpR1(CodigoEmpresa)
             ' Supply points are grouped on the first 20 characters of CUPS, so codes that differ
             ' only after that count as one point.
-            Dim sql As String = "select distinct(left(CUPS,20)) as CUPS from recibografico WHERE empresa = 1 AND YEAR(fecha) = " & Now.Year - 1
+            Dim sql As String = "select distinct(left(CUPS,20)) as CUPS from recibografico WHERE empresa = " & CodigoEmpresa & " AND YEAR(fecha) = " & Now.Year - 1
 
             Dim c1 As New SqlCommand(sql, db)
             Dim da1 As New SqlDataAdapter(c1)
@@ -75,6 +75,8 @@ Partial Public Class frmGenerar82022
 
                 da.Fill(dt)
 
+                ' A NULL CUPS matches no row and is left out.
+                If dt.Rows.Count = 0 Then Continue For
                 row0("CUPS") = r1("CUPS")
                 row0("CINI") = getCINI(dt.Rows(0)("alquiler").ToString, dt.Rows(0)("potencia").ToString, dt.Rows(0)("tarifa").ToString, dt.Rows(0)("numeroserie").ToString, dt.Rows(0)("fases").ToString, dt.Rows(0)("Acfactura").ToString, dt.Rows(0)("AD").ToString, dt.Rows(0)("descripcion").ToString, dt.Rows(0)("Telefono").ToString, CInt(dt.Rows(0)("SituacionTG").ToString))
 
@@ -137,7 +139,7 @@ Partial Public Class frmGenerar82022
                     select9 = New SqlCommand("Select r.CUPS, r.cnae,r.pckw_ab,r.potenciafacturar, t.CodigoCNE As tarifa from recibografico r left join TarifasAccesoCNE t On r.empresa = t.Empresa " _
                      & " And r.tarifa = t.Codigo where r.empresa=@empresa And left(CUPS,20)=@cups And year(fecha) = " & Now.Year - 1 & "  order by r.bimlectura desc", db)
 
-                    select9.Parameters.Add("@cups", SqlDbType.NVarChar).Value = r1("CUPS").ToString.Substring(0, 20)
+                    select9.Parameters.Add("@cups", SqlDbType.NVarChar).Value = r1("CUPS").ToString
                     select9.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
                     select9.CommandTimeout = 0
                     adapter9 = New SqlDataAdapter(select9)
@@ -154,7 +156,7 @@ Partial Public Class frmGenerar82022
                 Dim select10 As New SqlCommand("Select potfactp1,potfactp2,potfactp3,potfactp4,potfactp5,potfactp6 from recibografico r inner join FacturaPeaje f On r.empresa=f.empresa  " _
                                   & "And r.añolectura=f.año And r.bimlectura=f.mes And r.codabonado=f.codabonado And r.numfactura=f.numfactura where f.empresa=@empresa And left(CUPS,20) = @cups And year(fecha) = " & Now.Year - 1 & " order by Mes desc", db)
 
-                select10.Parameters.Add("@cups", SqlDbType.NVarChar).Value = r1("CUPS").ToString.Substring(0, 20)
+                select10.Parameters.Add("@cups", SqlDbType.NVarChar).Value = r1("CUPS").ToString
                 select10.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
                 select10.CommandTimeout = 0
                 Dim adapter10 As New SqlDataAdapter(select10)
@@ -180,8 +182,8 @@ Partial Public Class frmGenerar82022
                 End If
 
 
-                select3 = New SqlCommand("Select distinct NombreAbonado from ReciboGrafico where Empresa = " & CodigoEmpresa & " And year(fecha) = " & Now.Year - 1 & " And cups = @CUPS", db)
-                select3.Parameters.Add("@CUPS", SqlDbType.NVarChar).Value = r1("CUPS").ToString.Substring(0, 20)
+                select3 = New SqlCommand("Select distinct NombreAbonado from ReciboGrafico where Empresa = " & CodigoEmpresa & " And year(fecha) = " & Now.Year - 1 & " And left(cups,20) = @CUPS", db)
+                select3.Parameters.Add("@CUPS", SqlDbType.NVarChar).Value = r1("CUPS").ToString
                 adapter3 = New SqlDataAdapter(select3)
                 dt3 = New DataTable()
                 adapter3.Fill(dt3)
