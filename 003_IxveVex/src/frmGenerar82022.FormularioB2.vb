@@ -258,6 +258,7 @@ Partial Public Class frmGenerar82022
             ' in 2023 ends in "_2022.txt".
             objStreamWriter = New StreamWriter(Datos.AppPath(True) & "\CIR8_2021_B2_" & empresar1 & "_" & Now.Year - 1 & ".txt", False)
 
+            Try
             For Each row1 As DataRow In dtw1.Rows
                 ' Centros
                 objStreamWriter.Write(IIf(row1("ct").ToString <> "", row1("ct").ToString, "") & ";")
@@ -379,8 +380,9 @@ Partial Public Class frmGenerar82022
                 objStreamWriter.Write(";")
                 objStreamWriter.Write(vbCrLf)
             Next
-
-            objStreamWriter.Close()
+            Finally
+                objStreamWriter.Close()
+            End Try
 
             MessageBox.Show("Formulario B2 - Fichero creado correctamente", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
         Catch ex As Exception
