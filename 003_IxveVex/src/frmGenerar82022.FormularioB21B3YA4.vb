@@ -159,7 +159,7 @@ Partial Public Class frmGenerar82022
 
             End Try
 
-            sqlcmd.CommandText = "CREATE TABLE " & nombretablaB3 & " (ct nvarchar(22), Celda nvarchar(22),maquina nvarchar(22),  tension nvarchar(12), tipo nvarchar(1), potencia float, perdidasvacio float, perdidascortocircuito float, propiedad nvarchar(1), año int,Operacion nvarchar(1))"
+            sqlcmd.CommandText = "CREATE TABLE " & nombretablaB3 & " (nudo nvarchar(22), ct nvarchar(22), cini nvarchar(8), Celda nvarchar(22),maquina nvarchar(22),  tension nvarchar(12), tipo nvarchar(1), potencia float, perdidasvacio float, perdidascortocircuito float, propiedad nvarchar(1), año int,Operacion nvarchar(1))"
             sqlcmd.ExecuteNonQuery()
 
             Dim ssql As String = "Select * from " & nombretablaB3 & ""
@@ -286,9 +286,8 @@ Partial Public Class frmGenerar82022
                         & " where recibografico.empresa=@empresa and left(recibografico.cups,20) = @cups AND YEAR(recibografico.fecha) = " & Now.Year - 1 & "  order by cups "
                 Dim sqlba As New SqlCommand(cadacu, db)
                 sqlba.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
-                ' Substring(0, 20) throws on a CUPS shorter than 20 characters. The outer Catch
-                ' then shows the message, and no file is written for the run.
-                sqlba.Parameters.Add("@cups", SqlDbType.NVarChar).Value = dr("CUPS").ToString.Substring(0, 20)
+                ' A CUPS shorter than 20 characters is kept whole.
+                sqlba.Parameters.Add("@cups", SqlDbType.NVarChar).Value = dr("CUPS").ToString.Substring(0, Math.Min(20, dr("CUPS").ToString.Length))
                 Dim DA As New SqlDataAdapter(sqlba)
                 Dim DT As New DataTable
                 DA.Fill(DT)
@@ -298,10 +297,11 @@ Partial Public Class frmGenerar82022
 
                 newrowt("cups") = dr("Cups")
 
-                ' DT always has at least one row, because it uses the same company, prefix and
-                ' year filter that produced this group. Rows(0) is the lowest CUPS, so the CINI
-                ' and centre may come from a different CUPS than the one stored in the cups
-                ' column.
+                ' DT has at least one row for any non-NULL CUPS, because it uses the same company,
+                ' prefix and year filter that produced this group; a NULL CUPS is left out. Rows(0)
+                ' is the lowest CUPS, so the CINI and centre may come from a different CUPS than
+                ' the one stored in the cups column.
+                If DT.Rows.Count = 0 Then Continue For
                 newrowt("cini") = DT.Rows(0)("CodigoCINI")
                 newrowt("ct") = DT.Rows(0)("CodCentro")
 
@@ -327,7 +327,7 @@ Partial Public Class frmGenerar82022
                 If DTe.Rows.Count = 0 Then
                     sentizajee = New SqlCommand("select r.CUPS,r.cnae,r.pckw_ab,r.potenciafacturar, t.CodigoCNE as tarifa from recibografico r left join TarifasAccesoCNE t on r.empresa = t.Empresa " _
                                                  & " and r.tarifa = t.Codigo where r.empresa=@empresa And left(CUPS,20)=@cups And year(fecha) = " & Now.Year - 1 & "  order by r.bimlectura desc", db)
-                    sentizajee.Parameters.Add("@cups", SqlDbType.NVarChar).Value = dr("CUPS").ToString.Substring(0, 20)
+                    sentizajee.Parameters.Add("@cups", SqlDbType.NVarChar).Value = dr("CUPS").ToString.Substring(0, Math.Min(20, dr("CUPS").ToString.Length))
                     sentizajee.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
                     sentizajee.CommandTimeout = 0
 
@@ -346,7 +346,7 @@ Partial Public Class frmGenerar82022
                 Dim sentizajef As New SqlCommand("select potfactp1,potfactp2,potfactp3,potfactp4,potfactp5,potfactp6 from recibografico r inner join FacturaPeaje f on r.empresa=f.empresa " _
                                                  & " and r.añolectura=f.año and r.bimlectura=f.mes and r.codabonado=f.codabonado and r.numfactura=f.numfactura" _
                                                  & " where f.empresa=@empresa and left(CUPS,20) = @cups and year(fecha) = " & Now.Year - 1 & " order by Mes desc", db)
-                sentizajef.Parameters.Add("@cups", SqlDbType.NVarChar).Value = dr("CUPS").ToString.Substring(0, 20)
+                sentizajef.Parameters.Add("@cups", SqlDbType.NVarChar).Value = dr("CUPS").ToString.Substring(0, Math.Min(20, dr("CUPS").ToString.Length))
                 sentizajef.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
                 sentizajef.CommandTimeout = 0
 
