@@ -12,11 +12,15 @@ Partial Public Class frmGenerarD1
         Dim mes As Integer
         Dim sName As String
         Dim primFact As String
+        Dim tran As SqlTransaction = Nothing
 
         Try
             ' The contract is only touched when overwrite is checked or when both Estado1 and
             ' Estado3 are empty. Otherwise the row is skipped silently.
             If chkSobreescribir.Checked OrElse (drow("Estado1") Is DBNull.Value AndAlso drow("Estado3") Is DBNull.Value) Then
+                Dim añoFact As Integer = Integer.Parse(txtAño.Text)
+                Dim mesFact As Integer = Integer.Parse(txtMes.Text)
+                tran = con.BeginTransaction()
 
                 'Primero lecturas
                 If dtFilasLecturas.Rows.Count > 0 Then
@@ -62,7 +66,7 @@ Partial Public Class frmGenerarD1
 
                     ' ''Borramos lecturas del registro si existen porque serán sustituídas
                     sSql = "DELETE FROM Lecturas WHERE Empresa=@Empresa AND AñoLectura=@AñoLectura AND BimLectura=@BiMLectura AND CodAbonado = @CodAbonado"
-                    dComm = New SqlCommand(sSql, con)
+                    dComm = New SqlCommand(sSql, con, tran)
                     dComm.Parameters.Add("@Empresa", SqlDbType.Int).Value = empresa
                     dComm.Parameters.Add("@AñoLectura", SqlDbType.Int).Value = dtFilasLecturas(0)("AñoLectura")
                     dComm.Parameters.Add("@BimLectura", SqlDbType.Int).Value = dtFilasLecturas(0)("BimLectura")
@@ -72,7 +76,7 @@ Partial Public Class frmGenerarD1
 
                     'Finalmente guardamos los datos en la tabla Lecturas
                     sSql = "INSERT INTO Lecturas (" & varParam & ") VALUES (" & varSql & ")"
-                    Dim dcomm2 As New SqlCommand(sSql, con)
+                    Dim dcomm2 As New SqlCommand(sSql, con, tran)
                     ' Names come from dtLecturas but values are taken by position from
                     ' dtFilasLecturas. Both tables must keep the same column order.
                     For i = 0 To dtLecturas.Columns.Count - 1
@@ -85,8 +89,6 @@ Partial Public Class frmGenerarD1
                 End If 'hay lecturas
 
                 'Ahora obtenemos el resto de los datos del registro que hay que cambiar
-                Dim añoFact As Integer = Integer.Parse(txtAño.Text)
-                Dim mesFact As Integer = Integer.Parse(txtMes.Text)
                 ' Month is padded to two digits and the year cut to its last two. Month 3 of 2025
                 ' gives "03/25". The year text needs at least four characters, or Substring
                 ' throws.
@@ -95,7 +97,7 @@ Partial Public Class frmGenerarD1
                 'Actualizamos los datos del contrato
                 If chkPrimeraFacturaMantener.Checked = False Then
                     sSql = "UPDATE Abonados SET PeriodoFacturacion=@PeriodoFacturacion, AñoFactura=@AñoFactura, BimFactura=@BimFactura, PrimFactura=@PrimFactura Where Empresa=@Empresa AND CodAbonado=@CodAbonado"
-                    Dim dComm2 As New SqlCommand(sSql, con)
+                    Dim dComm2 As New SqlCommand(sSql, con, tran)
                     dComm2.Parameters.Add("@Empresa", SqlDbType.Int).Value = empresa
                     dComm2.Parameters.Add("@CodAbonado", SqlDbType.Int).Value = drow("Contrato")
                     dComm2.Parameters.Add("@PeriodoFacturacion", SqlDbType.NVarChar).Value = cbTipoPer.SelectedValue
@@ -106,15 +108,17 @@ Partial Public Class frmGenerarD1
                     dComm2.ExecuteNonQuery()
                 Else
                     sSql = "UPDATE Abonados SET PeriodoFacturacion=@PeriodoFacturacion  Where Empresa=@Empresa AND CodAbonado=@CodAbonado"
-                    Dim dComm2 As New SqlCommand(sSql, con)
+                    Dim dComm2 As New SqlCommand(sSql, con, tran)
                     dComm2.Parameters.Add("@Empresa", SqlDbType.Int).Value = empresa
                     dComm2.Parameters.Add("@CodAbonado", SqlDbType.Int).Value = drow("Contrato")
                     dComm2.Parameters.Add("@PeriodoFacturacion", SqlDbType.NVarChar).Value = cbTipoPer.SelectedValue
                     dComm2.ExecuteNonQuery()
                 End If
+                tran.Commit()
 
             End If
         Catch ex As Exception
+            If tran IsNot Nothing AndAlso tran.Connection IsNot Nothing Then tran.Rollback()
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
 
@@ -408,7 +412,7 @@ Partial Public Class frmGenerarD1
             sw.Close()
 
             MessageBox.Show("Proceso terminado")
-            pbr.Width = 0
+            pbr.Visible = False
 
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Welnerio")
