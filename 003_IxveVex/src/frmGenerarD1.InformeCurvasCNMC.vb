@@ -197,6 +197,7 @@ Partial Public Class frmGenerarD1
                           "		and 1=Cont.SituacionTG                                                            " &
                           "left join [abonados historico] on c.empresa=[abonados historico].empresa and [abonados historico].cambiotd=1 and convert(int,c.cliente)=[abonados historico].codabonado and c.fechamed<[abonados historico].fechatraspaso " &
                           "   where                                                                         " &
+                          "a.PCKW_AB <= 15 and " &
                           "C.Empresa = @EMPRESA                                                            " & _
                           "	    and (a.FechaAltaComer < @FechaAltaTope  OR a.FechaAltaComer IS NULL)                        " & _
                           "	    AND ((a.CondaBo='Alta'  ) OR ((a.Fechabaja is not null and a.FechaBaja > @FechaBajaTope ) ))   " &
@@ -243,7 +244,7 @@ Partial Public Class frmGenerarD1
                         "	    and (a.FechaAltaComer < @FechaAltaTope  OR a.FechaAltaComer IS NULL)                        " & _
                         "	    AND ((a.CondaBo='Alta'  ) OR ((a.Fechabaja is not null and a.FechaBaja > @FechaBajaTope ) ))   " &
                         "	    AND E.FECHACREACION <=@FechaAltaTope                                                    " &
-                        "	    and fechamed <= @HastaCCH and fechamed >=@DesdeCCH " &
+                        "	    and fechamed <= @HastaCCH and fechamed >=@DesdeCCH and a.PCKW_AB <= 15 " &
                         " group by a.EmpPeaje, (case isnull([abonados historico].empresa,0) when 0 then a.tarifapeaje else [abonados historico].tarifapeaje end)"
 
                 Dim comm2 As New SqlCommand(sSql, db)
