@@ -347,12 +347,12 @@ Partial Public Class frmGenerarD1
                 expresionFiltro = expresionFiltro & "AND CENTROTRANSFORMACION = " & txtCodCT.Text & " "
             End If
 
-            If txtPotDesde.Text <> "" Then
-                expresionFiltro = expresionFiltro & "AND POTENCIA >= " & txtPotDesde.Text & " "
+            If txtPotDesde.Text <> "" AndAlso cbTipoPot.Visible = False Then
+                expresionFiltro = expresionFiltro & "AND POTENCIA >= " & txtPotDesde.Text.Replace(",", ".") & " "
             End If
 
-            If txtPotHasta.Text <> "" Then
-                expresionFiltro = expresionFiltro & "AND POTENCIA <= " & txtPotHasta.Text & " "
+            If txtPotHasta.Text <> "" AndAlso cbTipoPot.Visible = False Then
+                expresionFiltro = expresionFiltro & "AND POTENCIA <= " & txtPotHasta.Text.Replace(",", ".") & " "
             End If
 
             ' A visible band selector fixes the power range by its index. For example, index 1
@@ -368,15 +368,15 @@ Partial Public Class frmGenerarD1
                     Case 3
                         expresionFiltro = expresionFiltro & "AND POTENCIA > 450 and potencia <= 10000"
                     Case 4
-                        expresionFiltro = expresionFiltro & "AND POTENCIA >= 10000 "
+                        expresionFiltro = expresionFiltro & "AND POTENCIA > 10000 "
                 End Select
             Else
                 'selección por rango de potencia concreto
                 If txtPotDesde.Text <> "" Then
-                    expresionFiltro = expresionFiltro & "AND POTENCIA >= " & txtPotDesde.Text & " "
+                    expresionFiltro = expresionFiltro & "AND POTENCIA >= " & txtPotDesde.Text.Replace(",", ".") & " "
                 End If
                 If txtPotHasta.Text <> "" Then
-                    expresionFiltro = expresionFiltro & "AND POTENCIA <= " & txtPotHasta.Text & " "
+                    expresionFiltro = expresionFiltro & "AND POTENCIA <= " & txtPotHasta.Text.Replace(",", ".") & " "
                 End If
             End If
 
@@ -396,6 +396,7 @@ Partial Public Class frmGenerarD1
                 End If
             End If
         Catch ex As Exception
+            Me.falloFiltrarClientes = True
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
 
