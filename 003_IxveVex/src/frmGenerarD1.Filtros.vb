@@ -87,7 +87,7 @@ Partial Public Class frmGenerarD1
                 ' A reversed range stops here before any query. The minimum field is focused and
                 ' selected, and both grids are hidden.
                 If txtPotDesde.Text <> "" And txtPotHasta.Text <> "" Then
-                    If Double.Parse(txtPotDesde.Text.Replace(",", ".")) > Double.Parse(txtPotHasta.Text.Replace(",", ".")) Then
+                    If Double.Parse(txtPotDesde.Text.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture) > Double.Parse(txtPotHasta.Text.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture) Then
                         MessageBox.Show("Revise los campos de potencia contratada, el valor mínimo no puede ser superior al valor máximo")
 
                         limpieza = True
@@ -105,11 +105,11 @@ Partial Public Class frmGenerarD1
                 ' example, 10 and 20 give " AND PCKW_AB >= 10 AND PCKW_AB <= 20".
                 filtropotencia = ""
                 If txtPotDesde.Text <> "" Then
-                    filtropotencia &= " AND " & Pref & "PCKW_AB >= " & Double.Parse(txtPotDesde.Text.Replace(",", "."))
+                    filtropotencia &= " AND " & Pref & "PCKW_AB >= " & Double.Parse(txtPotDesde.Text.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture).ToString(System.Globalization.CultureInfo.InvariantCulture)
                 End If
 
                 If txtPotHasta.Text <> "" Then
-                    filtropotencia &= " AND " & Pref & "PCKW_AB <= " & Double.Parse(txtPotHasta.Text.Replace(",", "."))
+                    filtropotencia &= " AND " & Pref & "PCKW_AB <= " & Double.Parse(txtPotHasta.Text.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture).ToString(System.Globalization.CultureInfo.InvariantCulture)
                 End If
 
             End If
@@ -281,7 +281,7 @@ Partial Public Class frmGenerarD1
                         ' Unlike the CUPS filter, an empty side list skips the name check without
                         ' any message.
                         If dtCliDesde.Rows.Count > 0 Then
-                            Dim Fila = dtCliDesde.Select("Nombre LIKE '*" & txtNomCli1.Text & "*'")
+                            Dim Fila = dtCliDesde.Select("Nombre LIKE '*" & txtNomCli1.Text.Replace("'", "''") & "*'")
 
                             If Fila.Length = 0 Then
                                 MessageBox.Show("El Nombre de Cliente introducido no está en la base de datos", "Welnerio")
@@ -302,7 +302,7 @@ Partial Public Class frmGenerarD1
                 If index = 3 Then
                     If txtNomCli2.Text <> "" Then
                         If dtCliHasta.Rows.Count > 0 Then
-                            Dim Fila = dtCliHasta.Select("Nombre LIKE '*" & txtNomCli2.Text & "*'")
+                            Dim Fila = dtCliHasta.Select("Nombre LIKE '*" & txtNomCli2.Text.Replace("'", "''") & "*'")
 
                             If Fila.Length = 0 Then
                                 MessageBox.Show("El Nombre de Cliente introducido no está en la base de datos", "Welnerio")
@@ -409,7 +409,7 @@ Partial Public Class frmGenerarD1
     ''' </summary>
     Private Sub txtCodRL_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtNomCli2.KeyPress, txtCodCli2.KeyPress, txtNomCli1.KeyPress, txtCodCli1.KeyPress, txtNomCT.KeyPress, txtCodCT.KeyPress, txtNomRL.KeyPress, txtCodRL.KeyPress, txtCUPSHasta.KeyPress, txtCUPSDesde.KeyPress
         Try
-            If e.KeyChar = Chr(Keys.Back) Or e.KeyChar = Chr(Keys.Delete) Then
+            If e.KeyChar = Chr(Keys.Back) Or e.KeyChar = Chr(127) Then
                 If sender.Text = "" Then
                     limpieza = True
                     ' Emptying one box of a pair clears its partner, and index records which
@@ -430,7 +430,7 @@ Partial Public Class frmGenerarD1
                             txtNomCli1.Text = ""
                             index = 2
 
-                        Case "TxtCodCli2"
+                        Case "txtCodCli2"
                             txtNomCli2.Text = ""
                             index = 3
 
@@ -473,7 +473,7 @@ Partial Public Class frmGenerarD1
                 Me.SelectNextControl(TryCast(sender, Control), True, True, True, True)
             ElseIf Not IsNumeric(e.KeyChar) Then
                 Select Case sender.Name
-                    Case "txtCodRL", "txtCodCT", "txtCodCli1", "TxtCodCli2"
+                    Case "txtCodRL", "txtCodCT", "txtCodCli1", "txtCodCli2"
                         e.Handled = True
                     Case Else
                         e.Handled = False
@@ -586,7 +586,7 @@ Partial Public Class frmGenerarD1
                         txtNomCli1.Text = ""
                         index = 2
 
-                    Case "TxtCodCli2"
+                    Case "txtCodCli2"
                         txtNomCli2.Text = ""
                         index = 3
 
