@@ -54,7 +54,7 @@ Partial Public Class frmGenerarD1
                 ' The min/max check only runs when both power bounds are given; a single bound is
                 ' applied as is.
                 If txtPotDesde.Text <> "" And txtPotHasta.Text <> "" Then
-                    If (Double.Parse(txtPotDesde.Text.Replace(",", ".")) > Double.Parse(txtPotHasta.Text.Replace(",", "."))) Then
+                    If (Double.Parse(txtPotDesde.Text.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture) > Double.Parse(txtPotHasta.Text.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)) Then
                         MessageBox.Show("Revise los campos de potencia contratada, el valor mínimo no puede ser superior al valor máximo")
                         limpieza = True
                         txtPotDesde.Focus()
@@ -69,10 +69,10 @@ Partial Public Class frmGenerarD1
                 ' filtropotencia is a field, so it is reset here before being rebuilt.
                 filtropotencia = ""
                 If txtPotDesde.Text <> "" Then
-                    filtropotencia &= " AND A.PCKW_AB >= " & Double.Parse(txtPotDesde.Text.Replace(",", "."))
+                    filtropotencia &= " AND A.PCKW_AB >= " & Double.Parse(txtPotDesde.Text.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture).ToString(System.Globalization.CultureInfo.InvariantCulture)
                 End If
                 If txtPotHasta.Text <> "" Then
-                    filtropotencia &= " AND A.PCKW_AB <= " & Double.Parse(txtPotHasta.Text.Replace(",", "."))
+                    filtropotencia &= " AND A.PCKW_AB <= " & Double.Parse(txtPotHasta.Text.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture).ToString(System.Globalization.CultureInfo.InvariantCulture)
                 End If
             End If
             stextoBusqueda = stextoBusqueda & filtropotencia
@@ -166,7 +166,10 @@ Partial Public Class frmGenerarD1
         Try
             gridDatos.DataSource = Nothing
             ' With no search rows, the grid is left unbound.
-            If dtDatos.Rows.Count = 0 Then Exit Sub
+            If dtDatos.Rows.Count = 0 Then
+                lblNumReg.Text = "0 Registros"
+                Exit Sub
+            End If
 
             ' The filter always starts with the company condition, so every later clause can begin
             ' with AND.
