@@ -386,6 +386,7 @@ Partial Public Class frmGenerarD1
                         ' charset rather than UTF-8.
                         xmlWrite = New XmlTextWriter(carpetaExp & "\" & nombreArchivo,
                                                          System.Text.Encoding.GetEncoding("ISO-8859-1"))
+                        Try
                         ' Inicio las propiedades
                         xmlWrite.Formatting = Formatting.Indented
                         xmlWrite.Indentation = 4
@@ -496,7 +497,9 @@ Partial Public Class frmGenerarD1
                         xmlWrite.WriteEndElement()
                         cabecera = result.ToString()
                         result.Close()
+                        Finally
                         xmlWrite.Close()
+                        End Try
 
                         GuardarArchivoCV(dtSubirFtp, carpetaExp & "\" & nombreArchivo, 1, row, CodComerc, codigoSolicitud, CodDistribuidora, CodComerc, row("CUPS"), "D1", "01", "01", 0, 0, 0)
 
@@ -505,8 +508,9 @@ Partial Public Class frmGenerarD1
                 End If
                 'Guardamos en la tabla EstadoTelegestionCUPS
                 Dim fila() = dtEstadoTelegestion.Select("CUPS = '" & row("CUPS") & "' AND Estado = '" & estado & "'")
-                ' The decision to insert or update uses the snapshot loaded before the loop. A
-                ' record for this CUPS and state only has its FechaCreacion refreshed.
+                ' The decision to insert or update uses the snapshot loaded before the loop, to which
+                ' each inserted record is added. A record for this CUPS and state only has its
+                ' FechaCreacion refreshed.
                 If fila.Length = 0 Then
                     sSql = "INSERT INTO EstadoTelegestionCUPS(Empresa, CUPS, Estado, FechaCreacion) " &
                             "VALUES (@Empresa,@CUPS,@Estado,@FechaCreacion)"
@@ -522,6 +526,12 @@ Partial Public Class frmGenerarD1
                 ' point. Meter and XML work already done for this row stays.
                 Try
                     cmd.ExecuteNonQuery()
+                    If fila.Length = 0 Then
+                        Dim drNuevo As DataRow = dtEstadoTelegestion.NewRow
+                        drNuevo("CUPS") = row("CUPS")
+                        drNuevo("Estado") = estado
+                        dtEstadoTelegestion.Rows.Add(drNuevo)
+                    End If
                 Catch ex As Exception
                     MessageBox.Show(ex.Message, "Welnerio")
                 End Try
@@ -593,6 +603,11 @@ Partial Public Class frmGenerarD1
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Welnerio")
             pnlProceso.Visible = False
+        Finally
+            If oSWCSVStep IsNot Nothing Then oSWCSVStep.Close()
+            If oSWCSVStepModif IsNot Nothing Then oSWCSVStepModif.Close()
+            If oSWCSV IsNot Nothing Then oSWCSV.Close()
+            If oSWCSVModif IsNot Nothing Then oSWCSVModif.Close()
         End Try
     End Sub
 
