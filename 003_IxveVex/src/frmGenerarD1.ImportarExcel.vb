@@ -70,6 +70,7 @@ Partial Public Class frmGenerarD1
                 'abro el archivo excel
                 objExcel.Workbooks.Open(.FileName)
 
+                cbHoja.Items.Clear()
                 'Agrego las hojas de excel al combo
                 For Each hoja In objExcel.Sheets
                     cbHoja.Items.Add(hoja.Name)
@@ -175,6 +176,8 @@ Partial Public Class frmGenerarD1
 
             Case 1 'Ruta de lectura
 
+                If dtRutaLec.Rows.Count = 0 Then Exit Sub
+
                 ' Finds the row of the code currently shown before moving. If the code is not
                 ' found, filaRL keeps its previous value.
                 For i As Integer = 0 To dtRutaLec.Rows.Count - 1
@@ -216,6 +219,8 @@ Partial Public Class frmGenerarD1
                 FiltrarClientes()
 
             Case 2 'Centro de Trabajo
+
+                If dtCT.Rows.Count = 0 Then Exit Sub
 
                 For i As Integer = 0 To dtCT.Rows.Count - 1
                     If dtCT(i).Item("Codigo") = txtCodCT.Text Then
