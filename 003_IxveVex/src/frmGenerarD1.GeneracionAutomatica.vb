@@ -176,6 +176,7 @@ Partial Public Class frmGenerarD1
                 ' same CUPS and code again on the same day replaces the file.
                 Dim nombreFich As String = "D1" & entry(1).ToString.PadLeft(2, "0") & entry(0) & ".xml"
                 myWriter2 = New XmlTextWriter(dest2 & "\" & nombreFich, System.Text.Encoding.GetEncoding("ISO-8859-1"))
+                Try
                 myWriter2.Formatting = Formatting.Indented
                 myWriter2.Indentation = 4
                 myWriter2.WriteStartDocument()
@@ -293,9 +294,11 @@ Partial Public Class frmGenerarD1
 
                 Dim xmlStringB2 As String = mySwriter2.ToString()
                 mySwriter2.Close()
+                Finally
                 ' Closing myWriter2 finishes the document on disk. The XML is written only to the
                 ' file.
                 myWriter2.Close()
+                End Try
 
                 ' The match is on CUPS and the requested code. With no match, a new state row is
                 ' inserted. With a match, only FechaCreacion moves to today, so one CUPS can hold
@@ -314,6 +317,12 @@ Partial Public Class frmGenerarD1
                 cmd.Parameters.Add("@Estado", SqlDbType.NVarChar).Value = entry(1).ToString
                 cmd.Parameters.Add("@FechaCreacion", SqlDbType.DateTime).Value = Date.Today
                 cmd.ExecuteNonQuery()
+                If dRE.Length = 0 Then
+                    Dim drNuevo As DataRow = dtEstadoCUPS.NewRow
+                    drNuevo("CUPS") = entry("CUPS")
+                    drNuevo("Estado") = entry(1)
+                    dtEstadoCUPS.Rows.Add(drNuevo)
+                End If
             Next
 
             ' Reloads the grid so it shows the states just recorded.
@@ -336,6 +345,7 @@ Partial Public Class frmGenerarD1
                 sSql = "select * from [TIPO Carta] where Empresa=@Empresa"
                 cmdBuscar.CommandText = sSql
                 daBuscar = New SqlDataAdapter(cmdBuscar)
+                dtWord.Clear()
                 daBuscar.Fill(dtWord)
 
                 ' With no letter types, the panel is not shown.
@@ -400,8 +410,10 @@ Partial Public Class frmGenerarD1
             Dim dtC As New DataTable
             daBuscar.Fill(dtC)
 
-            ' One letter row is added for each subscriber address returned by the query above.
+            ' One letter row is added for each subscriber address returned by the query above
+            ' whose CUPS is among the selected rows.
             For Each reg In dt2.Rows
+                If dt.Select("CUPS = '" & reg("CUPS") & "'").Length = 0 Then Continue For
                 Dim regNuevo As DataRow = dtC.NewRow
                 regNuevo("CodigoAbonado") = reg("CodAbonado")
                 regNuevo("Nombre") = reg("NombreAbonado")
