@@ -164,7 +164,8 @@ Partial Public Class frmGenerarD1
         Try
             objExcel.Workbooks.Open(txtRutaExcel.Text)
             ' The workbook just opened is the active one, so Sheets lists its sheets. cbHoja is
-            ' added to, not cleared, each time the box is left.
+            ' cleared and refilled each time the box is left.
+            cbHoja.Items.Clear()
             For Each hoja In objExcel.Sheets
                 cbHoja.Items.Add(hoja.Name)
             Next
