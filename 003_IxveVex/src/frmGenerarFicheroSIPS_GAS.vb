@@ -33,6 +33,7 @@ Public Class frmGenerarFicheroSIPS_GAS
     Private ficheroConsumos As String = ""
     Private ficheroLOPD As String = ""
     Private codempresa As String = ""
+    Private enviado As Boolean = False
     Private FTP As String = "ftp://portal.example/xls"
     Private UserFTP As String = "<FTP_USER>"
     Private PassFTP As String = "<FTP_PASSWORD>"
@@ -153,8 +154,9 @@ L0:
         Try
             'Se coge el último cambio con estado CE, hagan el cambio que hagan, aunque sea posterior a la CE
             'Si hubiera más de una CE con la misma fecha tomar la última
-            Dim sql As String = "SELECT max(CambiosCAgenda.Fecha) as UltimoCambio FROM Abonados  INNER JOIN CambiosCDatos ON Abonados.empresa = dbo.CambiosCDatos.Empresa AND dbo.Abonados.CodAbonado = dbo.CambiosCDatos.ActualCliente  INNER JOIN CambiosCAgenda ON CambiosCDatos.Empresa = CambiosCAgenda.Empresa AND CambiosCDatos.ActualCliente = CambiosCAgenda.ActualCliente AND              CambiosCDatos.Secuencia = CambiosCAgenda.Secuencia  INNER JOIN CambiosCEstados ON CambiosCAgenda.Empresa = CambiosCEstados.Empresa AND CambiosCAgenda.Estado = CambiosCEstados.Codigo  WHERE (CambiosCEstados.Clave = N'CE') and codabonado= @abonado"
+            Dim sql As String = "SELECT max(CambiosCAgenda.Fecha) as UltimoCambio FROM Abonados  INNER JOIN CambiosCDatos ON Abonados.empresa = dbo.CambiosCDatos.Empresa AND dbo.Abonados.CodAbonado = dbo.CambiosCDatos.ActualCliente  INNER JOIN CambiosCAgenda ON CambiosCDatos.Empresa = CambiosCAgenda.Empresa AND CambiosCDatos.ActualCliente = CambiosCAgenda.ActualCliente AND              CambiosCDatos.Secuencia = CambiosCAgenda.Secuencia  INNER JOIN CambiosCEstados ON CambiosCAgenda.Empresa = CambiosCEstados.Empresa AND CambiosCAgenda.Estado = CambiosCEstados.Codigo  WHERE (CambiosCEstados.Clave = N'CE') and Abonados.empresa = @empresa and codabonado= @abonado"
             Dim db As New SqlCommand(sql, Datos.db)
+            db.Parameters.AddWithValue("@empresa", CodigoEmpresa)
             db.Parameters.AddWithValue("@abonado", abonado)
             Dim da As New SqlDataAdapter(db)
             Dim tb As New DataTable
@@ -339,14 +341,14 @@ L0:
                         ' cutting, so "230 V" is handled as "230V".
                         If tension.ToString().Replace(" ", "").Length > 2 Then
                             Dim tensionAux As Double = 0
-                            ' With a one-character suffix, the three characters before it are kept
+                            ' With a one-character suffix, up to three characters before it are kept
                             ' ("230V" gives "230"). When the last character is a digit, the last
                             ' three are kept ("Baja 400" gives "400"). If the kept part does not
                             ' parse as a number, tension is left empty.
                             If Not IsNumeric(tension.ToString.Substring(tension.ToString.Length - 1, 1)) Then
                                 Dim longitud As Integer = r.Item("tension").ToString().Replace(" ", "").Length
-                                If Double.TryParse(r.Item("tension").ToString.Replace(" ", "").Substring(longitud - 4, 3), tensionAux) Then
-                                    tension = r.Item("tension").ToString.Replace(" ", "").Substring(longitud - 4, 3)
+                                If Double.TryParse(r.Item("tension").ToString.Replace(" ", "").Substring(Math.Max(longitud - 4, 0), Math.Min(longitud - 1, 3)), tensionAux) Then
+                                    tension = r.Item("tension").ToString.Replace(" ", "").Substring(Math.Max(longitud - 4, 0), Math.Min(longitud - 1, 3))
                                 Else
                                     tension = ""
                                 End If
@@ -417,6 +419,7 @@ L0:
                 Next
             End If
         Catch ex As Exception
+            tabla = Nothing
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
@@ -478,9 +481,11 @@ L0:
                 lblInfoDatos.Visible = False
                 cargandoDatos.Visible = False
                 If cargandoDatos.Visible = False And cargandoConsumos.Visible = False Then pnlProgreso.Visible = False
+                If todos = True Then habilitarBotones()
             End If
 
         Catch ex As Exception
+            If todos = True Then habilitarBotones()
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
@@ -588,6 +593,7 @@ L0:
                 Next
             End If
         Catch ex As Exception
+            tablaConsumos = Nothing
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
@@ -637,8 +643,10 @@ L0:
                 lblInfoConsumos.Visible = False
                 cargandoConsumos.Visible = False
                 If cargandoDatos.Visible = False And cargandoConsumos.Visible = False Then pnlProgreso.Visible = False
+                If todos = True Then habilitarBotones()
             End If
         Catch ex As Exception
+            If todos = True Then habilitarBotones()
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
@@ -704,6 +712,7 @@ L0:
             End If
 
         Catch ex As Exception
+            tablaLOPD = Nothing
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
@@ -736,8 +745,8 @@ L0:
                 cargandoLOPD.Visible = False
 
                 ' The zip and upload run only at the end of the chain, once the other two spinners
-                ' are hidden. btnGenerarTodos is re-enabled only here because the chain is the
-                ' only path that disables it.
+                ' are hidden. btnGenerarTodos is re-enabled here, or by habilitarBotones when a step
+                ' of the chain fails, because the chain is the only path that disables it.
                 If cargandoDatos.Visible = False And cargandoConsumos.Visible = False Then
                     pnlProgreso.Visible = False
                     If todos = True Then
@@ -747,15 +756,17 @@ L0:
                     btnDatos.Enabled = True
                     btnConsumos.Enabled = True
                     btnLOPD.Enabled = True
-                    MessageBox.Show("Proceso completado", "Welnerio")
+                    If todos = False Or enviado = True Then MessageBox.Show("Proceso completado", "Welnerio")
                 End If
             Else
                 lblInfoLOPD.Text = ""
                 lblInfoLOPD.Visible = False
                 cargandoLOPD.Visible = False
                 If cargandoDatos.Visible = False And cargandoConsumos.Visible = False Then pnlProgreso.Visible = False
+                If todos = True Then habilitarBotones()
             End If
         Catch ex As Exception
+            If todos = True Then habilitarBotones()
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
@@ -812,11 +823,20 @@ L0:
         End Try
     End Sub
 
+    Private Sub habilitarBotones()
+        btnGenerarTodos.Enabled = True
+        btnDatos.Enabled = True
+        btnConsumos.Enabled = True
+        btnLOPD.Enabled = True
+    End Sub
+
     Private Sub comprimirFicherosYenviar()
         Try
+            enviado = False
             codempresa = getCodEmpresa()
-            ' InputBox returns "" on Cancel, which would name the archive "_CNMC.zip".
+            ' InputBox returns "" on Cancel, and then nothing is zipped or sent.
             If codempresa = "" Then codempresa = InputBox("No se ha encontrado el código de distribuidora. Por favor, indíquelo a continuación ", "Welnerio", "0000")
+            If codempresa = "" Then Exit Sub
 
             Dim directorio As String = AppPath(True) & "FicherosSIPS"
             Dim di As New DirectoryInfo(directorio)
@@ -833,7 +853,7 @@ L0:
 
             zip.Save(AppPath(True) & "FicherosSIPS\" & codempresa & "_CNMC.zip")
 
-            subirFichero(AppPath(True) & "FicherosSIPS\" & codempresa & "_CNMC.zip", FTP & "/" & codempresa & "_CNMC.zip", FTP)
+            enviado = (subirFichero(AppPath(True) & "FicherosSIPS\" & codempresa & "_CNMC.zip", FTP & "/" & codempresa & "_CNMC.zip", FTP) = "")
 
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
@@ -863,8 +883,8 @@ L0:
             Dim buffer As Byte() = New Byte(bufferLength) {}
             Dim content As Integer
 
-            Dim fs As FileStream = fichero.OpenRead()
-            Dim stream As Stream = request.GetRequestStream()
+            Using fs As FileStream = fichero.OpenRead()
+            Using stream As Stream = request.GetRequestStream()
             content = fs.Read(buffer, 0, bufferLength)
 
             ' Read returns 0 only at end of file. Each pass writes exactly the bytes just read, so
@@ -876,11 +896,13 @@ L0:
 
             stream.Close()
             fs.Close()
+            End Using
+            End Using
 
             Return String.Empty
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
-            Return ""
+            Return ex.Message
         End Try
     End Function
 #End Region
