@@ -147,8 +147,9 @@ L0:     MsgBox(Err.Description)
                 " INNER JOIN CambiosCAgenda ON CambiosCDatos.Empresa = CambiosCAgenda.Empresa AND CambiosCDatos.ActualCliente = CambiosCAgenda.ActualCliente AND " & _
                 "             CambiosCDatos.Secuencia = CambiosCAgenda.Secuencia " & _
                 " INNER JOIN CambiosCEstados ON CambiosCAgenda.Empresa = CambiosCEstados.Empresa AND CambiosCAgenda.Estado = CambiosCEstados.Codigo " & _
-                " WHERE (CambiosCEstados.Clave = N'CE') and codabonado= @abonado"
+                " WHERE (CambiosCEstados.Clave = N'CE') and Abonados.empresa = @empresa and codabonado= @abonado"
             Dim comando As New SqlClient.SqlCommand(ssql, db)
+            comando.Parameters.AddWithValue("@empresa", CodigoEmpresa)
             comando.Parameters.AddWithValue("@abonado", abonado)
             Dim adapter1 As New SqlClient.SqlDataAdapter(comando)
             Dim tabla1 As New DataTable
@@ -329,9 +330,8 @@ L0:     MsgBox(Err.Description)
             Dim adapter1 As New SqlClient.SqlDataAdapter(comando)
             Dim tabla1 As New DataTable
             adapter1.Fill(tabla1)
-            ' tabla is only created once the query has returned. If Fill throws, tabla keeps
-            ' whatever it held before. On a first run that is Nothing, and the completed handler
-            ' then writes no file.
+            ' tabla is only created once the query has returned. If Fill or a row throws, the
+            ' Catch sets tabla to Nothing, and the completed handler then writes no file.
             tabla = New DataTable
             ' The order of these Add calls fixes the column order of the table that is handed to
             ' the CSV writer.
@@ -507,7 +507,7 @@ L0:     MsgBox(Err.Description)
 
                                 Dim valorNum As Double = 0
 
-                                ' A trailing unit is dropped by taking the three characters before
+                                ' A trailing unit is dropped by taking up to three characters before
                                 ' the last one, so "230 V" becomes "230V" and yields "230". If
                                 ' those three characters are not a number the value becomes empty
                                 ' and maps to the default. A description ending in a digit has its
@@ -515,8 +515,8 @@ L0:     MsgBox(Err.Description)
                                 If Not IsNumeric((Tension.ToString.Substring(Tension.ToString.Length - 1, 1))) Then
                                     Dim longitude As Integer
                                     longitude = Fila("tension").ToString.Replace(" ", "").Length
-                                    If Double.TryParse(Fila("tension").ToString.Replace(" ", "").Substring(longitude - 4, 3), valorNum) Then
-                                        Tension = Fila("tension").ToString.Replace(" ", "").Substring(longitude - 4, 3)
+                                    If Double.TryParse(Fila("tension").ToString.Replace(" ", "").Substring(Math.Max(longitude - 4, 0), Math.Min(longitude - 1, 3)), valorNum) Then
+                                        Tension = Fila("tension").ToString.Replace(" ", "").Substring(Math.Max(longitude - 4, 0), Math.Min(longitude - 1, 3))
                                     Else
                                         Tension = ""
                                     End If
@@ -533,6 +533,7 @@ L0:     MsgBox(Err.Description)
                         Tension = 0
                     End If
 
+                    Dim TensionOrig As String = Tension
                     Select Case Tension
                         Case "220"
                             Tension = "01"
@@ -794,7 +795,7 @@ L0:     MsgBox(Err.Description)
                     Else
                         fila2("codigoTelegestion") = Fila("CodigoOficial")
                     End If
-                    If Tension >= "230" Then
+                    If Val(TensionOrig) >= 230 Then
                         fila2("codigoFasesEquipoMedida") = "T"
                     Else
                         fila2("codigoFasesEquipoMedida") = "M"
@@ -886,6 +887,7 @@ L0:     MsgBox(Err.Description)
                 Next
             End If
         Catch ex As Exception
+            tabla = Nothing
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
@@ -964,7 +966,7 @@ L0:     MsgBox(Err.Description)
                                         " and contadores.abonado = Abonados.CodAbonado" &
                                     " left join situacionestelegestion on contadores.situacionTG = situacionestelegestion.codigo" &
                                     " where abonados.empresa= @empresa" &
-                                    " and (Abonados.ApliMax<>'A' and Abonados.ApliMax<>'T' and Abonados.ApliMax<>'I' ) and isnull(Abonados.Condabo,'')<>'Baja' " & filAutorizacion &
+                                    " and (Abonados.ApliMax<>'A' and Abonados.ApliMax<>'T' and Abonados.ApliMax<>'I' AND Abonados.ApliMax <> 'R' ) and isnull(Abonados.Condabo,'')<>'Baja' " & filAutorizacion &
                                     " "
 
             Dim comando As New SqlClient.SqlCommand(ssql, db)
@@ -1211,6 +1213,7 @@ L0:     MsgBox(Err.Description)
                 Next
             End If
         Catch ex As Exception
+            tablaConsumos = Nothing
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
@@ -1225,8 +1228,8 @@ L0:     MsgBox(Err.Description)
 
     Private Sub bgConsumos_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles bgConsumos.RunWorkerCompleted
         Try
-            ' tablaConsumos stays Nothing until a consumption query has returned, so a run that
-            ' failed before then writes no file.
+            ' tablaConsumos is Nothing when the consumption run failed, so a failed run writes no
+            ' file.
             If tablaConsumos IsNot Nothing Then
                 lblInfoConsumos.Text = "... Generando fichero ..."
                 ficheroConsumos = ""
@@ -1323,9 +1326,9 @@ L0:     MsgBox(Err.Description)
             Dim content(BufferSize) As Byte
             Dim dataRead As Integer
             ' Abre el fichero para lectura
-            Dim fs As System.IO.FileStream = fichero.OpenRead()
+            Using fs As System.IO.FileStream = fichero.OpenRead()
             ' Almacena el fichero en el stream de petición
-            Dim rs As System.IO.Stream = peticion.GetRequestStream()
+            Using rs As System.IO.Stream = peticion.GetRequestStream()
             'Lee el fichero
             dataRead = fs.Read(content, 0, BufferSize)
             ' Read returns 0 only at the end of the file, which ends the loop.
@@ -1338,6 +1341,8 @@ L0:     MsgBox(Err.Description)
             rs.Close()
             ' Cierra el Stream del archivo subido
             fs.Close()
+            End Using
+            End Using
 
             Return (String.Empty)
         Catch ex As Exception
