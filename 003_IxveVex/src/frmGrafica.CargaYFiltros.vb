@@ -95,9 +95,9 @@ Partial Public Class frmGrafica
             dtpDesde.Value = "01/" + Now.Month.ToString + "/" + Now.Year.ToString
             dtpHasta.Value = Now.AddDays(-1).ToShortDateString
 
-            lblDias.Text = Now.Day.ToString + " días mostrados"
-            lblDias2.Text = Now.Day.ToString + " días mostrados"
-            lblDias3.Text = Now.Day.ToString + " días mostrados"
+            lblDias.Text = (Now.Day - 1).ToString + " días mostrados"
+            lblDias2.Text = (Now.Day - 1).ToString + " días mostrados"
+            lblDias3.Text = (Now.Day - 1).ToString + " días mostrados"
 
             tabControl.SelectedTab = tabGeneral
             ' Assigning a new instance to a WithEvents field moves the Handles-bound handlers onto
@@ -229,8 +229,8 @@ err_:
                         filtro = filtro & " AND CONVERT(Potencia, System.Double) > 10000 "
                 End Select
             Else
-                If Not txtPotDesde.Text = "" Then : filtro = filtro & " and CONVERT(Potencia, System.Double) >=" & txtPotDesde.Text & " " : End If
-                If Not txtPotHasta.Text = "" Then : filtro = filtro & " and CONVERT(Potencia, System.Double) <=" & txtPotHasta.Text & " " : End If
+                If Not txtPotDesde.Text = "" Then : filtro = filtro & " and CONVERT(Potencia, System.Double) >=" & txtPotDesde.Text.Replace(",", ".") & " " : End If
+                If Not txtPotHasta.Text = "" Then : filtro = filtro & " and CONVERT(Potencia, System.Double) <=" & txtPotHasta.Text.Replace(",", ".") & " " : End If
             End If
             If Not cmbTarifa.Text = "" Then : filtro = filtro & " and Tarifa = '" & cmbTarifa.Text.Replace("'", "''") & "' " : End If
             ' Rows with condabo 'Baja' are hidden unless chkBajas is checked.
@@ -248,6 +248,7 @@ err_:
     Private Sub filtrarYCargar()
         Try
             Filtrar()
+            If dvDatos Is Nothing Then Exit Sub
             ' The fields are filled only when exactly one row matches; with none or several, the
             ' form is left as typed. Each ToTable call builds a fresh copy of the filtered rows.
             If dvDatos.ToTable.Rows.Count = 1 Then
