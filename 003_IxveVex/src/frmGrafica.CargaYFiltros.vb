@@ -415,8 +415,8 @@ err_:
         Else
             lblAct.Text = "Curva Facturable"
         End If
-        ' Reset clears the chart before the worker starts. The styling below runs on the UI thread
-        ' while the worker is already running.
+        ' Reset clears the chart before the worker starts. The worker hands its work to the UI
+        ' thread, so it runs after the styling below.
         graficoAct.Reset()
         BGActivaReactiva = New System.ComponentModel.BackgroundWorker
         BGActivaReactiva.RunWorkerAsync()

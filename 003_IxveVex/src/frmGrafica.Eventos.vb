@@ -18,6 +18,10 @@ Partial Public Class frmGrafica
     End Sub
 
     Private Sub BGActivaReactiva_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles BGActivaReactiva.DoWork
+        If Me.InvokeRequired Then
+            Me.Invoke(New System.ComponentModel.DoWorkEventHandler(AddressOf BGActivaReactiva_DoWork), sender, e)
+            Return
+        End If
         Try
             cargarDatosGraficoAct()
         Catch ex As Exception

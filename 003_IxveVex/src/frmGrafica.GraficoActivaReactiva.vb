@@ -101,12 +101,12 @@ Partial Public Class frmGrafica
         ' DBNull hours are left out of the maximum, minimum, total and count.
         For i As Integer = 0 To dtHorasVacias.Rows.Count - 1
 
-            If i = 0 Then
-                If Not IsDBNull((dtHorasVacias.Rows(i).Item("activaeinc"))) Then
+            If NActiva = 0 OrElse NReac = 0 Then
+                If NActiva = 0 AndAlso Not IsDBNull((dtHorasVacias.Rows(i).Item("activaeinc"))) Then
                     ActivaMax = dtHorasVacias.Rows(i).Item("activaeinc")
                     ActivaMin = dtHorasVacias.Rows(i).Item("activaeinc")
                 End If
-                If Not IsDBNull((dtHorasVacias.Rows(i).Item("Reactiva"))) Then
+                If NReac = 0 AndAlso Not IsDBNull((dtHorasVacias.Rows(i).Item("Reactiva"))) Then
                     ReacMax = dtHorasVacias.Rows(i).Item("Reactiva")
                     ReacMin = dtHorasVacias.Rows(i).Item("Reactiva")
                 End If
@@ -233,8 +233,7 @@ Partial Public Class frmGrafica
             .ScaleMenuItems.Add(1.0, "10:10")
 
             ' Longer ranges start more zoomed in. For example, 168 hours (7 days) falls under >
-            ' 144 and gets 0.6. At 72 hours or fewer no case matches, so the scale stays as it
-            ' was.
+            ' 144 and gets 0.6. At 72 hours or fewer the whole range is shown at 1.0.
             Select Case cuantas
                 Case Is > 696
                     .Scale = 0.05
@@ -256,9 +255,11 @@ Partial Public Class frmGrafica
 
                 Case Is > 72
                     .Scale = 0.8
+                Case Else
+                    .Scale = 1.0
             End Select
             .Visible = True
-            ' This keeps the scale actually applied, including when no case matched above.
+            ' This keeps the scale actually applied.
             escala = .Scale
 
         End With
