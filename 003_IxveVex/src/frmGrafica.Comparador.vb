@@ -5,6 +5,10 @@ Partial Public Class frmGrafica
     Inherits System.Windows.Forms.Form
 
     Private Sub BGComparador_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles BGComparador.DoWork
+        If Me.InvokeRequired Then
+            Me.Invoke(New System.ComponentModel.DoWorkEventHandler(AddressOf BGComparador_DoWork), sender, e)
+            Return
+        End If
         Try
 
             Dim UnidadHoras As String = "Horas"
@@ -162,15 +166,19 @@ Partial Public Class frmGrafica
 
 
             'Get the Activa máxima
+            Dim sembrado As Boolean = False
             For K As Integer = 0 To dt.Rows.Count - 1
-                ' On the first row, the extremes are seeded from activaeincB when present, then
-                ' compared with V and F. The block below repeats the same comparisons for row 0,
-                ' which leaves max and min unchanged.
-                If K = 0 Then
-                    If Not IsDBNull(dt.Rows(K)("activaeincB")) Then
-                        ActivaMaxCom = dt.Rows(K)("activaeincB")
-                        ActivaMinCom = dt.Rows(K)("activaeincB")
-                    End If
+                ' On the first row holding a reading, the extremes are seeded from it (B, else V,
+                ' else F), then compared with V and F. The block below repeats the same
+                ' comparisons for that row, which leaves max and min unchanged.
+                If Not sembrado Then
+                    For Each col As String In {"activaeincB", "activaeincV", "activaeincF"}
+                        If Not sembrado AndAlso Not IsDBNull(dt.Rows(K)(col)) Then
+                            ActivaMaxCom = dt.Rows(K)(col)
+                            ActivaMinCom = dt.Rows(K)(col)
+                            sembrado = True
+                        End If
+                    Next
                     If Not IsDBNull(dt.Rows(K)("activaeincV")) Then
                         If dt.Rows(K)("activaeincV").ToString <> "" Then
 
@@ -244,6 +252,7 @@ Partial Public Class frmGrafica
             ActivaMedCom = ActivaTotCom / NActivaCom
 
             GraficoComp.ChartArea.AxisX.AnnoMethod = C1.Win.C1Chart.AnnotationMethodEnum.ValueLabels 'Anotaciones por puntos en x de texto
+            GraficoComp.ChartArea.AxisX.ValueLabels.Clear()
             Dim vlCount As Integer = 0
             For Each drGrafico As DataRow In dt.Rows
                 If DateTime.Parse(drGrafico("fechamed")).Hour = 12 Then
@@ -281,6 +290,7 @@ Partial Public Class frmGrafica
 
 
             Dim pSeries As C1.Win.C1Chart.PointStylesCollection = GraficoComp.ChartGroups(0).ChartData.PointStylesList
+            pSeries.Clear()
 
             Dim ps1 As C1.Win.C1Chart.PointStyle = pSeries.AddNewPointStyle
             ps1.LineStyle.Pattern = C1.Win.C1Chart.LinePatternEnum.DashDotDot 'Patron de linea
@@ -372,7 +382,7 @@ Partial Public Class frmGrafica
 
             ' Longer ranges show a smaller fraction of the axis at once. Thresholds are hours: 696
             ' is 29 days, 168 is 7 days, 72 is 3 days. Example: a 30-day range (720 h) shows 5% at
-            ' a time. At 72 hours or fewer, the scale is left as it already was.
+            ' a time. At 72 hours or fewer, the whole axis is shown.
             Select Case maxIter
                 Case Is > 696
                     GraficoComp.ChartArea.AxisX.ScrollBar.Scale = 0.05
@@ -392,6 +402,8 @@ Partial Public Class frmGrafica
                     GraficoComp.ChartArea.AxisX.ScrollBar.Scale = 0.7
                 Case Is > 72
                     GraficoComp.ChartArea.AxisX.ScrollBar.Scale = 0.8
+                Case Else
+                    GraficoComp.ChartArea.AxisX.ScrollBar.Scale = 1.0
             End Select
 
             GraficoComp.ChartArea.AxisX.ScrollBar.Visible = True
