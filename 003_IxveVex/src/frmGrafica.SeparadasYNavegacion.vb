@@ -9,6 +9,10 @@ Partial Public Class frmGrafica
 
 
     Private Sub BGSeparadas_DoWork(sender As Object, e As DoWorkEventArgs) Handles BGSeparadas.DoWork
+        If Me.InvokeRequired Then
+            Me.Invoke(New DoWorkEventHandler(AddressOf BGSeparadas_DoWork), sender, e)
+            Return
+        End If
         Try
             Dim titx As String = "Horas"
             Dim tity As String = "kWh"
@@ -193,6 +197,7 @@ Partial Public Class frmGrafica
                 'Añadir linea cada 12 y síla primera = false
                 Dim contVal As Integer = 0
                 grafVal.ChartArea.AxisX.AnnoMethod = C1.Win.C1Chart.AnnotationMethodEnum.ValueLabels
+                grafVal.ChartArea.AxisX.ValueLabels.Clear()
 
                 contVal = 0
                 ' contVal is the row index, so it is also the X position of that hour. Row k holds
@@ -227,6 +232,7 @@ Partial Public Class frmGrafica
             With Me.grafFact
                 Dim contFact As Integer = 0
                 grafFact.ChartArea.AxisX.AnnoMethod = C1.Win.C1Chart.AnnotationMethodEnum.ValueLabels
+                grafFact.ChartArea.AxisX.ValueLabels.Clear()
 
                 contFact = 0
                 For Each dr As DataRow In dsAuxFact.Rows
@@ -258,6 +264,8 @@ Partial Public Class frmGrafica
             ''MAXIMO
             Dim psc As C1.Win.C1Chart.PointStylesCollection = grafVal.ChartGroups(0).ChartData.PointStylesList
             Dim pscFact As C1.Win.C1Chart.PointStylesCollection = grafFact.ChartGroups(0).ChartData.PointStylesList
+            psc.Clear()
+            pscFact.Clear()
 
             Dim ps = psc.AddNewPointStyle()
             ps.LineStyle.Pattern = C1.Win.C1Chart.LinePatternEnum.Solid
@@ -322,8 +330,7 @@ Partial Public Class frmGrafica
 
                 ' Longer ranges show a smaller visible fraction. For 30 days, 720 hours is over
                 ' 696, so 0.05 shows about 36 hours at a time. Thresholds are checked from the
-                ' largest down. Ranges of 72 hours or fewer match no case and leave Scale as it
-                ' was.
+                ' largest down. Ranges of 72 hours or fewer show the whole range.
                 Select Case DifHorasVal
                     Case Is > 696 : .Scale = 0.05
                     Case Is > 576 : .Scale = 0.1
@@ -334,6 +341,7 @@ Partial Public Class frmGrafica
                     Case Is > 144 : .Scale = 0.6
                     Case Is > 120 : .Scale = 0.7
                     Case Is > 72 : .Scale = 0.8
+                    Case Else : .Scale = 1
                 End Select
 
                 .Visible = True
@@ -358,6 +366,7 @@ Partial Public Class frmGrafica
                     Case Is > 144 : .Scale = 0.6
                     Case Is > 120 : .Scale = 0.7
                     Case Is > 72 : .Scale = 0.8
+                    Case Else : .Scale = 1
                 End Select
                 .Visible = True
                 .Size = 8
@@ -520,8 +529,7 @@ L0:
             Dim objExcelLog As New Microsoft.Office.Interop.Excel.Application
             objLibroExcelLog = objExcelLog.Workbooks.Add
             Dim cultureAnterior As System.Globalization.CultureInfo = System.Threading.Thread.CurrentThread.CurrentCulture
-            ' From here on, the thread formats numbers and dates in es-ES while the sheets are
-            ' written.
+            ' While the sheets are written, the thread formats numbers and dates in es-ES.
             System.Threading.Thread.CurrentThread.CurrentCulture = New System.Globalization.CultureInfo("es-ES")
             Dim i As Integer
             For i = 0 To DataSetExportar.Tables.Count - 1
@@ -544,6 +552,7 @@ L0:
                     j = j + 1
                 End If
             Next
+            System.Threading.Thread.CurrentThread.CurrentCulture = cultureAnterior
             objExcelLog.DisplayAlerts = False
             Cursor.Current = Cursors.Arrow
             If Not IO.Directory.Exists(AppPath(True) & "LiquidacionesPassPool\") Then
