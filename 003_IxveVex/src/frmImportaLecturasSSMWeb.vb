@@ -6,14 +6,15 @@ Public Class frmImportaLecturasSSMWeb
     Friend WithEvents BGImportaCierresEndesa As System.ComponentModel.BackgroundWorker
     Private Sub btnImportaCierresEndesa_Click(sender As Object, e As EventArgs) Handles btnImportaCierresEndesa.Click
         Try
+            If BGImportaCierresEndesa IsNot Nothing AndAlso BGImportaCierresEndesa.IsBusy Then Exit Sub
             ' CInt throws on non-numeric input, which is caught below, so the worker never starts.
             ' The inputs are copied to fields so the worker never reads the controls.
             anio = CInt(txtAño.Text)
             mes = CInt(txtPeriodo.Text)
             tipoperiodo = cbPeriodo.Text
             RestarFecha = chkRestaFecha.Checked
-            ' A new worker is created on each click. Assigning the WithEvents field attaches the
-            ' Handles methods.
+            ' A new worker is created on each click made while no import is running. Assigning the
+            ' WithEvents field attaches the Handles methods.
             BGImportaCierresEndesa = New BackgroundWorker
             BGImportaCierresEndesa.WorkerReportsProgress = True
             BGImportaCierresEndesa.RunWorkerAsync()
@@ -70,6 +71,7 @@ Public Class frmImportaLecturasSSMWeb
             If Fichero <> "" Then
                 Dim ds As New DataSet
                 Dim Columnas As DataTable = csvToDatatable(Fichero)
+                If Columnas.Rows.Count = 0 Then Errores = True
                 Dim PrimeraColumna As Boolean = False
                 Dim Cups As String = ""
                 Dim CUPS20 As String = ""
@@ -146,6 +148,7 @@ Public Class frmImportaLecturasSSMWeb
                                     dtLecturas.Rows.Add(drCierre)
                                 End If
                                 drCierre = Nothing
+                                insertDatos = False
                                 ' On the first row of a new customer, an empty first column ends
                                 ' the file, after the pending reading has been added.
                                 If rw(0).ToString = "" Then
@@ -205,11 +208,11 @@ Public Class frmImportaLecturasSSMWeb
                         ' file.
                         If rw(6).ToString = "Energ�a activa previa (import)" OrElse rw(6).ToString = "Energía activa actual (import)" OrElse rw(6).ToString = "Energia activa actual (import)" OrElse rw(6).ToString = "Energía activa previa (import)" OrElse rw(6).ToString = "Energia activa previa (import)" Then
                             insertDatos = True
-                            ' Columns 9 to 11 map by tariff periods: more than 3 fills P1 to P3; 2
+                            ' Columns 9 to 11 map by tariff periods: 3 or more fills P1 to P3; 2
                             ' puts column 9 in P1 and column 10 in P3; 1 puts column 9 in P2. With
-                            ' 0 or 3 nothing is set here, and the loop below sets zero. Watt-hours
+                            ' 0 nothing is set here, and the loop below sets zero. Watt-hours
                             ' become kWh, so 1234567 becomes 1234.567 before RoundSys.
-                            If periodos > 3 Then
+                            If periodos >= 3 Then
                                 drCierre("P1ActivaActual") = Datos.RoundSys(CDbl(If(rw(8), 0) / 1000), 0)
                                 drCierre("P2ActivaActual") = Datos.RoundSys(CDbl(If(rw(9), 0) / 1000), 0)
                                 drCierre("P3ActivaActual") = Datos.RoundSys(CDbl(If(rw(10), 0) / 1000), 0)
