@@ -103,9 +103,9 @@ Partial Public Class frmImportarCierres
         ' still follows.
         For Each sFichero In My.Computer.FileSystem.GetFiles(rutaImportarManual, FileIO.SearchOption.SearchTopLevelOnly)
 
-            ' The test is a case-sensitive match on the full path that GetFiles returns, not only
-            ' on the file name.
-            If sFichero.Contains("S04") Then
+            ' The test is a case-sensitive match on the file name only, not on the folder path
+            ' that GetFiles returns.
+            If Path.GetFileName(sFichero).Contains("S04") Then
                 Dim rutaImportarKWH1 As String = rutaImportarManual
                 Dim archivou As String = sFichero
 
