@@ -81,6 +81,7 @@ Partial Public Class frmImportarCierres
                             CodClienteFichero = dsFichero.Tables("Cnc").Rows(fila).Item("Id")
 
                             For filaCont As Integer = 0 To dsFichero.Tables("Cnt").Rows.Count - 1
+                                If dsFichero.Tables("Cnt").Rows(filaCont).Item("Cnc_Id").ToString <> dsFichero.Tables("Cnc").Rows(fila).Item("Cnc_Id").ToString Then Continue For
 
                                 Dim FechaCierreIncorrecta As Boolean = False
                                 CierreSinLecturasAnteriores = False
@@ -274,16 +275,16 @@ Partial Public Class frmImportarCierres
                                                     TipoTelelectura = "I"
                                                     FiltroC = " and (NUMCONTRATO=" & TipoContrato & " Or  NUMCONTRATO= 3) "
                                             End Select
+
+
+                                            Reactivas = IIf(dtContadores.Rows(0).Item("ReacSN").ToString.ToUpper = "NO" Or dtContadores.Rows(0).Item("ReacSN").ToString.ToUpper = "", False, True)
+
+
+                                            Meses = dtContadores.Rows(0).Item("MESES")
                                         End If
 
 
-                                        Reactivas = IIf(dtContadores.Rows(0).Item("ReacSN").ToString.ToUpper = "NO" Or dtContadores.Rows(0).Item("ReacSN").ToString.ToUpper = "", False, True)
-
-
                                         ValidacionHorario = True
-
-
-                                        Meses = dtContadores.Rows(0).Item("MESES")
 
                                         Dim FiltroPeriodo As String
 
@@ -305,7 +306,7 @@ Partial Public Class frmImportarCierres
 
                                         daContratosOld.Fill(dtContratosOld)
 
-                                        If dtContratosOld.Rows.Count > 0 AndAlso dtContadores.Rows(0).Item("CONDABO").ToString.ToUpper <> "BAJA" Then
+                                        If dtContratosOld.Rows.Count > 0 AndAlso dtContadores.Rows.Count > 0 AndAlso dtContadores.Rows(0).Item("CONDABO").ToString.ToUpper <> "BAJA" Then
 
                                             If DateTime.Parse(dtContratosOld.Rows(0).Item("FECHAFIN")).Day <> 1 Then
 
