@@ -25,7 +25,6 @@ err_Renamed:
     End Sub
 
     Function AbonadoContador(ByVal numeroSerie As String) As Long
-        CodigoEmpresa = 1
         Dim comando As New SqlClient.SqlCommand("SELECT ABONADO FROM CONTADORES c left join abonados a on c.ABONADO = a.codabonado  " &
                                                          " WHERE a.EMPRESA=" & CodigoEmpresa & " AND c.NumeroSerie=@numeroSerie and CondaBo <> 'Baja'", db)
         ' A Nothing serial is sent as an empty string, so the query still runs.
