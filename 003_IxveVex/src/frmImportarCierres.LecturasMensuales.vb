@@ -13,9 +13,8 @@ Partial Public Class frmImportarCierres
                                                ByVal periodos As Integer, ByVal Reactiva As Boolean,
                                                ByVal Maximetro As Boolean, ByVal MesBimes As Integer, ByVal nombreabonado As String, ByVal año As Integer,
                                                ByVal mes As Integer) As Boolean
-        ' Any runtime error shows its description and then continues with the statement after the
-        ' failing one. Later steps may therefore run on partly filled data, and the return value
-        ' does not reflect the error.
+        ' Any runtime error shows its description and then leaves the function without saving
+        ' the reading. The return value does not reflect the error.
         On Error GoTo error1
         Dim mensajeerror As String = ""
         Dim perioimportar As String
@@ -70,7 +69,7 @@ Partial Public Class frmImportarCierres
         End If
 
         If tocaUpdate = False Then
-            Dim consulta22 As New SqlCommand("SELECT * FROM LECTURAS WHERE EMPRESA=@EMPRESA AND AÑOLECTURA=@AÑOLECTURA AND BIMLECTURA=@BIMLECTURA AND CODABONADO=@CODABONADO " &
+            Dim consulta22 As New SqlCommand("SELECT * FROM LECTURAS WHERE EMPRESA=@EMPRESA AND (AÑOLECTURA<@AÑOLECTURA OR (AÑOLECTURA=@AÑOLECTURA AND BIMLECTURA<=@BIMLECTURA)) AND CODABONADO=@CODABONADO " &
                                              "OrDER BY AÑOLECTURA DESC, BIMLECTURA DESC", db)
             consulta22.CommandTimeout = 0
             consulta22.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
@@ -203,14 +202,14 @@ Partial Public Class frmImportarCierres
                                         dtLecturas3.Rows(0).Item("P2MaximetroAei") = DBNull.Value
 
                                     End If
-                                    ' Demand and excess values are divided by 1000 and passed to
-                                    ' RoundSys with 3 places. For example, 12345 becomes 12.345.
-                                    If (Not IsDBNull(dtLecturas3.Rows(0).Item("P2MaximetroAei"))) Then
-                                        dtLecturas3.Rows(0).Item("P2MaximetroAei") = RoundSys(dtLecturas3.Rows(0).Item("P2MaximetroAei") / 1000, 3)
-                                    End If
-                                    If (Not IsDBNull(dtLecturas3.Rows(0).Item("P2Maximetro"))) Then
-                                        dtLecturas3.Rows(0).Item("P2Maximetro") = RoundSys(dtLecturas3.Rows(0).Item("P2Maximetro") / 1000, 3)
-                                    End If
+                                End If
+                                ' Demand and excess values are divided by 1000 and passed to
+                                ' RoundSys with 3 places. For example, 12345 becomes 12.345.
+                                If (Not IsDBNull(dtLecturas3.Rows(0).Item("P2MaximetroAei"))) Then
+                                    dtLecturas3.Rows(0).Item("P2MaximetroAei") = RoundSys(dtLecturas3.Rows(0).Item("P2MaximetroAei") / 1000, 3)
+                                End If
+                                If (Not IsDBNull(dtLecturas3.Rows(0).Item("P2Maximetro"))) Then
+                                    dtLecturas3.Rows(0).Item("P2Maximetro") = RoundSys(dtLecturas3.Rows(0).Item("P2Maximetro") / 1000, 3)
                                 End If
                             End If
                     End Select
@@ -676,6 +675,6 @@ Partial Public Class frmImportarCierres
         Exit Function
 error1:
         MessageBox.Show(Err.Description, "Welnerio")
-        Resume Next
+        Exit Function
     End Function
 End Class
