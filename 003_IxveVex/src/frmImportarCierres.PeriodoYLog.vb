@@ -158,7 +158,7 @@ Err_:
         Exit Sub
 GPS_ERR:
         MessageBox.Show(Err.Description, "Welnerio")
-        Resume Next
+        Err.Raise(Err.Number, Err.Source, Err.Description)
     End Sub
 
 End Class
