@@ -76,7 +76,7 @@ Partial Public Class frmImportarCierres
                 ' that case the old and new tariffs differ. For a reading on the 15th with
                 ' MesBimes 1, a change after the 15th of the previous month and before the reading
                 ' date qualifies. Otherwise both codes take the tariff from the history. With no
-                ' history row, both stay empty.
+                ' history row, both take TarifaActual.
                 If dt.Rows(0).Item("FechaTraspaso") > fechaLectura.AddMonths(-MesBimes) And dt.Rows(0).Item("FechaTraspaso") < fechaLectura Then
                     tarifaofertaAct = TarifaActual
                     tarifaofertaAnt = dt.Rows(0).Item("TarifaXML").ToString
@@ -86,6 +86,9 @@ Partial Public Class frmImportarCierres
                     tarifaofertaAct = dt.Rows(0).Item("TarifaXML").ToString
 
                 End If
+            Else
+                tarifaofertaAnt = TarifaActual
+                tarifaofertaAct = TarifaActual
             End If
 
             Dim sqlcomm As New SqlCommand("SELECT COUNT(*) FROM LECTURAS WHERE EMPRESA=@EMPRESA AND AÑOLECTURA=@AÑOLECTURA AND BIMLECTURA=@BIMLECTURA AND CODABONADO=@CODABONADO", db)
@@ -102,7 +105,7 @@ Partial Public Class frmImportarCierres
 
             ' The previous reading is only looked up here when the target period is still empty.
             If Not existeLectura Then
-                Dim cmba As New SqlClient.SqlCommand("SELECT * FROM LECTURAS WHERE EMPRESA=@EMPRESA AND AÑOLECTURA=@AÑOLECTURA AND BIMLECTURA=@BIMLECTURA AND CODABONADO=@CODABONADO OrDER BY AÑOLECTURA DESC, BIMLECTURA DESC", db)
+                Dim cmba As New SqlClient.SqlCommand("SELECT * FROM LECTURAS WHERE EMPRESA=@EMPRESA AND (AÑOLECTURA<@AÑOLECTURA OR (AÑOLECTURA=@AÑOLECTURA AND BIMLECTURA<=@BIMLECTURA)) AND CODABONADO=@CODABONADO OrDER BY AÑOLECTURA DESC, BIMLECTURA DESC", db)
                 cmba.CommandTimeout = 0
                 cmba.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
                 cmba.Parameters.Add("@CODABONADO", SqlDbType.Int).Value = ClienteTraspaso
@@ -205,7 +208,7 @@ Partial Public Class frmImportarCierres
                 ' Same tariff: the previous reading's Actual values become Anterior unchanged per
                 ' band. Actual and maximeter restart at 0 before the current values are filled in.
                 ' Reactive columns change only when Reactiva is set.
-                If tarifaofertaAct = TarifaActual Then 'Si sigue usando el mismo contrato
+                If tarifaofertaAct = tarifaofertaAnt Then 'Si sigue usando el mismo contrato
 
                     For indice As Integer = 1 To 6
                         dt1.Rows(0)("P" & indice & "ActivaAnterior") = dtLect.Rows(0)("P" & indice & "ActivaActual")
