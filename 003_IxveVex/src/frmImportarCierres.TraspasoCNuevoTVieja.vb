@@ -99,7 +99,7 @@ Partial Public Class frmImportarCierres
                 yaexiste = True
             End If
             If yaexiste = False Then
-                Dim dalecturas As New SqlClient.SqlCommand("SELECT * FROM LECTURAS WHERE EMPRESA=@EMPRESA AND AÑOLECTURA=@AÑOLECTURA AND BIMLECTURA=@BIMLECTURA AND CODABONADO=@CODABONADO OrDER BY AÑOLECTURA DESC, BIMLECTURA DESC", db)
+                Dim dalecturas As New SqlClient.SqlCommand("SELECT * FROM LECTURAS WHERE EMPRESA=@EMPRESA AND (AÑOLECTURA<@AÑOLECTURA OR (AÑOLECTURA=@AÑOLECTURA AND BIMLECTURA<=@BIMLECTURA)) AND CODABONADO=@CODABONADO OrDER BY AÑOLECTURA DESC, BIMLECTURA DESC", db)
                 dalecturas.CommandTimeout = 0
                 dalecturas.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
                 dalecturas.Parameters.Add("@CODABONADO", SqlDbType.Int).Value = ClienteTraspaso
@@ -257,8 +257,8 @@ Partial Public Class frmImportarCierres
 
                         ' When tipoReactiva is True, REACTIVA4ABS is added in; otherwise 0 is.
                         If Reactiva = True Then
-                            dtlecturasActual.Rows(0).Item("P2ReactivaActual") = Math.Round(dtLecturas.Rows(0).Item("REACTIVA1ABS") _
-                                                                                           + IIf(tipoReactiva = True, dtLecturas.Rows(0).Item("REACTIVA4ABS"), 0) _
+                            dtlecturasActual.Rows(0).Item("P2ReactivaActual") = Math.Round((dtLecturas.Rows(0).Item("REACTIVA1ABS") _
+                                                                                           + IIf(tipoReactiva = True, dtLecturas.Rows(0).Item("REACTIVA4ABS"), 0)) _
                                                                                            * (dtRepartos.Rows(1).Item("Porcentaje") / 100))
 
                         End If
@@ -284,13 +284,13 @@ Partial Public Class frmImportarCierres
 
                                     dtlecturasActual.Rows(0).Item("P2MaximetroAei") = DBNull.Value
                                 End If
-
-                                ' Stored values are divided by 1000 and passed to RoundSys with 3
-                                ' decimals; for example, 15432 is stored as 15.432. Null fields
-                                ' are left null.
-                                If IsDBNull(dtlecturasActual.Rows(0).Item("P2MaximetroAei")) = False Then dtlecturasActual.Rows(0).Item("P2MaximetroAei") = RoundSys((dtlecturasActual.Rows(0).Item("P2MaximetroAei") / 1000), 3)
-                                If IsDBNull(dtlecturasActual.Rows(0).Item("P2Maximetro")) = False Then dtlecturasActual.Rows(0).Item("P2Maximetro") = RoundSys((dtlecturasActual.Rows(0).Item("P2Maximetro") / 1000), 3)
                             End If
+
+                            ' Stored values are divided by 1000 and passed to RoundSys with 3
+                            ' decimals; for example, 15432 is stored as 15.432. Null fields
+                            ' are left null.
+                            If IsDBNull(dtlecturasActual.Rows(0).Item("P2MaximetroAei")) = False Then dtlecturasActual.Rows(0).Item("P2MaximetroAei") = RoundSys((dtlecturasActual.Rows(0).Item("P2MaximetroAei") / 1000), 3)
+                            If IsDBNull(dtlecturasActual.Rows(0).Item("P2Maximetro")) = False Then dtlecturasActual.Rows(0).Item("P2Maximetro") = RoundSys((dtlecturasActual.Rows(0).Item("P2Maximetro") / 1000), 3)
                         End If
                     ' These tariffs fill P1 to P3 from the first three reparto rows; P4 to P6 keep
                     ' the zeros set above.
@@ -307,14 +307,14 @@ Partial Public Class frmImportarCierres
 
                         dtlecturasActual.Rows(0).Item("P3SalidaActual") = Math.Round(dtLecturas.Rows(0).Item("EXCESOS") * (dtRepartos.Rows(2).Item("Porcentaje") / 100))
                         If Reactiva = True Then
-                            dtlecturasActual.Rows(0).Item("P1ReactivaActual") = Math.Round(dtLecturas.Rows(0).Item("REACTIVA1ABS") _
-                                                                                       + IIf(tipoReactiva = True, dtLecturas.Rows(0).Item("REACTIVA4ABS"), 0) _
+                            dtlecturasActual.Rows(0).Item("P1ReactivaActual") = Math.Round((dtLecturas.Rows(0).Item("REACTIVA1ABS") _
+                                                                                       + IIf(tipoReactiva = True, dtLecturas.Rows(0).Item("REACTIVA4ABS"), 0)) _
                                                                                        * (dtRepartos.Rows(0).Item("Porcentaje") / 100))
-                            dtlecturasActual.Rows(0).Item("P2ReactivaActual") = Math.Round(dtLecturas.Rows(0).Item("REACTIVA1ABS") _
-                                                                                           + IIf(tipoReactiva = True, dtLecturas.Rows(0).Item("REACTIVA4ABS"), 0) _
+                            dtlecturasActual.Rows(0).Item("P2ReactivaActual") = Math.Round((dtLecturas.Rows(0).Item("REACTIVA1ABS") _
+                                                                                           + IIf(tipoReactiva = True, dtLecturas.Rows(0).Item("REACTIVA4ABS"), 0)) _
                                                                                            * (dtRepartos.Rows(1).Item("Porcentaje") / 100))
-                            dtlecturasActual.Rows(0).Item("P3ReactivaActual") = Math.Round(dtLecturas.Rows(0).Item("REACTIVA1ABS") _
-                                                                                           + IIf(tipoReactiva = True, dtLecturas.Rows(0).Item("REACTIVA4ABS"), 0) _
+                            dtlecturasActual.Rows(0).Item("P3ReactivaActual") = Math.Round((dtLecturas.Rows(0).Item("REACTIVA1ABS") _
+                                                                                           + IIf(tipoReactiva = True, dtLecturas.Rows(0).Item("REACTIVA4ABS"), 0)) _
                                                                                            * (dtRepartos.Rows(2).Item("Porcentaje") / 100))
                         End If
                         If Maximetro = True Then
@@ -357,14 +357,14 @@ Partial Public Class frmImportarCierres
 
                         dtlecturasActual.Rows(0).Item("P3SalidaActual") = Math.Round(dtLecturas.Rows(0).Item("EXCESOS") * (dtRepartos.Rows(2).Item("Porcentaje") / 100))
                         If Reactiva = True Then
-                            dtlecturasActual.Rows(0).Item("P1ReactivaActual") = Math.Round(dtLecturas.Rows(0).Item("REACTIVA1ABS") _
-                                                                                           + IIf(tipoReactiva = True, dtLecturas.Rows(0).Item("REACTIVA4ABS"), 0) _
+                            dtlecturasActual.Rows(0).Item("P1ReactivaActual") = Math.Round((dtLecturas.Rows(0).Item("REACTIVA1ABS") _
+                                                                                           + IIf(tipoReactiva = True, dtLecturas.Rows(0).Item("REACTIVA4ABS"), 0)) _
                                                                                            * (dtRepartos.Rows(0).Item("Porcentaje") / 100))
-                            dtlecturasActual.Rows(0).Item("P2ReactivaActual") = Math.Round(dtLecturas.Rows(0).Item("REACTIVA1ABS") _
-                                                                                           + IIf(tipoReactiva = True, dtLecturas.Rows(0).Item("REACTIVA4ABS"), 0) _
+                            dtlecturasActual.Rows(0).Item("P2ReactivaActual") = Math.Round((dtLecturas.Rows(0).Item("REACTIVA1ABS") _
+                                                                                           + IIf(tipoReactiva = True, dtLecturas.Rows(0).Item("REACTIVA4ABS"), 0)) _
                                                                                            * (dtRepartos.Rows(1).Item("Porcentaje") / 100))
-                            dtlecturasActual.Rows(0).Item("P3ReactivaActual") = Math.Round(dtLecturas.Rows(0).Item("REACTIVA1ABS") _
-                                                                                           + IIf(tipoReactiva = True, dtLecturas.Rows(0).Item("REACTIVA4ABS"), 0) _
+                            dtlecturasActual.Rows(0).Item("P3ReactivaActual") = Math.Round((dtLecturas.Rows(0).Item("REACTIVA1ABS") _
+                                                                                           + IIf(tipoReactiva = True, dtLecturas.Rows(0).Item("REACTIVA4ABS"), 0)) _
                                                                                            * (dtRepartos.Rows(2).Item("Porcentaje") / 100))
                         End If
                         If Maximetro = True Then
@@ -375,7 +375,7 @@ Partial Public Class frmImportarCierres
                                 If dtLecturas.Rows(0).Item("EXCESOS") <> 0 Then
                                     dtlecturasActual.Rows(0).Item("P1MaximetroAei") = CDbl(dtLecturas.Rows(1).Item("EXCESOS"))
                                     dtlecturasActual.Rows(0).Item("P2MaximetroAei") = CDbl(dtLecturas.Rows(2).Item("EXCESOS"))
-                                    dtlecturasActual.Rows(0).Item("P3MaximetroAei") = CDbl(dtLecturas.Rows(2).Item("EXCESOS"))
+                                    dtlecturasActual.Rows(0).Item("P3MaximetroAei") = CDbl(dtLecturas.Rows(3).Item("EXCESOS"))
                                     dtlecturasActual.Rows(0).Item("Exceso") = "S"
                                 Else
                                     If dtlecturasActual.Rows(0).Item("Exceso") Is DBNull.Value Or (Not dtlecturasActual.Rows(0).Item("Exceso") Is DBNull.Value AndAlso dtlecturasActual.Rows(0).Item("Exceso") <> "S") Then
@@ -424,23 +424,23 @@ Partial Public Class frmImportarCierres
                         dtlecturasActual.Rows(0).Item("P6SalidaActual") = Math.Round(dtLecturas.Rows(0).Item("EXCESOS") * (dtRepartos.Rows(5).Item("Porcentaje") / 100))
 
                         If Reactiva = True Then
-                            dtlecturasActual.Rows(0).Item("P1ReactivaActual") = Math.Round(dtLecturas.Rows(0).Item("REACTIVA1ABS") _
-                                                                                           + IIf(tipoReactiva = True, dtLecturas.Rows(0).Item("REACTIVA4ABS"), 0) _
+                            dtlecturasActual.Rows(0).Item("P1ReactivaActual") = Math.Round((dtLecturas.Rows(0).Item("REACTIVA1ABS") _
+                                                                                           + IIf(tipoReactiva = True, dtLecturas.Rows(0).Item("REACTIVA4ABS"), 0)) _
                                                                                            * (dtRepartos.Rows(0).Item("Porcentaje") / 100))
-                            dtlecturasActual.Rows(0).Item("P2ReactivaActual") = Math.Round(dtLecturas.Rows(0).Item("REACTIVA1ABS") _
-                                                                                           + IIf(tipoReactiva = True, dtLecturas.Rows(0).Item("REACTIVA4ABS"), 0) _
+                            dtlecturasActual.Rows(0).Item("P2ReactivaActual") = Math.Round((dtLecturas.Rows(0).Item("REACTIVA1ABS") _
+                                                                                           + IIf(tipoReactiva = True, dtLecturas.Rows(0).Item("REACTIVA4ABS"), 0)) _
                                                                                            * (dtRepartos.Rows(1).Item("Porcentaje") / 100))
-                            dtlecturasActual.Rows(0).Item("P3ReactivaActual") = Math.Round(dtLecturas.Rows(0).Item("REACTIVA1ABS") _
-                                                                                           + IIf(tipoReactiva = True, dtLecturas.Rows(0).Item("REACTIVA4ABS"), 0) _
+                            dtlecturasActual.Rows(0).Item("P3ReactivaActual") = Math.Round((dtLecturas.Rows(0).Item("REACTIVA1ABS") _
+                                                                                           + IIf(tipoReactiva = True, dtLecturas.Rows(0).Item("REACTIVA4ABS"), 0)) _
                                                                                            * (dtRepartos.Rows(2).Item("Porcentaje") / 100))
-                            dtlecturasActual.Rows(0).Item("P4ReactivaActual") = Math.Round(dtLecturas.Rows(0).Item("REACTIVA1ABS") _
-                                                                                           + IIf(tipoReactiva = True, dtLecturas.Rows(0).Item("REACTIVA4ABS"), 0) _
+                            dtlecturasActual.Rows(0).Item("P4ReactivaActual") = Math.Round((dtLecturas.Rows(0).Item("REACTIVA1ABS") _
+                                                                                           + IIf(tipoReactiva = True, dtLecturas.Rows(0).Item("REACTIVA4ABS"), 0)) _
                                                                                            * (dtRepartos.Rows(3).Item("Porcentaje") / 100))
-                            dtlecturasActual.Rows(0).Item("P5ReactivaActual") = Math.Round(dtLecturas.Rows(0).Item("REACTIVA1ABS") _
-                                                                                           + IIf(tipoReactiva = True, dtLecturas.Rows(0).Item("REACTIVA4ABS"), 0) _
+                            dtlecturasActual.Rows(0).Item("P5ReactivaActual") = Math.Round((dtLecturas.Rows(0).Item("REACTIVA1ABS") _
+                                                                                           + IIf(tipoReactiva = True, dtLecturas.Rows(0).Item("REACTIVA4ABS"), 0)) _
                                                                                            * (dtRepartos.Rows(4).Item("Porcentaje") / 100))
-                            dtlecturasActual.Rows(0).Item("P6ReactivaActual") = Math.Round(dtLecturas.Rows(0).Item("REACTIVA1ABS") _
-                                                                                           + IIf(tipoReactiva = True, dtLecturas.Rows(0).Item("REACTIVA4ABS"), 0) _
+                            dtlecturasActual.Rows(0).Item("P6ReactivaActual") = Math.Round((dtLecturas.Rows(0).Item("REACTIVA1ABS") _
+                                                                                           + IIf(tipoReactiva = True, dtLecturas.Rows(0).Item("REACTIVA4ABS"), 0)) _
                                                                                            * (dtRepartos.Rows(5).Item("Porcentaje") / 100))
                         End If
                         If Maximetro = True Then
