@@ -80,7 +80,9 @@ ControlError:
         If MessageBox.Show("¿Desea Importar los datos seleccionados?", "Welnerio", MessageBoxButtons.YesNo) = DialogResult.No Then Exit Sub
 
         ' Abrimos el libro Excel como si fuera una base de datos  
-        Dim MyConnection As String = "Provider=Microsoft.ACE.OLEDB.12.0;" & "Data Source=" & Me.txtRutaExcel.Text & ";" & "Extended Properties='Excel 8.0;HDR=YES;IMEX=1'"
+        Dim versionExcel As String = "Excel 8.0"
+        If LCase(Me.txtRutaExcel.Text).EndsWith(".xlsx") Then versionExcel = "Excel 12.0 Xml"
+        Dim MyConnection As String = "Provider=Microsoft.ACE.OLEDB.12.0;" & "Data Source=" & Me.txtRutaExcel.Text & ";" & "Extended Properties='" & versionExcel & ";HDR=YES;IMEX=1'"
         ' Creamos un adaptador para la hoja de Excel a través de un comando  
         da = New OleDb.OleDbDataAdapter("SELECT * FROM [" & Me.cmbHojasExcel.Text & "$]", MyConnection)
         ' Llenamos la tabla con los datos  
@@ -180,7 +182,7 @@ ControlError:
                         If chkRespetar.Checked Then
 
                             If Not IsDBNull(librosExcel.Rows(i).Item(1)) Then
-                                If librosExcel.Rows(i).Item(1) <> "" Then
+                                If librosExcel.Rows(i).Item(1).ToString <> "" Then
                                     If librosExcel.Rows(i).Item(1).ToString.Length > 3 Then
                                         serie = librosExcel.Rows(i).Item(1).ToString.Substring(0, 3)
                                     Else
@@ -354,7 +356,7 @@ ControlError:
         End If
 
         ' Error 3274 and error 3125 end the import with a message. Any other error is shown and
-        ' execution resumes with the following statement.
+        ' also ends the import.
         If Err.Number = 3274 Then
             Cursor.Current = Cursors.Arrow
             MessageBox.Show(" El fichero que ha seleccionado no es de excel", "Welnerio")
@@ -364,7 +366,7 @@ ControlError:
                 MessageBox.Show(" Compruebe que el nombre de la hoja de excel es el correcto")
             Else
                 MessageBox.Show(Err.Description, "Welnerio")
-                Resume Next
+                Exit Sub
             End If
         End If
     End Sub
@@ -492,6 +494,7 @@ ControlError:
                 Dim app As New Microsoft.Office.Interop.Excel.Application
                 app.Workbooks.Open(txtRutaExcel.Text)
                 Dim hoja As Microsoft.Office.Interop.Excel.Worksheet
+                Me.cmbHojasExcel.Items.Clear()
                 For Each hoja In app.Sheets
                     Me.cmbHojasExcel.Items.Add(hoja.Name)
                 Next hoja
