@@ -99,6 +99,10 @@ Public Class frmImportarInventarioManual
                     BGImportarFicheroExel.RunWorkerAsync()
 
 
+                Else
+                    btnExaminar.Enabled = True
+                    btnImportar.Enabled = True
+                    pnlCargando.Visible = False
                 End If
 
 
@@ -125,7 +129,7 @@ Public Class frmImportarInventarioManual
             If db.State() = ConnectionState.Closed Then db.Open()
 
             'Fichero de texto
-            Dim Archivo As StreamReader = New StreamReader(File)
+            Using Archivo As StreamReader = New StreamReader(File)
             Dim Linea As String = String.Empty
             Dim Cups As String
             Dim codabonado As Integer
@@ -149,7 +153,9 @@ Public Class frmImportarInventarioManual
                 Dim cmdabonado As SqlCommand = New SqlCommand("Select codabonado from Abonados where Empresa = @empresa and left(cups,20) = @cups", db)
                 cmdabonado.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
                 cmdabonado.Parameters.Add("@cups", SqlDbType.NVarChar).Value = Cups
-                codabonado = cmdabonado.ExecuteScalar()
+                Dim resultado As Object = cmdabonado.ExecuteScalar()
+                If resultado Is Nothing OrElse IsDBNull(resultado) Then Continue Do
+                codabonado = resultado
 
 
                 Dim cmd As SqlCommand = New SqlCommand("Update Contadores set SituacionTG = 1 where Abonado = @abonado", db)
@@ -161,10 +167,11 @@ Public Class frmImportarInventarioManual
 
 
             Loop While Not Linea Is Nothing
+            End Using
 
 
         Catch ex As Exception
-            MessageBox.Show(ex.Message, "Welnerio")
+            Throw
         End Try
 
 
@@ -204,7 +211,9 @@ Public Class frmImportarInventarioManual
                     Dim cmdabonado As SqlCommand = New SqlCommand("Select codabonado from Abonados where Empresa = @empresa and left(cups,20) = @cups", db)
                     cmdabonado.Parameters.Add("@empresa", SqlDbType.Int).Value = CodigoEmpresa
                     cmdabonado.Parameters.Add("@cups", SqlDbType.NVarChar).Value = Cups
-                    codabonado = cmdabonado.ExecuteScalar()
+                    Dim resultado As Object = cmdabonado.ExecuteScalar()
+                    If resultado Is Nothing OrElse IsDBNull(resultado) Then Continue For
+                    codabonado = resultado
 
 
                     Dim cmd As SqlCommand = New SqlCommand("Update Contadores set SituacionTG = 1 where Abonado = @abonado", db)
@@ -218,7 +227,7 @@ Public Class frmImportarInventarioManual
             Next
 
         Catch ex As Exception
-            MessageBox.Show(ex.Message, "Welnerio")
+            Throw
         End Try
 
 
@@ -251,7 +260,11 @@ Public Class frmImportarInventarioManual
             btnExaminar.Enabled = True
             btnImportar.Enabled = True
             pnlCargando.Visible = False
-            MessageBox.Show("Importación finalizada.", "Welnerio")
+            If e.Error IsNot Nothing Then
+                MessageBox.Show(e.Error.Message, "Welnerio")
+            Else
+                MessageBox.Show("Importación finalizada.", "Welnerio")
+            End If
 
         Catch ex As Exception
             Throw
@@ -269,7 +282,11 @@ Public Class frmImportarInventarioManual
             btnExaminar.Enabled = True
             btnImportar.Enabled = True
             pnlCargando.Visible = False
-            MessageBox.Show("Importación finalizada.", "Welnerio")
+            If e.Error IsNot Nothing Then
+                MessageBox.Show(e.Error.Message, "Welnerio")
+            Else
+                MessageBox.Show("Importación finalizada.", "Welnerio")
+            End If
         Catch ex As Exception
             Throw
         End Try
