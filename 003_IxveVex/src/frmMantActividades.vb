@@ -20,6 +20,12 @@ Public Class frmMantActividades
     Dim alta As Boolean
 
 
+    ''' <summary>
+    ''' Set by guardarRegistro: False when the insert or update did not complete.
+    ''' </summary>
+    Dim guardado As Boolean
+
+
     Private Sub frmMantActividades_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         On Error GoTo L0
         mostrarDatos()
@@ -307,6 +313,11 @@ L0:
         If posicion >= dtDatos.Rows.Count Then
             posicion = posicion - 1
         End If
+        If posicion < 0 Then
+            filaSeleccionada = 0
+            Exit Sub
+        End If
+        filaSeleccionada = posicion
 
         gridDatos.SelectedRows.Clear()
 
@@ -353,6 +364,9 @@ L0:
         cuenta = txtCodigo.Text ''cogemos este valor para que se situe en el siguiente registro
 
         guardarRegistro()
+        If Not guardado Then
+            Exit Sub
+        End If
         mostrarDatos()
         gridDatos.SelectedRows.Clear()
         gridDatos.SelectedRows.Add(filaSeleccionada)
@@ -404,6 +418,7 @@ L0:
 
     Private Sub guardarRegistro()
         On Error GoTo L0
+        guardado = True
 
         If db.State <> ConnectionState.Open Then
             db.Open()
@@ -445,6 +460,7 @@ L0:
 
         Exit Sub
 L0:
+        guardado = False
         MessageBox.Show(Err.Description, "Welnerio")
         Resume Next
     End Sub
@@ -529,7 +545,7 @@ L0:
                 txtAbr.Focus()
                 Exit Sub
             End If
-            If txtPerc.Text.Length >= 50 Then
+            If txtNombre.Text.Length >= 50 AndAlso Not Char.IsControl(e.KeyChar) Then
                 e.Handled = True
             End If
 
@@ -553,7 +569,7 @@ L0:
             End If
 
 
-            If txtPerc.Text.Length >= 10 Then
+            If txtAbr.Text.Length >= 10 AndAlso Not Char.IsControl(e.KeyChar) Then
                 e.Handled = True
             End If
 
@@ -581,7 +597,7 @@ L0:
             If compruebaNumero(Asc(e.KeyChar)) = 0 Then
                 e.Handled = True
             End If
-            If txtPerc.Text.Length >= 6 Then
+            If txtCodigo.Text.Length >= 6 AndAlso Not Char.IsControl(e.KeyChar) Then
                 e.Handled = True
             End If
 
