@@ -41,8 +41,8 @@ Partial Public Class frmMantCalendario
         ult = 0
         i = 0
 
-        ' This check looks at the description box, TxtTipo2, while the query filters on TxtTipo1.
-        If Trim(ComboMes.Text) = "" Or Trim(TxtAño.Text) = "" Or Trim(TxtTipo2.Text) = "" Then
+        ' This check looks at the type box, TxtTipo1, which is the one the query filters on.
+        If Trim(ComboMes.Text) = "" Or Trim(TxtAño.Text) = "" Or Trim(TxtTipo1.Text) = "" Then
             MsgBox("Faltan datos en año o mes o tipo de calendario.", MsgBoxStyle.Information)
         Else
 
@@ -87,10 +87,9 @@ Partial Public Class frmMantCalendario
                         Case "DOMINGO"
                             iDia = "7"
                         Case Else
-                            ' The string is built as day/month/year and parsed with the current
-                            ' culture. DayOfWeek counts Sunday as 0, so Sunday is moved to 7 to
-                            ' keep Monday as 1.
-                            iDia = DateTime.Parse(dt.Rows(0)("cALE_DIA") & "/" & dt.Rows(0)("cALE_MES") & "/" & dt.Rows(0)("cALE_AÑO")).DayOfWeek
+                            ' The date is built from year, month and day. DayOfWeek counts
+                            ' Sunday as 0, so Sunday is moved to 7 to keep Monday as 1.
+                            iDia = New DateTime(CInt(dt.Rows(0)("cALE_AÑO")), CInt(dt.Rows(0)("cALE_MES")), CInt(dt.Rows(0)("cALE_DIA"))).DayOfWeek
                             If iDia = 0 Then iDia = 7
 
                     End Select
@@ -143,7 +142,7 @@ button1_Click_Error:
         Resume Next
 
     End Sub
-    Private t As Single
+    Private t As String
     Private Sub pnl1_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Label30.Click, Label23.Click, Label31.Click, Label24.Click, Label29.Click, Label22.Click, Label42.Click, Label41.Click, Label40.Click, Label39.Click, Label37.Click, Label38.Click, Label36.Click
 
         '    INACTIVO          SUPENDIDO       AZUL    S
