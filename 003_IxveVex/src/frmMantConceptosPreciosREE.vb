@@ -11,6 +11,7 @@ Public Class frmMantConceptosPreciosREE
     ''' True means Guardar inserts and False means it updates. Nuevo and Modificar set it.
     ''' </summary>
     Dim alta As Boolean
+    Dim registroGuardado As Boolean
 
     Private Sub frmMantSegmentos_Load(sender As Object, e As EventArgs) Handles Me.Load
 
@@ -300,6 +301,11 @@ Err_Errores:
 
         On Error GoTo Err_Errores
 
+        If txtCodigo.Text = "" Or txtNombre.Text = "" Then
+            validarCampos()
+            Exit Sub
+        End If
+
         If alta Then
             ' ToUpper makes the reserved-code check ignore case.
             If txtCodigo.Text.ToUpper = "CAPGAS" Then
@@ -333,9 +339,10 @@ Err_Errores:
 
         Dim Fila As String = txtCodigo.Text
 
-        ' guardarRegistro reports its own errors and returns normally, so the list is reloaded
-        ' whether or not the write succeeded.
+        ' guardarRegistro reports its own errors; the list is reloaded only when the write
+        ' succeeded.
         guardarRegistro()
+        If Not registroGuardado Then Exit Sub
 
         MostrarDatos()
 
@@ -450,6 +457,7 @@ Err_Errores:
     Private Sub guardarRegistro()
 
         On Error GoTo Err_Errores
+        registroGuardado = False
 
         If db.State <> ConnectionState.Open Then
             db.Open()
@@ -482,12 +490,13 @@ Err_Errores:
         cmd.Parameters.Add("@Territorio", SqlDbType.NVarChar).Value = cmbTerritorio.Text
 
         cmd.ExecuteNonQuery()
+        registroGuardado = True
 
         Exit Sub
 
 Err_Errores:
         MessageBox.Show(Err.Description, "Welnerio")
-        Resume Next
+        Exit Sub
     End Sub
 
     Private Sub Modificar_Click(sender As Object, e As EventArgs) Handles Modificar.Click
@@ -504,13 +513,14 @@ Err_Errores:
         txtCodigo.Text = gridDatos.Columns(0).Text
         txtNombre.Text = gridDatos.Columns(1).Text
         txtCodigoAPI.Text = gridDatos.Columns(2).Text
-        If gridDatos.Columns(4).Text.Trim = "" Then
+        If gridDatos.Columns(3).Text.Trim = "" Then
             cmbFamilias.SelectedValue = DBNull.Value
         Else
-            cmbFamilias.SelectedValue = gridDatos.Columns(4).Text
+            cmbFamilias.SelectedValue = gridDatos.Columns(3).Value
         End If
         cmbTerritorio.Text = gridDatos.Columns(5).Text
         alta = False
+        txtCodigo.ReadOnly = True
         Bloqueado(True)
         txtNombre.Focus()
 
@@ -557,6 +567,7 @@ Err_Errores:
         If Fila >= dtUsuarios.Rows.Count Then
             Fila = Fila - 1
         End If
+        If Fila < 0 Then Exit Sub
 
         gridDatos.SelectedRows.Clear()
         gridDatos.SelectedRows.Add(Fila)
