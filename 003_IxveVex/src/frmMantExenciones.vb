@@ -53,7 +53,7 @@ Err_Renamed:
                             "Ac.Descripcion, " & _
                             "Ex.Porcentaje, " & _
                             "Ex.Aplicar " & _
-                            " FROM IEExenciones Ex INNER JOIN Abonados Ab ON Ex.Cliente=Ab.CodAbonado AND EX.EMPRESA=AB.EMPRESA INNER JOIN IEActividades Ac ON Ex.Exencion=Ac.Codigo WHERE Ex.Empresa=@EMPRESA order by Ex.Cliente"
+                            " FROM IEExenciones Ex INNER JOIN Abonados Ab ON Ex.Cliente=Ab.CodAbonado AND EX.EMPRESA=AB.EMPRESA INNER JOIN IEActividades Ac ON Ex.Exencion=Ac.Codigo AND Ac.Empresa=Ex.Empresa WHERE Ex.Empresa=@EMPRESA order by Ex.Cliente"
 
         cmd = New SqlCommand(sql, db)
         cmd.Parameters.Add("@EMPRESA", SqlDbType.Int).Value = CodigoEmpresa
@@ -199,6 +199,7 @@ Err_Renamed:
         filaSeleccionada = dtDatos.Rows.Count - 1
         gridDatos.Bookmark = gridDatos.RowCount - 1
         txtCodigo.ReadOnly = False
+        txtNombre.ReadOnly = False
         txtCodigo.BackColor = Color.White
 
         limpiarCamposPantalla()
@@ -259,6 +260,11 @@ Err_Renamed:
         If (Not (fila < dtDatos.Rows.Count)) Then
             fila = fila - 1
         End If
+        If fila < 0 Then
+            filaSeleccionada = 0
+            Exit Sub
+        End If
+        filaSeleccionada = fila
 
         gridDatos.SelectedRows.Clear()
         gridDatos.SelectedRows.Add(fila)
@@ -392,10 +398,10 @@ Err_Renamed:
         cmd.ExecuteNonQuery()
 
         Exit Sub
-' Errors are shown here and not raised again, so Guardar_Click goes on to refresh and reposition
-' even when the write failed.
+' Errors are raised again, so Guardar_Click shows them and stops before it refreshes and
+' repositions.
 Err_Renamed:
-        MessageBox.Show(Err.Description, "Welnerio")
+        Err.Raise(Err.Number, Err.Source, Err.Description)
         On Error GoTo 0
     End Sub
     Private Sub Salir_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Salir.Click
@@ -759,7 +765,9 @@ Err_Renamed:
             End If
         Else
             If txtCodEx.Text.Trim <> "" Then
-                Dim likeString As String = "CONVERT(Codigo, System.String)  LIKE '%" & Integer.Parse(txtCodEx.Text) & "%'"
+                Dim codEx As Integer
+                If Not Integer.TryParse(txtCodEx.Text, codEx) Then Exit Sub
+                Dim likeString As String = "CONVERT(Codigo, System.String)  LIKE '%" & codEx & "%'"
 
                 Dim foundRows() As DataRow
                 foundRows = dtBuscarEx.Select(likeString)
@@ -967,7 +975,9 @@ Err_Renamed:
                 ' The report reads the same table as the grid, so its fields depend on the column
                 ' names of mostrarDatos.
                 cr.SetDataSource(dtDatos)
+                Dim anterior As IDisposable = TryCast(crv.ReportSource, IDisposable)
                 crv.ReportSource = cr
+                If anterior IsNot Nothing Then anterior.Dispose()
                 ' The viewer is docked to fill the form and brought to the front, covering the
                 ' other controls.
                 crv.Dock = DockStyle.Fill
