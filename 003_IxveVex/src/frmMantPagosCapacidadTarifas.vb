@@ -21,6 +21,8 @@ Public Class frmMantPagosCapacidadTarifas
 
     ' Indica si se está realizando un alta o no
     Dim alta As Boolean
+    ' Indica si guardarRegistro no ha podido guardar el registro
+    Dim errorGuardar As Boolean
     ''' <summary>
     ''' Rows of the current look-up pop-up. It is set to Nothing whenever the pop-up is closed by a
     ''' second click on the same button.
@@ -282,6 +284,12 @@ L0:
     ''' </summary>
     Private Sub Guardar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Guardar.Click
         On Error GoTo L0
+        ' el periodo es obligatorio
+        If cmbPeriodos.SelectedIndex <= 0 Then
+            MessageBox.Show("Introduzca los campos obligatorios")
+            cmbPeriodos.Focus()
+            Exit Sub
+        End If
         ' validamos los campos llave
         If alta Then
             ' código no repetido
@@ -319,6 +327,7 @@ L0:
         antTarifa = txtCodTarifa2.Text
         ' Ejecutamos el proceso para guardar el registro
         guardarRegistro()
+        If errorGuardar Then Exit Sub
         ' Actualizamos los datos
         mostrarDatos()
         Filtrar()
@@ -337,13 +346,14 @@ L0:
             filaSeleccionada = dtDatos.Rows.Count - 1
         Else
             ' Nos situamos en el grid
+            gridDatos.Enabled = True
             gridDatos.Focus()
             Bloqueado(False)
             Dim i As Integer
             ' There is no Exit For, so the last row with that tariff wins. For example, matches at
             ' rows 2 and 5 select row 5.
-            For i = 0 To dtDatos.Rows.Count - 1
-                If dtDatos.Rows(i)("tarifa") = antTarifa Then
+            For i = 0 To dvDatos.Count - 1
+                If dvDatos(i)("tarifa") = antTarifa Then
                     filaSeleccionada = i
                 End If
             Next
@@ -394,6 +404,7 @@ L0:
     ''' </summary>
     Private Sub guardarRegistro()
         On Error GoTo L0
+        errorGuardar = False
         ' abrimos conexión
         If Datos.db.State = ConnectionState.Open = False Then
             Datos.db.Open()
@@ -421,7 +432,7 @@ L0:
             ' and @Hasta are the new dates from the text boxes, so an update can move the date
             ' range.
             cmd.CommandText = "UPDATE PoolPagosCapacidadTarifas " & _
-                              "SET Valor=@Valor, FechaDesde=@Desde, FechaHasta=@Hasta " & _
+                              "SET Valor=@Valor, FechaDesde=@Desde, FechaHasta=@Hasta, Tarifa=@NuevaTarifa, Periodo=@NuevoPeriodo " & _
                               "where Empresa=@Empresa and FechaDesde=@FechaDesde and FechaHasta=@FechaHasta and Tarifa=@Tarifa and Periodo=@Periodo"
 
             cmd.Parameters.Add("@EMPRESA", SqlDbType.Int).Value = Datos.CodigoEmpresa
@@ -434,6 +445,8 @@ L0:
             cmd.Parameters.Add("@Valor", SqlDbType.Float).Value = Double.Parse(txtValor.Text)
             cmd.Parameters.Add("@Desde", SqlDbType.DateTime).Value = DateTime.Parse(txtDesde.Text)
             cmd.Parameters.Add("@Hasta", SqlDbType.DateTime).Value = DateTime.Parse(txtHasta.Text)
+            cmd.Parameters.Add("@NuevaTarifa", SqlDbType.Int).Value = Integer.Parse(txtCodTarifa2.Text)
+            cmd.Parameters.Add("@NuevoPeriodo", SqlDbType.Int).Value = cmbPeriodos.SelectedIndex
 
 
         End If
@@ -442,6 +455,7 @@ L0:
         Exit Sub
 L0:
         MessageBox.Show(Err.Description, "Welnerio")
+        errorGuardar = True
         Resume Next
     End Sub
 
@@ -463,6 +477,7 @@ L0:
         alta = False
 
         Bloqueado(True)
+        gridDatos.Enabled = False
         ' Nos situamos en los datos
         cmbPeriodos.Focus()
         Exit Sub
@@ -497,6 +512,7 @@ L0:
             If fila >= dtDatos.Rows.Count Then
                 fila -= 1
             End If
+            If fila < 0 Then Exit Sub
 
             gridDatos.SelectedRows.Clear()
             gridDatos.SelectedRows.Add(fila)
@@ -943,7 +959,7 @@ L0:
                 Case 6
                     e.Value = "P6"
             End Select
-        ElseIf e.ColIndex = 3 Then
+        ElseIf e.ColIndex = 5 Then
             If e.Value <> "" Then
                 e.Value = Format(CType(e.Value, Double), "###,##0.00")
             End If
