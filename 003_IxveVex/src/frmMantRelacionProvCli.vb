@@ -83,6 +83,14 @@ Public Class frmMantRelacionProvCli
     End Sub
     Private Sub Cancelar_Click(sender As Object, e As EventArgs) Handles Cancelar.Click
         Bloqueado(False)
+        txtProvOmie.Text = ""
+        txtCliOMIE.Text = ""
+        txtProvMEFF.Text = ""
+        txtCliMEFF.Text = ""
+        txtProvOMEL.Text = ""
+        txtCliOMEL.Text = ""
+        txtProvCNMC.Text = ""
+        txtCliCNMC.Text = ""
         mostrarDatos()
     End Sub
     Private Sub Guardar_Click(sender As Object, e As EventArgs) Handles Guardar.Click
@@ -152,7 +160,7 @@ Public Class frmMantRelacionProvCli
                 If Parametros.EndsWith(",") Then Parametros = Parametros.Substring(0, Parametros.Length - 1)
                 ' Only non-empty boxes become columns in the INSERT, so blank ones take the column
                 ' default. Parameters added for the blank boxes go unused.
-                cmd.CommandText = "INSERT INTO POOLRELACIONCUENTAS (EMPRESA, " & NombreCampos & ") VALUES (@EMPRESA," & Parametros & ")"
+                cmd.CommandText = "INSERT INTO POOLRELACIONCUENTAS (EMPRESA" & If(NombreCampos <> "", ", " & NombreCampos, "") & ") VALUES (@EMPRESA" & If(Parametros <> "", "," & Parametros, "") & ")"
             Else
                 ' All eight columns are written every time, so a box left empty sets its column to
                 ' NULL.
