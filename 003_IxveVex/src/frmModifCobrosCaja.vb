@@ -52,8 +52,7 @@ Public Class frmModifCobrosCaja
                     txtNombreAbonado.Text = ""
                 Else
                     ' ISNULL turns a null name into an empty string. If no customer row exists,
-                    ' ExecuteScalar returns Nothing and ToString throws, and the remaining fields
-                    ' are not filled.
+                    ' ExecuteScalar returns Nothing and the name is left empty.
                     Dim cmd As New SqlCommand("SELECT ISNULL(NOMBREABONADO,'') AS NOMBRE FROM ABONADOS WHERE EMPRESA=@EMPRESA AND CODABONADO=@CODABONADO", db)
                     cmd.Parameters.Add("@EMPRESA", SqlDbType.Int).Value = CodigoEmpresa
                     cmd.Parameters.Add("@CODABONADO", SqlDbType.Int).Value = Integer.Parse(txtCodAbonado.Text)
@@ -62,7 +61,7 @@ Public Class frmModifCobrosCaja
                         db.Open()
                     End If
 
-                    txtNombreAbonado.Text = cmd.ExecuteScalar.ToString
+                    txtNombreAbonado.Text = Convert.ToString(cmd.ExecuteScalar)
                 End If
                 txtNumeroFactura.Text = dtDatos.Rows(0).Item("NumeroFactura").ToString
 
@@ -209,7 +208,7 @@ Public Class frmModifCobrosCaja
                 txtFechaCobro.SelectionStart = 0
                 txtFechaCobro.SelectionLength = txtFechaCobro.Text.Length
 
-            ElseIf Asc(e.KeyChar) = 9 Then 'TABULADOR
+            ElseIf Asc(e.KeyChar) = 9 OrElse Asc(e.KeyChar) = 8 Then 'TABULADOR / RETROCESO
             ElseIf Asc(e.KeyChar) < 48 OrElse Asc(e.KeyChar) > 57 Then  'SOLO NUMEROS
                 e.Handled = True
             End If
