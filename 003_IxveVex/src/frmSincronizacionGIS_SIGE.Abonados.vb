@@ -58,11 +58,13 @@ Partial Public Class frmSincronizacionGIS_SIGE
 
             ' SelectedRows yields row indices, and each one is read back through the bound
             ' DataTable.
+            Dim añadidos As New System.Collections.Generic.List(Of String)
             For Each i As Integer In gridDatos.SelectedRows
                 ' Proceso is empty only when the search's left join found no PS movement with a
                 ' null Fecha for this point. Already-marked rows are skipped, so marking twice
                 ' adds no duplicate.
-                If gridDatos.DataSource.rows(i).Item("Proceso").ToString = "" Then
+                If gridDatos.DataSource.rows(i).Item("Proceso").ToString = "" AndAlso Not añadidos.Contains(gridDatos.DataSource.rows(i).Item("CodAbonado").ToString) Then
+                    añadidos.Add(gridDatos.DataSource.rows(i).Item("CodAbonado").ToString)
                     Dim rowVeh As DataRow = dtblLog.NewRow
                     rowVeh("Empresa") = CodigoEmpresa
                     rowVeh("Elemento") = "PS"
@@ -297,17 +299,17 @@ errElDato:
             End If
             If txtFechaDesde.Text.Trim <> "" Then
                 filtros = filtros & " and Abonados.FechaAlta >= @FechaDesde"
-                cmd.Parameters.AddWithValue("@FechaDesde", txtFechaDesde.Text)
+                cmd.Parameters.AddWithValue("@FechaDesde", CDate(txtFechaDesde.Text))
             End If
             If txtFechaHasta.Text.Trim <> "" Then
                 filtros = filtros & " and Abonados.FechaAlta <= @FechaHasta"
-                cmd.Parameters.AddWithValue("@FechaHasta", txtFechaHasta.Text)
+                cmd.Parameters.AddWithValue("@FechaHasta", CDate(txtFechaHasta.Text))
             End If
             If txtCalle.Text.Trim <> "" Then
                 filtros = filtros & " and upper(domicilios.nombreCalle) like '%' + @Calle + '%'"
                 ' Both sides are upper-cased so the match ignores case whatever the column
                 ' collation.
-                cmd.Parameters.AddWithValue("@Calle", txtCalle.Text.ToUpper.Replace("'", ""))
+                cmd.Parameters.AddWithValue("@Calle", txtCalle.Text.ToUpper)
             End If
 
             ' The contadores conditions in WHERE drop points without a matching meter, despite the
@@ -342,7 +344,7 @@ errElDato:
     End Sub
     Private Sub dtpFechaDesde_CloseUp(ByVal sender As Object, ByVal e As System.EventArgs) Handles dtpFechaDesde.CloseUp
         ' Date drops the time part. The text then comes from the current culture's date format and
-        ' is passed as a string parameter.
+        ' is read back as a date when the search runs.
         txtFechaDesde.Text = dtpFechaDesde.Value.Date
     End Sub
     Private Sub dtpFechaHasta_CloseUp(ByVal sender As Object, ByVal e As System.EventArgs) Handles dtpFechaHasta.CloseUp
