@@ -63,6 +63,17 @@ Partial Public Class frmSincronizacionGIS_SIGE
             If MessageBox.Show("¿Desea enviar ahora la información de Abonados a GIS?", "Welnerio", Windows.Forms.MessageBoxButtons.OKCancel, Windows.Forms.MessageBoxIcon.Question, Windows.Forms.MessageBoxDefaultButton.Button1) = Windows.Forms.DialogResult.Cancel Then Exit Sub
 
             Dim resultado As String = generarCambiosAbonados()
+            If resultado = "OK" Then
+                Dim enviado As String = enviarFichero("puntos_suministros.csv", nombreGIS)
+                If enviado = "OK" Then
+                    MessageBox.Show("Se ha enviado la información correctamente. Los cambios pueden tardar unos minutos en aplicarse", "Welnerio", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Information)
+                    GuardarLogAbonados(gridMarcados.DataSource, "OK")
+                Else
+                    GuardarLogAbonados(gridMarcados.DataSource, "Error enviado la información - " & enviado)
+                End If
+            Else
+                GuardarLogAbonados(gridMarcados.DataSource, "Error generando los datos - " & resultado)
+            End If
 
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Welnerio", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Error, Windows.Forms.MessageBoxDefaultButton.Button1)
@@ -144,7 +155,9 @@ Partial Public Class frmSincronizacionGIS_SIGE
                 adap2.SelectCommand = sqlabonado
                 ' Fill adds to the same table on every pass and takes its columns from the first
                 ' result, so every subscriber ends up in one table and one CSV.
+                Dim filasAntes As Integer = tablaAbonados.Rows.Count
                 adap2.Fill(tablaAbonados)
+                If tablaAbonados.Rows.Count = filasAntes Then Continue For
                 ' Each pass edits only the last row of tablaAbonados, so it relies on Fill having
                 ' just appended this movement's row. X and Y come back as 0 when the coordinate is
                 ' null. A zero on either axis clears both, so a point with X 0 and Y 4500 is
@@ -254,7 +267,9 @@ Partial Public Class frmSincronizacionGIS_SIGE
                 Dim adap2 As New SqlDataAdapter
                 sqlcentros.CommandTimeout = 0
                 adap2.SelectCommand = sqlcentros
+                Dim filasAntes As Integer = tablaCentros.Rows.Count
                 adap2.Fill(tablaCentros)
+                If tablaCentros.Rows.Count = filasAntes Then Continue For
                 ' As with subscribers, only the last appended row is edited. Tipo is taken from
                 ' the movement's Proceso.
                 tablaCentros.Rows(tablaCentros.Rows.Count - 1).Item("Tipo") = row("Proceso").ToString()
@@ -306,6 +321,7 @@ Partial Public Class frmSincronizacionGIS_SIGE
                 Dim subida As WinSCP.TransferOperationResult
                 ' False keeps the local file after the upload.
                 subida = sessionFTP.PutFiles(local, remoto, False)
+                subida.Check()
             End Using
             Return "OK"
         Catch ex As Exception
