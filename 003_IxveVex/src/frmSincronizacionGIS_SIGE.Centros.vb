@@ -36,9 +36,9 @@ Partial Public Class frmSincronizacionGIS_SIGE
             End If
             If txtCalleCentro.Text.Trim <> "" Then
                 WhereCentro &= " and upper(centros.Direccion) like '%' + @Calle + '%'"
-                ' Upper-cased and stripped of apostrophes to match against upper(Direccion), e.g.
-                ' "o'donnell" is searched as "ODONNELL".
-                cmd.Parameters.AddWithValue("@Calle", txtCalleCentro.Text.ToUpper.Replace("'", ""))
+                ' Upper-cased to match against upper(Direccion), apostrophes kept as stored, e.g.
+                ' "o'donnell" is searched as "O'DONNELL".
+                cmd.Parameters.AddWithValue("@Calle", txtCalleCentro.Text.ToUpper)
             End If
             If txtCPCentro.Text.Trim <> "" Then
                 ' Non-numeric postal code text makes the CAST fail in SQL Server, and the error is
