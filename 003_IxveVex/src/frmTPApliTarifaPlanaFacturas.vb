@@ -107,6 +107,7 @@ Err_Renamed:
         limpieza = True
         TxtNombre.Text = dtBuscar.Rows(FilaSeleccionada)("NombreAbonado")
         CodCli = dtBuscar.Rows(FilaSeleccionada)("CodAbonado")
+        txtCod.Text = CodCli
         limpieza = False
         Visualizar.PerformClick()
         Exit Sub
@@ -122,6 +123,7 @@ Err_Renamed:
         limpieza = True
         TxtNombre.Text = dtBuscar.Rows(FilaSeleccionada)("NombreAbonado")
         CodCli = dtBuscar.Rows(FilaSeleccionada)("CodAbonado")
+        txtCod.Text = CodCli
         limpieza = False
         Visualizar.PerformClick()
         Exit Sub
@@ -275,10 +277,11 @@ Err_Renamed:
                         "RG.TipoPeriodo, RG.AM " &
                   "FROM ReciboGrafico RG " &
                   "INNER JOIN Recibo R ON RG.CodAbonado = R.CODIGO_CLIENTE " &
-                  " AND RG.NumFactura=R.CODIGO_FACTURA " &
-                  "INNER JOIN TarifaPlanaClientes TPC ON RG.Empresa=TPC.Empresa AND RG.CodAbonado=TPC.Cliente " &
+                  " AND RG.NumFactura=R.CODIGO_FACTURA AND RG.Empresa=R.CODIGO_EMPRESA " &
+                  "CROSS APPLY (SELECT TOP 1 T.Tipo, T.Aplicacion, T.Periodo FROM TarifaPlanaClientes T WHERE T.Empresa=RG.Empresa AND T.Cliente=RG.CodAbonado AND T.Periodo<>@Semanal " &
+                  "ORDER BY CASE WHEN (T.FechaInicio IS NULL OR T.FechaInicio<=RG.Fecha) AND (T.FechaFinal IS NULL OR T.FechaFinal>=RG.Fecha) THEN 0 ELSE 1 END) TPC " &
                   "WHERE RG.Empresa=@Empresa and TPC.Periodo<>@Semanal" &
-                  " AND RG.NumFactura NOT IN (select distinct Factura from TarifaPlanaFacturas )"
+                  " AND RG.NumFactura NOT IN (select distinct Factura from TarifaPlanaFacturas WHERE Empresa=@Empresa )"
             If IsDate(TxtDesde.Text) Then
                 sql += " AND Fecha>=@FechaInicial"
             End If
@@ -617,6 +620,7 @@ Err_Renamed:
                 Exit Sub
             Else
                 If txtCod.Text = dtNuevo.Rows(0).Item("CodAbonado") Then
+                    CodCli = dtNuevo.Rows(0).Item("CodAbonado")
                     If TxtNombre.Text = dtNuevo.Rows(0).Item("NombreAbonado") Then
                         GridBuscar.Visible = False
                     End If
@@ -666,13 +670,16 @@ Err_Renamed:
     End Sub
 
     ''' <summary>
-    ''' limpieza is not set here, so both TextChanged handlers run on these assignments.
+    ''' limpieza is set here, so neither TextChanged handler runs on these assignments.
     ''' </summary>
     Private Sub TxtNombre_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TxtNombre.KeyPress
         If e.KeyChar = Microsoft.VisualBasic.ChrW(13) Then
             If GridBuscar.Visible = True Then
+                limpieza = True
                 txtCod.Text = GridBuscar(GridBuscar.Row)("CodAbonado")
+                CodCli = txtCod.Text
                 TxtNombre.Text = GridBuscar(GridBuscar.Row)("NombreAbonado")
+                limpieza = False
                 GridBuscar.Visible = False
             End If
         End If
@@ -732,9 +739,11 @@ Err_Renamed:
     ''' Columns 0 and 1 are CodAbonado and NombreAbonado, in the order of the client list query.
     ''' </summary>
     Private Sub GridBuscar_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles GridBuscar.DoubleClick
+        limpieza = True
         txtCod.Text = GridBuscar(GridBuscar.Row)(0)
         CodCli = GridBuscar(GridBuscar.Row)(0)
         TxtNombre.Text = GridBuscar(GridBuscar.Row)(1)
+        limpieza = False
         For i As Integer = 0 To dtBuscar.Rows.Count - 1
             If dtBuscar.Rows(i).Item("CodAbonado") = GridBuscar(GridBuscar.Row)(0) Then
                 FilaSeleccionada = i
@@ -769,9 +778,9 @@ Err_Renamed:
 
             'mostrar clientes
             If txtCod.Text <> "" And TxtNombre.Text <> "" Then
-                rpt.DataDefinition.FormulaFields("Cliente").Text = "'" & txtCod.Text & " - " & TxtNombre.Text & "'"
+                rpt.DataDefinition.FormulaFields("Cliente").Text = "'" & txtCod.Text & " - " & TxtNombre.Text.Replace("'", "''") & "'"
             ElseIf txtCod.Text = "" And TxtNombre.Text <> "" Then
-                rpt.DataDefinition.FormulaFields("Cliente").Text = "'" & TxtNombre.Text & "'"
+                rpt.DataDefinition.FormulaFields("Cliente").Text = "'" & TxtNombre.Text.Replace("'", "''") & "'"
             ElseIf TxtNombre.Text = "" And txtCod.Text <> "" Then
                 rpt.DataDefinition.FormulaFields("Cliente").Text = "'" & txtCod.Text & "'"
             Else
@@ -1097,6 +1106,7 @@ Err_Renamed:
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
+        MostrarDatos()
     End Sub
 
 End Class
