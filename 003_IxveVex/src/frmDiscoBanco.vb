@@ -49,20 +49,22 @@ Public Class frmDiscoBanco
         oCmd.Parameters.Add("@Empresa", SqlDbType.Int).Value = Datos.CodigoEmpresa
         Dim oDa As New SqlClient.SqlDataAdapter(oCmd)
         oDa.Fill(dtDatosCom)
-        ParteIniciadora = dtDatosCom.Rows.Item(0)("NormaSEPA").ToString
-        Datos.NombreEmpresa = dtDatosCom.Rows.Item(0)("NombreEmpresa").ToString
-        Mandatario = dtDatosCom.Rows.Item(0)("MandatarioSepa").ToString
+        If dtDatosCom.Rows.Count > 0 Then
+            ParteIniciadora = dtDatosCom.Rows.Item(0)("NormaSEPA").ToString
+            Datos.NombreEmpresa = dtDatosCom.Rows.Item(0)("NombreEmpresa").ToString
+            Mandatario = dtDatosCom.Rows.Item(0)("MandatarioSepa").ToString
 
-        ' A null setting counts as 0, which disables sending the previous IBAN.
-        If (dtDatosCom.Rows.Item(0)("GuardarIbanAnterior") IsNot DBNull.Value) Then
-            GuardarIbanAnterior = dtDatosCom.Rows.Item(0)("GuardarIbanAnterior").ToString
-        Else
-            GuardarIbanAnterior = 0
+            ' A null setting counts as 0, which disables sending the previous IBAN.
+            If (dtDatosCom.Rows.Item(0)("GuardarIbanAnterior") IsNot DBNull.Value) Then
+                GuardarIbanAnterior = dtDatosCom.Rows.Item(0)("GuardarIbanAnterior").ToString
+            Else
+                GuardarIbanAnterior = 0
+            End If
+
+            Dim identificadorSEPARecibo As String = dtDatosCom.Rows.Item(0)("IdentificadorSEPACliente").ToString
+            ' Only the exact value "1" enables client-level mandate ids.
+            IdentificadorSEPAClinte = IIf(identificadorSEPARecibo = "1", True, False)
         End If
-
-        Dim identificadorSEPARecibo As String = dtDatosCom.Rows.Item(0)("IdentificadorSEPACliente").ToString
-        ' Only the exact value "1" enables client-level mandate ids.
-        IdentificadorSEPAClinte = IIf(identificadorSEPARecibo = "1", True, False)
 
         If dtDatosCom.Rows.Count = 0 Then
             Idioma = "E"
@@ -329,20 +331,19 @@ L0:
             'configurar barra de progreso
             pbr.Visible = True
             pbr.Minimum = 0
-            ' Uses the receipt count loaded with the remittance, plus one. Dropped receipts only
-            ' lower the highest value reached. The FRST loop restarts w at 0, so the bar goes
-            ' back.
-            pbr.Maximum = Val(txtNRecibos.Text) + 1
+            ' Uses the number of receipts kept for the file, plus one. The FRST loop restarts w
+            ' at 0, so the bar goes back.
+            pbr.Maximum = dtRecibos.Rows.Count + 1
             pbr.Value = 0
 
 
             'valores de GrpHdr
             Dim CstmrDrctDbInitn As New CstmrDrctDbInitn
             CstmrDrctDbInitn.GrpHdr = New GroupHeader39
-            ' MsgId is the remittance code, a dash, then the time and date as hhmmssddMMyy, 12
-            ' digits. hh is the 12-hour clock, so a morning run and an afternoon run at the same
-            ' clock time produce the same id.
-            CstmrDrctDbInitn.GrpHdr.MsgId = dtRecibos.Rows(0)("CODIGO_REMESA").ToString & "-" & Now.ToString("hhmmssddMMyy")
+            ' MsgId is the remittance code, a dash, then the time and date as HHmmssddMMyy, 12
+            ' digits. HH is the 24-hour clock, so a morning run and an afternoon run at the same
+            ' clock time produce different ids.
+            CstmrDrctDbInitn.GrpHdr.MsgId = dtRecibos.Rows(0)("CODIGO_REMESA").ToString & "-" & Now.ToString("HHmmssddMMyy")
             CstmrDrctDbInitn.GrpHdr.CreDtTm = FormatDateTime(Now)
             CstmrDrctDbInitn.GrpHdr.NbOfTxs = dtRecibos.Rows.Count
             Dim Suma = dtRecibos.Compute("SUM(IMPORTE)", "")
@@ -631,6 +632,7 @@ L0:
                 PaymentInstructionInformation4(0).DrctDbtTxInf = DrctDbtTxInf
             End If
 
+            Dim abonadosFirst As New System.Collections.Generic.List(Of Object)
             If primeros Then
                 dView.RowFilter = "First = 'S'"
                 Dim indexF As Integer = 0
@@ -834,14 +836,9 @@ L0:
                             Ustrd(0) = "Factura Energia Electrica numero " & prow("NUMERO_RECIBO").ToString
                         End If
                         DrctDbtTxInf(w).RmtInf.Ustrd = Ustrd
-                        ' Clears the client's First flag as each FRST receipt is added. This runs
-                        ' before the XML is written or validated, so the flag stays 'N' even when
-                        ' validation fails and the remittance is not marked 'DISCO CREADO'.
-                        Dim sqlR As New SqlClient.SqlCommand("Update Abonados set First = 'N' where EMPRESA = @Empresa and CodAbonado=@Abonado",
-                                                            Datos.db)
-                        sqlR.Parameters.Add("@Empresa", SqlDbType.Int).Value = Datos.CodigoEmpresa
-                        sqlR.Parameters.AddWithValue("@Abonado", prow("CodigoAbonado"))
-                        sqlR.ExecuteNonQuery()
+                        ' Records the client so its First flag is cleared only after the file
+                        ' passes validation.
+                        abonadosFirst.Add(prow("CodigoAbonado"))
                         w = w + 1
                         Me.pbr.Value = w
                     Next
@@ -868,6 +865,13 @@ L0:
                 sqlR.Parameters.Add("@Empresa", SqlDbType.Int).Value = Datos.CodigoEmpresa
                 sqlR.Parameters.AddWithValue("@Remesa", txtRemesa.Text)
                 sqlR.ExecuteNonQuery()
+                For Each abonado As Object In abonadosFirst
+                    Dim sqlA As New SqlClient.SqlCommand("Update Abonados set First = 'N' where EMPRESA = @Empresa and CodAbonado=@Abonado",
+                                                        Datos.db)
+                    sqlA.Parameters.Add("@Empresa", SqlDbType.Int).Value = Datos.CodigoEmpresa
+                    sqlA.Parameters.AddWithValue("@Abonado", abonado)
+                    sqlA.ExecuteNonQuery()
+                Next
                 txtSituacion.Text = "DISCO CREADO"
 
                 MessageBox.Show("Fichero creado correctamente." & vbCrLf & "Ruta: " & strRuta & "", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
@@ -882,8 +886,8 @@ L0:
 
     ''' <summary>
     ''' Returns False on the first schema event, warnings included because ReportValidationWarnings
-    ''' is set. It also returns False on any exception, such as a missing file or schema, and in
-    ''' that case no message is shown. Returns True only if the whole file was read without events.
+    ''' is set. It also returns False on any exception, such as a missing file or schema, after
+    ''' showing its message. Returns True only if the whole file was read without events.
     ''' </summary>
     Private Function validarXML(fichero As String) As Boolean
         errorValidacion = False
@@ -893,7 +897,9 @@ L0:
         Dim settings As New XmlReaderSettings
         Dim ruta As String = Path.Combine(Datos.AppPath(True) & "FicherosXSD\" & "pain.008.001.02.xsd")
         ' The schema is added with no target namespace given, so it is taken from the XSD itself.
-        settings.Schemas.Add(Nothing, XmlReader.Create(ruta))
+        Using schemaReader As XmlReader = XmlReader.Create(ruta)
+            settings.Schemas.Add(Nothing, schemaReader)
+        End Using
 
         ' Set various settings.
         settings.ValidationType = ValidationType.Schema
@@ -924,6 +930,7 @@ L0:
                 End While
             End Using
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
             Return False
         End Try
 
@@ -990,7 +997,7 @@ L0:
                 txtIBAN.Text = dtRemesas2(0)("IBANCuentaPrincipal").ToString
                 txtBIC.Text = dtRemesas2(0)("BIC").ToString
                 txtIMPRecibos.Text = FormatNumber(dtRemesas2(0)("IMPORTE").ToString, 2) & "€"
-                ' The receipt count shown here also sets the progress bar range during generation.
+                ' The receipt count shown here is the number of receipts in the remittance.
                 Dim cmd As New SqlClient.SqlCommand("SELECT count(*) FROM Recibo WHERE Codigo_Empresa = @Empresa and Codigo_remesa = @Remesa", Datos.db)
                 cmd.Parameters.Add("@Empresa", SqlDbType.Int).Value = Datos.CodigoEmpresa
                 cmd.Parameters.AddWithValue("@Remesa", dtRemesas2(0)("CODIGO_REMESA"))
