@@ -43,10 +43,12 @@ Public Class frmDiscoBanco34
         Dim daximpresa As New SqlClient.SqlDataAdapter(cmdEmpresa)
 
         daximpresa.Fill(DtEmpresa)
-        NombreEmpresa = DtEmpresa.Rows(0).Item("NombreEmpresa").ToString
-        ParteInciadora = DtEmpresa.Rows(0).Item("NormaSEPA").ToString.Trim
-        Mandatario = DtEmpresa.Rows(0).Item("MandatarioSepa").ToString()
-        ParteIniciadoraAbono = DtEmpresa.Rows(0).Item("NormaSepaAbono").ToString.Trim
+        If DtEmpresa.Rows.Count > 0 Then
+            NombreEmpresa = DtEmpresa.Rows(0).Item("NombreEmpresa").ToString
+            ParteInciadora = DtEmpresa.Rows(0).Item("NormaSEPA").ToString.Trim
+            Mandatario = DtEmpresa.Rows(0).Item("MandatarioSepa").ToString()
+            ParteIniciadoraAbono = DtEmpresa.Rows(0).Item("NormaSepaAbono").ToString.Trim
+        End If
 
         If DtEmpresa.Rows.Count = 0 Then
             Idioma = "E"
@@ -183,10 +185,9 @@ L0:
             Dim xmlSdd As New IxveVex.norma34.CstmrCdtTrfInitn
 
             xmlSdd.GrpHdr = New IxveVex.norma34.GroupHeader32
-            ' MsgId is the remesa code, a dash and the current time plus ddMMyy. hh is the 12-hour
-            ' clock, so 03 stands for both 03 and 15 o'clock. Remesa 57 at 15:04:09 gives
-            ' "57-030409" followed by the date.
-            xmlSdd.GrpHdr.MsgId = dt.Rows(0)("CODIGO_REMESA").ToString & "-" & Now.ToString("hhmmssddMMyy")
+            ' MsgId is the remesa code, a dash and the current time plus ddMMyy. HH is the 24-hour
+            ' clock, so remesa 57 at 15:04:09 gives "57-150409" followed by the date.
+            xmlSdd.GrpHdr.MsgId = dt.Rows(0)("CODIGO_REMESA").ToString & "-" & Now.ToString("HHmmssddMMyy")
             xmlSdd.GrpHdr.CreDtTm = FormatDateTime(Now, DateFormat.GeneralDate)
             ' Counts and sums are taken after the IBAN filter, so they cover only the receipts
             ' actually written. The same sum is used for the group header and the payment block.
@@ -336,7 +337,7 @@ L0:
 
     ''' <summary>
     ''' Validates the written file against pain.001.001.03.xsd. Returns False at the first reported
-    ''' error or warning, and also on any read or parse exception, which shows no message. filaError
+    ''' error or warning, and also on any read or parse exception, after showing its message. filaError
     ''' counts nodes read, not text lines. textoError keeps the last node value for the message.
     ''' </summary>
     Private Function validarXML(fichero As String) As Boolean
@@ -347,7 +348,9 @@ L0:
 
         Dim settings As New System.Xml.XmlReaderSettings()
         Dim schemaPath As String = IO.Path.Combine(New String() {AppPath(True) & "FicherosXSD\pain.001.001.03.xsd"})
-        settings.Schemas.Add(Nothing, XmlReader.Create(schemaPath))
+        Using schemaReader As XmlReader = XmlReader.Create(schemaPath)
+            settings.Schemas.Add(Nothing, schemaReader)
+        End Using
         settings.ValidationType = System.Xml.ValidationType.Schema
         settings.ValidationFlags = Xml.Schema.XmlSchemaValidationFlags.ReportValidationWarnings
         ' The handler only sets errorValidacion. The read loop checks it after each Read, so
@@ -368,7 +371,8 @@ L0:
                     textoError = reader.Value
                 Loop
             End Using
-        Catch
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
             Return False
         End Try
 
@@ -461,7 +465,12 @@ L0:
                 GridRemesas.Visible = True
                 Exit Sub
             End If
-            Dim filas() As DataRow = dtRemesas.Select("CODIGO_REMESA = " & txtRemesa.Text & "")
+            Dim filas() As DataRow = New DataRow() {}
+            Try
+                filas = dtRemesas.Select("CODIGO_REMESA = " & txtRemesa.Text & "")
+            Catch ex As System.Data.InvalidExpressionException
+                ' Text that is not a valid code is treated as an unknown code.
+            End Try
             If filas.Count > 0 Then
                 If ParteIniciadoraAbono <> "" Then
                     txtCodigoPresentador.Text = ParteIniciadoraAbono
