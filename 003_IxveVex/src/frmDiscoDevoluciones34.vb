@@ -37,14 +37,14 @@ Public Class frmDiscoDevoluciones34
         Dim cmdEmpresa As SqlClient.SqlCommand = New SqlClient.SqlCommand(sqlAux, db)
         Dim daEmpresas As New SqlClient.SqlDataAdapter(cmdEmpresa)
         daEmpresas.Fill(dtDatosEmpresa)
-        NombreEmpresa = dtDatosEmpresa.Rows(0)("NombreEmpresa").ToString
-        ParteInciadora = dtDatosEmpresa.Rows(0)("NormaSEPA").ToString
-        ' Only the refund code is trimmed, so a value of spaces counts as empty and the presenter
-        ' falls back to NormaSEPA.
-        ParteIniciadoraAbono = dtDatosEmpresa.Rows(0)("NormaSepaAbono").ToString.Trim
         If dtDatosEmpresa.Rows.Count = 0 Then        'Control por datos de la Empresa 
             Idioma = "E"
         Else
+            NombreEmpresa = dtDatosEmpresa.Rows(0)("NombreEmpresa").ToString
+            ParteInciadora = dtDatosEmpresa.Rows(0)("NormaSEPA").ToString
+            ' Only the refund code is trimmed, so a value of spaces counts as empty and the presenter
+            ' falls back to NormaSEPA.
+            ParteIniciadoraAbono = dtDatosEmpresa.Rows(0)("NormaSepaAbono").ToString.Trim
             If Not dtDatosEmpresa.Rows(0)("idioma") Is DBNull.Value AndAlso dtDatosEmpresa.Rows(0)("idioma") <> "" Then
                 Idioma = dtDatosEmpresa.Rows(0)("idioma")
             Else
@@ -201,9 +201,9 @@ bbb:
             ' GROUPHEADER
             ' **************
             oCMessage.GrpHdr = New norma34.GroupHeader32
-            ' The MsgId is the remittance code, a dash, then six time digits ('hh' is the 12-hour
+            ' The MsgId is the remittance code, a dash, then six time digits ('HH' is the 24-hour
             ' clock) and six ddMMyy digits.
-            oCMessage.GrpHdr.MsgId = dtCombinada.Rows(0)("CODIGO_REMESA").ToString & "-" & Now.ToString("hhmmssddMMyy")
+            oCMessage.GrpHdr.MsgId = dtCombinada.Rows(0)("CODIGO_REMESA").ToString & "-" & Now.ToString("HHmmssddMMyy")
             oCMessage.GrpHdr.CreDtTm = FormatDateTime(Now, DateFormat.GeneralDate)
             oCMessage.GrpHdr.NbOfTxs = dtCombinada.Rows.Count   ' Número de recibos
             ' Refund remittances hold negative amounts, so the sum is negated to give a positive
@@ -372,7 +372,9 @@ bbb:
         Dim sFileSD As String = System.IO.Path.Combine(AppPath(True) & "FicherosXSD\", "pain.001.001.03.xsd")
         ' This line is outside the Try below. A missing or unreadable schema file therefore throws
         ' to the caller's Catch instead of returning False.
-        settings.Schemas.Add(Nothing, System.Xml.XmlReader.Create(sFileSD))
+        Using schemaReader As System.Xml.XmlReader = System.Xml.XmlReader.Create(sFileSD)
+            settings.Schemas.Add(Nothing, schemaReader)
+        End Using
         settings.ValidationType = System.Xml.ValidationType.Schema
         settings.ValidationFlags = System.Xml.Schema.XmlSchemaValidationFlags.ReportValidationWarnings
         AddHandler settings.ValidationEventHandler, New System.Xml.Schema.ValidationEventHandler(AddressOf settings_ValidationEventHandler)
@@ -396,7 +398,8 @@ bbb:
 
             End Using
         Catch ex As System.Exception
-            ' Reader errors such as malformed XML return False without any message.
+            ' Reader errors such as malformed XML show their message and return False.
+            MessageBox.Show(ex.Message, "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
             Return False
         End Try
         Return True
@@ -406,7 +409,7 @@ bbb:
         ' so a warning fails the file just as an error does.
         Me.errorValidacion = True
         Dim excep As System.Xml.Schema.XmlSchemaValidationException = DirectCast(e.Exception, System.Xml.Schema.XmlSchemaValidationException)
-        MessageBox.Show("Hubo una incidencia en la generación del fichero, cerca de la etiqueta " & sender.Name & "." & vbNewLine & vbNewLine & excep.InnerException.Message & vbNewLine & vbNewLine & "Valor: " & Me.textoError, "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
+        MessageBox.Show("Hubo una incidencia en la generación del fichero, cerca de la etiqueta " & sender.Name & "." & vbNewLine & vbNewLine & If(excep IsNot Nothing AndAlso excep.InnerException IsNot Nothing, excep.InnerException.Message, e.Message) & vbNewLine & vbNewLine & "Valor: " & Me.textoError, "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
     End Sub
 
     Private Sub GridRemesas_DoubleClick(sender As Object, e As EventArgs) Handles GridRemesas.DoubleClick
@@ -468,7 +471,11 @@ bbb:
                 Exit Sub
             End If
             Dim dRemesa As DataRow()
-            dRemesa = dtRemesas.Select("CODIGO_REMESA = " & txtRemesa.Text & "")
+            Try
+                dRemesa = dtRemesas.Select("CODIGO_REMESA = " & txtRemesa.Text & "")
+            Catch ex As Exception
+                dRemesa = New DataRow() {}
+            End Try
             If dRemesa.Count > 0 Then
                 txtSituacion.Text = dRemesa(0).Item("SITUACION_REMESADO").ToString
                 txtImporte.Text = FormatNumber(dRemesa(0).Item("IMPORTE").ToString, 2) & "€"
