@@ -129,4 +129,24 @@ Public Class EventosTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub DiscosNorma34_UnaRemesaTecleadaConLetrasSeTrataComoDesconocida()
+        Dim remesas As New DataTable
+        remesas.Columns.Add("CODIGO_REMESA", GetType(Integer))
+        remesas.Rows.Add(57)
+        Dim enter As New KeyPressEventArgs(ChrW(13))
+        Using f As New IxveVex.frmDiscoBanco34
+            GetType(IxveVex.frmDiscoBanco34).GetField("dtRemesas", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, remesas)
+            f.txtRemesa.Text = "57a"
+            Lanzar(f.txtRemesa, "KeyPress", enter)
+            Assert.Equal("", f.txtRemesa.Text)
+        End Using
+        Using f As New IxveVex.frmDiscoDevoluciones34
+            GetType(IxveVex.frmDiscoDevoluciones34).GetField("dtRemesas", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, remesas)
+            f.txtRemesa.Text = "57a"
+            Lanzar(f.txtRemesa, "KeyPress", enter)
+            Assert.Equal("", f.txtRemesa.Text)
+        End Using
+    End Sub
+
 End Class
