@@ -122,4 +122,56 @@ Public Class PantallasTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub DiscosSEPA_LaValidacionDiceSiemprePorQueRechazaElFichero()
+        ' A small schema in place of the SEPA ones, where the forms look for them: Document holds one A.
+        Dim esquemas As String = IO.Path.Combine(IxveVex.Datos.AppPath(False), "FicherosXSD")
+        Dim carpeta As String = IO.Path.Combine(IO.Path.GetTempPath(), "SEPA" & Guid.NewGuid().ToString("N"))
+        IO.Directory.CreateDirectory(esquemas)
+        IO.Directory.CreateDirectory(carpeta)
+        Dim esquema As String = "<xs:schema xmlns:xs=""http://www.w3.org/2001/XMLSchema""><xs:element name=""Document""><xs:complexType><xs:sequence>" &
+                                "<xs:element name=""A"" type=""xs:string""/></xs:sequence></xs:complexType></xs:element></xs:schema>"
+        Dim hijoAjeno As String = IO.Path.Combine(carpeta, "ajeno.xml")
+        Dim cortado As String = IO.Path.Combine(carpeta, "cortado.xml")
+        IO.File.WriteAllText(hijoAjeno, "<Document><B/></Document>")
+        IO.File.WriteAllText(cortado, "<Document><A>x</Document>")
+        Try
+            IO.File.WriteAllText(IO.Path.Combine(esquemas, "pain.008.001.02.xsd"), esquema)
+            IO.File.WriteAllText(IO.Path.Combine(esquemas, "pain.001.001.03.xsd"), esquema)
+            For Each f As Form In {New IxveVex.frmDiscoBanco, New IxveVex.frmDiscoBanco34, New IxveVex.frmDiscoDevoluciones34}
+                Using f
+                    Dim validar = f.GetType().GetMethod("validarXML", BindingFlags.NonPublic Or BindingFlags.Instance)
+                    Dim valido As Boolean = True
+                    ' An element the schema does not allow: the message says where.
+                    Dim textos = Mensajes(Sub() valido = CBool(validar.Invoke(f, {hijoAjeno})))
+                    Assert.False(valido)
+                    Assert.Single(textos)
+                    Assert.StartsWith("MSG Hubo una incidencia en la generación del fichero, cerca de la etiqueta B.", textos(0))
+                    ' A file that is not well-formed XML: the reader's error is shown.
+                    valido = True
+                    textos = Mensajes(Sub() valido = CBool(validar.Invoke(f, {cortado})))
+                    Assert.False(valido)
+                    Assert.Single(textos)
+                End Using
+            Next
+        Finally
+            IO.Directory.Delete(esquemas, True)
+            IO.Directory.Delete(carpeta, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ExportacionRENNETIA_ElRangoDeAbonadosSeComparaComoNumeros()
+        Using f As New IxveVex.frmExportacionRENNETIA
+            f.TxtCodDesde.Text = "9"
+            f.txtCodHasta.Text = "10"
+            For Each boton As Button In {f.btnInstalacion, f.btnContrato, f.btnLiquidacion, f.btnPrecios}
+                ' The range passes; without a database each export then stops at its query, with that error's message.
+                Dim textos = Mensajes(Sub() Lanzar(boton, "Click", EventArgs.Empty))
+                Assert.DoesNotContain("MSG El abonado final debe ser posterior al de inicio", textos)
+                Assert.Single(textos)
+            Next
+        End Using
+    End Sub
+
 End Class
