@@ -106,6 +106,52 @@ Public Class FtpTests
         Assert.Empty(EnServidor("subidas"))
     End Sub
 
+    ''' <summary>An .xml that lands in "peticiones" after the others came down is left there for the next run.</summary>
+    <Fact>
+    Public Sub RecibirFicheroSoloPasaATratadosLosQueHaBajado()
+        Dim peticiones = Path.Combine(raiz, "srv", "0007", "peticiones")
+        Directory.CreateDirectory(Path.Combine(peticiones, "tratados"))
+        File.WriteAllText(Path.Combine(peticiones, "p.xml"), "<p/>")
+        ' r.xml reaches the server as soon as p.xml appears in the local folder.
+        Dim llegada As New Thread(
+            Sub()
+                Do Until File.Exists(Path.Combine(local, "p.xml"))
+                    Thread.SpinWait(100)
+                Loop
+                File.WriteAllText(Path.Combine(peticiones, "r.xml"), "<r/>")
+            End Sub) With {.IsBackground = True}
+        llegada.Start()
+        Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        Using f As New IxveVex.frmFTP, sesion As New WinSCP.Session
+            sesion.Open(New WinSCP.SessionOptions With {.Protocol = WinSCP.Protocol.Ftp, .HostName = "127.0.0.1", .PortNumber = servidor.Puerto, .UserName = "usuario", .Password = "clave"})
+            GetType(IxveVex.frmFTP).GetField("sesionSFTP", flags).SetValue(f, sesion)
+            Assert.True(CBool(GetType(IxveVex.frmFTP).GetMethod("recibirFichero", flags).Invoke(f, {"", "0007/peticiones", local, "", "", "0", ""})))
+        End Using
+        Assert.True(llegada.Join(10000))
+        Assert.Equal({"r.xml=<r/>"}, EnServidor("0007/peticiones"))
+        Assert.Equal({"p.xml=<p/>"}, EnServidor("0007/peticiones/tratados"))
+    End Sub
+
+    <Fact>
+    Public Sub RecibirFicheroAvisaSiNoPuedeBajarNiPasarATratados()
+        Dim peticiones = Path.Combine(raiz, "srv", "0007", "peticiones")
+        Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        Using f As New IxveVex.frmFTP, sesion As New WinSCP.Session
+            sesion.Open(New WinSCP.SessionOptions With {.Protocol = WinSCP.Protocol.Ftp, .HostName = "127.0.0.1", .PortNumber = servidor.Puerto, .UserName = "usuario", .Password = "clave"})
+            GetType(IxveVex.frmFTP).GetField("sesionSFTP", flags).SetValue(f, sesion)
+            Dim recibir As Action = Sub() GetType(IxveVex.frmFTP).GetMethod("recibirFichero", flags).Invoke(f, {"", "0007/peticiones", local, "", "", "0", ""})
+            ' No "peticiones" folder on the server.
+            Assert.Equal({"MSG Error descargando ficheros."}, Lanzador.Mensajes(recibir))
+            ' A "peticiones" folder without "tratados": the file comes down but cannot be moved.
+            Directory.CreateDirectory(peticiones)
+            File.WriteAllText(Path.Combine(peticiones, "p.xml"), "<p/>")
+            Dim textos = Lanzador.Mensajes(recibir)
+            Assert.Single(textos)
+            Assert.StartsWith("MSG Error moviendo ficheros: ", textos(0))
+        End Using
+        Assert.Equal({"p.xml=<p/>"}, EnServidor("0007/peticiones"))
+    End Sub
+
 End Class
 
 ''' <summary>
