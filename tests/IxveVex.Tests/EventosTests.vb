@@ -149,4 +149,22 @@ Public Class EventosTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub Generar42015_ContinuarZonaCalidadConFormulario20LoGenera()
+        Using f As New IxveVex.frmGenerar42015
+            f.chkF20.Checked = True
+            ' Without a database Formulario 20 ends in message boxes: they show that its worker ran.
+            Dim textos = Mensajes(Sub()
+                                      Lanzar(f.btnContinuarZonaCalidad, "Click", EventArgs.Empty)
+                                      Dim limite = Date.Now.AddSeconds(60)
+                                      Do While f.bgf20.IsBusy AndAlso Date.Now < limite
+                                          Application.DoEvents()
+                                          Threading.Thread.Sleep(50)
+                                      Loop
+                                  End Sub)
+            Assert.NotEmpty(textos)
+            Assert.False(f.bgf20.IsBusy)
+        End Using
+    End Sub
+
 End Class
