@@ -167,4 +167,100 @@ Public Class EventosTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub GenerarD1_NavegarConRutasOCentrosSinFilasNoFalla()
+        Using f As New IxveVex.frmGenerarD1
+            Dim navegarPor = GetType(IxveVex.frmGenerarD1).GetField("navegarPor", BindingFlags.NonPublic Or BindingFlags.Instance)
+            ' 1 walks the reading routes and 2 the transformer centres; neither list has rows here.
+            For Each modo In {1, 2}
+                navegarPor.SetValue(f, modo)
+                Lanzar(f.Siguiente, "Click", EventArgs.Empty)
+                Lanzar(f.Ultimo, "Click", EventArgs.Empty)
+            Next
+            Assert.Equal("", f.txtCodRL.Text)
+            Assert.Equal("", f.txtCodCT.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub GenerarD1_CajasDeClientePuntoYHastaComoLasDeDesde()
+        Using f As New IxveVex.frmGenerarD1
+            ' A period typed into an empty code box is refused and does not clear the partner name.
+            f.txtNomCli1.Text = "Pérez"
+            Dim punto As New KeyPressEventArgs("."c)
+            Lanzar(f.txtCodCli1, "KeyPress", punto)
+            Assert.True(punto.Handled)
+            Assert.Equal("Pérez", f.txtNomCli1.Text)
+            ' The To code box takes digits only and, when emptied, clears its name as the From box does.
+            Dim letra As New KeyPressEventArgs("a"c)
+            Lanzar(f.txtCodCli2, "KeyPress", letra)
+            Assert.True(letra.Handled)
+            f.txtNomCli2.Text = "Pérez"
+            f.txtCodCli2.Text = "5"
+            f.txtCodCli2.Text = ""
+            Assert.Equal("", f.txtNomCli2.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub GenerarD1_BusquedaSinFilasYFiltroDeClientesErroneo()
+        Using f As New IxveVex.frmGenerarD1
+            Dim flags = BindingFlags.NonPublic Or BindingFlags.Instance
+            ' A search that finds nothing after one that found three shows 0.
+            f.lblNumReg.Text = "3 Registros"
+            GetType(IxveVex.frmGenerarD1).GetField("dtDatos", flags).SetValue(f, New DataTable)
+            GetType(IxveVex.frmGenerarD1).GetMethod("FiltrarGrid", flags).Invoke(f, Nothing)
+            Assert.Equal("0 Registros", f.lblNumReg.Text)
+            ' A customer filter that cannot be applied does not open the customer list.
+            Dim clientes As New DataTable
+            For Each columna In {"CODABONADO", "RUTA", "CENTROTRANSFORMACION", "POTENCIA"}
+                clientes.Columns.Add(columna, GetType(Integer))
+            Next
+            GetType(IxveVex.frmGenerarD1).GetField("dvClientes", flags).SetValue(f, New DataView(clientes))
+            f.txtCodCli1.Text = "12a"
+            Assert.Single(Mensajes(Sub() Lanzar(f.btnCodCliDesde, "Click", EventArgs.Empty)))
+            Assert.Null(f.GridClientes.DataSource)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub GenerarD1_PotenciaConComaDecimalFiltraSusKW()
+        Dim cultura = Threading.Thread.CurrentThread.CurrentCulture
+        Try
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("es-ES")
+            Using f As New IxveVex.frmGenerarD1
+                f.rbTipo.Checked = False
+                f.rbPot.Checked = True
+                f.txtPotDesde.Text = "1,5"
+                f.txtPotHasta.Text = "10"
+                ' Without a database the search itself ends in its error box, after the power filter is built.
+                Dim textos = Mensajes(Sub() Lanzar(f.Visualizar, "Click", EventArgs.Empty))
+                Assert.DoesNotContain(textos, Function(t) t.Contains("potencia"))
+                Assert.Equal(" AND A.PCKW_AB >= 1.5 AND A.PCKW_AB <= 10", GetType(IxveVex.frmGenerarD1).GetField("filtropotencia", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f))
+            End Using
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = cultura
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub GenerarD1_VolverAElegirElExcelNoRepiteSusHojas()
+        Dim ruta = IO.Path.Combine(IO.Path.GetTempPath(), "D1_hojas_" & Guid.NewGuid().ToString("N") & ".xlsx")
+        Try
+            Using libro As New ClosedXML.Excel.XLWorkbook
+                libro.Worksheets.Add("Altas")
+                libro.Worksheets.Add("Bajas")
+                libro.SaveAs(ruta)
+            End Using
+            Using f As New IxveVex.frmGenerarD1
+                f.txtRutaExcel.Text = ruta
+                Lanzar(f.txtRutaExcel, "Leave", EventArgs.Empty)
+                Lanzar(f.txtRutaExcel, "Leave", EventArgs.Empty)
+                Assert.Equal({"Altas", "Bajas"}, f.cbHoja.Items.Cast(Of String)())
+            End Using
+        Finally
+            IO.File.Delete(ruta)
+        End Try
+    End Sub
+
 End Class
