@@ -174,4 +174,29 @@ Public Class PantallasTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub SIPSGas_UnPasoFallidoNoEscribeTablaViejaYDevuelveLosBotones_YLaSubidaFallidaSeNota()
+        Using f As New IxveVex.frmGenerarFicheroSIPS_GAS
+            Dim tipo = GetType(IxveVex.frmGenerarFicheroSIPS_GAS), flags = BindingFlags.NonPublic Or BindingFlags.Instance
+            ' A generate-all run; without a database each step's query fails.
+            tipo.GetField("todos", flags).SetValue(f, True)
+            For Each paso In {"Datos", "Consumos", "LOPD"}
+                Dim tabla = tipo.GetField(If(paso = "Datos", "tabla", "tabla" & paso), flags)
+                ' The table an earlier run left is not written again.
+                tabla.SetValue(f, New DataTable)
+                Mensajes(Sub() tipo.GetMethod("bg" & paso & "_DoWork", flags).Invoke(f, {Nothing, New ComponentModel.DoWorkEventArgs(Nothing)}))
+                Assert.Null(tabla.GetValue(f))
+                For Each boton In {f.btnGenerarTodos, f.btnDatos, f.btnConsumos, f.btnLOPD}
+                    boton.Enabled = False
+                Next
+                Mensajes(Sub() tipo.GetMethod("bg" & paso & "_RunWorkerCompleted", flags).Invoke(f, {Nothing, New ComponentModel.RunWorkerCompletedEventArgs(Nothing, Nothing, False)}))
+                Assert.True(f.btnGenerarTodos.Enabled AndAlso f.btnDatos.Enabled AndAlso f.btnConsumos.Enabled AndAlso f.btnLOPD.Enabled, paso)
+            Next
+            ' An upload that fails does not answer as a successful one.
+            Dim resultado As String = Nothing
+            Mensajes(Sub() resultado = f.subirFichero(IO.Path.Combine(IO.Path.GetTempPath(), "no_existe_CNMC.zip"), "ftp://127.0.0.1/0000_CNMC.zip", "ftp://127.0.0.1"))
+            Assert.NotEqual("", resultado)
+        End Using
+    End Sub
+
 End Class
