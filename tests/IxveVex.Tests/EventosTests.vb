@@ -237,6 +237,17 @@ Public Class EventosTests
                 Dim textos = Mensajes(Sub() Lanzar(f.Visualizar, "Click", EventArgs.Empty))
                 Assert.DoesNotContain(textos, Function(t) t.Contains("potencia"))
                 Assert.Equal(" AND A.PCKW_AB >= 1.5 AND A.PCKW_AB <= 10", GetType(IxveVex.frmGenerarD1).GetField("filtropotencia", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f))
+                ' The customer list takes the same kW.
+                Dim clientes As New DataTable
+                clientes.Columns.Add("CODABONADO", GetType(Integer))
+                clientes.Columns.Add("POTENCIA", GetType(Decimal))
+                clientes.Rows.Add(1, 1.2D)
+                clientes.Rows.Add(2, 3.45D)
+                Dim vista As New DataView(clientes)
+                GetType(IxveVex.frmGenerarD1).GetField("dvClientes", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, vista)
+                Assert.Empty(Mensajes(Sub() GetType(IxveVex.frmGenerarD1).GetMethod("FiltrarClientes", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, Nothing)))
+                Assert.Equal(2, vista(0)("CODABONADO"))
+                Assert.Equal(1, vista.Count)
             End Using
         Finally
             Threading.Thread.CurrentThread.CurrentCulture = cultura
