@@ -274,4 +274,69 @@ Public Class EventosTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ControlFactu_LasCajasDeClienteDejanBorrarConRetroceso()
+        Dim tn As IxveVex.frmControlFactuTelsaNor = Nothing, tm As IxveVex.frmControlFactuTelsaNorMulti = Nothing
+        Dim tv As IxveVex.frmControlFactuTelsaNorVarios = Nothing, w As IxveVex.frmControlFactuWeb = Nothing
+        Dim wv As IxveVex.frmControlFactuWebVarios = Nothing
+        Mensajes(Sub()
+                     tn = New IxveVex.frmControlFactuTelsaNor : tm = New IxveVex.frmControlFactuTelsaNorMulti
+                     tv = New IxveVex.frmControlFactuTelsaNorVarios : w = New IxveVex.frmControlFactuWeb
+                     wv = New IxveVex.frmControlFactuWebVarios
+                 End Sub)
+        Try
+            For Each caja In {tn.txtDesdeCliente, tn.txtHastaCliente, tm.txtDesdeCliente, tm.txtHastaCliente,
+                              tv.txtDesdeCliente, tv.txtHastaCliente, w.txtDesdeCliente, w.txtHastaCliente,
+                              wv.txtDesdeCliente, wv.txtHastaCliente}
+                Dim retroceso As New KeyPressEventArgs(ChrW(8)), letra As New KeyPressEventArgs("x"c), cifra As New KeyPressEventArgs("7"c)
+                Lanzar(caja, "KeyPress", retroceso)
+                Lanzar(caja, "KeyPress", letra)
+                Lanzar(caja, "KeyPress", cifra)
+                Assert.False(retroceso.Handled, caja.FindForm().Name & "." & caja.Name)
+                Assert.True(letra.Handled)
+                Assert.False(cifra.Handled)
+            Next
+        Finally
+            For Each f As Form In {tn, tm, tv, w, wv}
+                f.Dispose()
+            Next
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The individual account of type A is on screen; choosing type B fails to load (no database here),
+    ''' and OK then must neither retag type A's row as B nor hide the panel as if it had been saved.
+    ''' </summary>
+    Private Shared Sub GuardarIndivTrasCargaFallida(f As Form, panel As Panel, tipo As ComboBox, ok As Button)
+        Dim cuenta As New DataTable
+        For Each columna In {"Empresa", "Tipo", "NombreMostrar", "DireccionEmail", "Usuario", "Password", "SMTP", "Puerto", "SSL", "Asunto", "CCO", "Firma"}
+            cuenta.Columns.Add(columna)
+        Next
+        cuenta.Rows.Add("1", "A")
+        Dim campo = f.GetType().GetField("dtDatosEmailIndiv", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Using f
+            Mensajes(Sub() f.Show())
+            campo.SetValue(f, cuenta)
+            panel.Visible = True
+            Mensajes(Sub() tipo.SelectedIndex = 1)
+            Assert.NotEmpty(Mensajes(Sub() Lanzar(ok, "Click", EventArgs.Empty)))
+            Assert.Equal("A", cuenta.Rows(0)("Tipo"))
+            Assert.True(panel.Visible, f.Name)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ControlFactu_CuentaIndividualQueNoCargaNoSeGuardaConOtroTipoNiCierraElPanel()
+        Dim w As IxveVex.frmControlFactuWeb = Nothing, wv As IxveVex.frmControlFactuWebVarios = Nothing
+        Dim tm As IxveVex.frmControlFactuTelsaNorMulti = Nothing, tv As IxveVex.frmControlFactuTelsaNorVarios = Nothing
+        Mensajes(Sub()
+                     w = New IxveVex.frmControlFactuWeb : wv = New IxveVex.frmControlFactuWebVarios
+                     tm = New IxveVex.frmControlFactuTelsaNorMulti : tv = New IxveVex.frmControlFactuTelsaNorVarios
+                 End Sub)
+        GuardarIndivTrasCargaFallida(w, w.PanelCuentaCorreoIndiv, w.cbTipo, w.btnOKMailIndiv)
+        GuardarIndivTrasCargaFallida(wv, wv.PanelCuentaCorreoIndiv, wv.cbTipo, wv.btnOKMailIndiv)
+        GuardarIndivTrasCargaFallida(tm, tm.PanelCuentaCorreoIndiv, tm.cbTipo, tm.btnOKMailIndiv)
+        GuardarIndivTrasCargaFallida(tv, tv.PanelCuentaCorreoIndiv, tv.cbTipo, tv.btnOKMailIndiv)
+    End Sub
+
 End Class
