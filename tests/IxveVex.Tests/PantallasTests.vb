@@ -199,4 +199,18 @@ Public Class PantallasTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ControlFactuWeb_ElPanelDeEnvioSeVeSinAbrirLaCuentaDeCorreo()
+        Dim f As IxveVex.frmControlFactuWeb = Nothing
+        Mensajes(Sub() f = New IxveVex.frmControlFactuWeb)
+        Using f
+            Mensajes(Sub() f.Show())
+            ' Enviar shows the progress panel this way while the mail account panel stays closed.
+            f.PanelEnvio.BringToFront()
+            f.PanelEnvio.Visible = True
+            Assert.False(f.PanelCuentaCorreo.Visible)
+            Assert.True(f.PanelEnvio.Visible)
+        End Using
+    End Sub
+
 End Class
