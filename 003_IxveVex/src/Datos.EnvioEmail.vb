@@ -113,7 +113,7 @@ Partial Module Datos
             " from FacturasPDFClientesErrores " &
             "left join Abonados on FacturasPDFClientesErrores.empresa=Abonados.empresa and FacturasPDFClientesErrores.Cliente=Abonados.CodAbonado" &
             " left join usuarios ug on FacturasPDFClientesErrores.empresa=ug.empresa and FacturasPDFClientesErrores.gestorgenerado=ug.codusuario" &
-            " left join usuarios ue on FacturasPDFClientesErrores.empresa=ue.empresa and FacturasPDFClientesErrores.gestorgenerado=ue.codusuario " &
+            " left join usuarios ue on FacturasPDFClientesErrores.empresa=ue.empresa and FacturasPDFClientesErrores.gestorenviado=ue.codusuario " &
             " where FacturasPDFClientesErrores.empresa=@EMPRESA "
         cm11.Parameters.Add("@EMPRESA", SqlDbType.Int).Value = CodigoEmpresa
         da11 = New SqlDataAdapter(cm11)
@@ -245,11 +245,11 @@ Partial Module Datos
                         textoemail = textoemail & gestoremp
                     End If
                     Dim mensajeemail As New MailMessage
-                    ' Several recipients are separated by ';'. A trailing ';' leaves an empty
-                    ' piece, and To.Add rejects it with an error that the handler records.
+                    ' Several recipients are separated by ';'. An empty piece, as a trailing ';'
+                    ' leaves, is skipped.
                     Dim correosarray() As String = maila.Split(";")
                     For j11par As Integer = 0 To correosarray.Length - 1
-                        mensajeemail.To.Add(correosarray(j11par))
+                        If correosarray(j11par).Trim <> "" Then mensajeemail.To.Add(correosarray(j11par))
                     Next
                     Dim correosarrayCCO() As String = Nothing
                     ' The last branch runs only for types other than A, B or C, and it needs a D
