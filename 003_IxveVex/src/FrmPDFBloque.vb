@@ -573,6 +573,7 @@ Public Class FrmPDFBloque
         Dim ContError As String = ""
         Dim cmd As SqlClient.SqlCommand
         Dim varia As Boolean
+        Dim VistaUsuario As String = "consultarecibográfico" & CodigoEmpresa.Trim & CodigoUsuario.Trim
 
         Dim RPT_FILE As String
         RPT_FILE = "FactPeaje"
@@ -606,9 +607,9 @@ Public Class FrmPDFBloque
             ClienteActual = Cliente
 
             ' The view is dropped and recreated for every invoice because its WHERE clause holds
-            ' the invoice values, and SQL Server views cannot take parameters. The view name is
-            ' fixed in the database, so only one batch may use it at a time.
-            BorrarVista("consultarecibográfico")
+            ' the invoice values, and SQL Server views cannot take parameters. The view name holds
+            ' the company and user codes, so two users' batches do not share it.
+            BorrarVista(VistaUsuario)
 
             Dim TXTQUERYTEXTO As String = "SELECT ReciboGrafico.Empresa, ReciboGrafico.CodAbonado as CodAbonadoGrafico, ReciboGrafico.AñoLectura, ReciboGrafico.bimLectura, ReciboGrafico.NombreAbonado, ReciboGrafico.Nombre2Abonado, " _
                 & "ReciboGrafico.CodPostal1, ReciboGrafico.CodPostal2, ReciboGrafico.NumFactura as NumFacturaGrafico, ReciboGrafico.Fecha, ReciboGrafico.Poliza, ReciboGrafico.cnae, ReciboGrafico.periodo, ReciboGrafico.Nif, ReciboGrafico.Nombrecalle, " _
@@ -648,7 +649,7 @@ Public Class FrmPDFBloque
             TXTQUERYTEXTO = TXTQUERYTEXTO & " WHERE ReciboGrafico.empresa= " & CodigoEmpresa & " and ReciboGrafico.CodAbonado=" & Cliente & " and ReciboGrafico.NumFactura=" & Fac & " "
 
 
-            cmd.CommandText = "CREATE VIEW consultarecibográfico AS " & TXTQUERYTEXTO & ""
+            cmd.CommandText = "CREATE VIEW " & VistaUsuario & " AS " & TXTQUERYTEXTO & ""
 
             If db.State = ConnectionState.Open Then
             Else
@@ -673,7 +674,7 @@ Public Class FrmPDFBloque
                 Kill(FICHESALIDA)
             End If
 
-            Dim cmdCuenta As New SqlClient.SqlCommand("SELECT * FROM CONSULTARECIBOGRÁFICO", db)
+            Dim cmdCuenta As New SqlClient.SqlCommand("SELECT * FROM " & VistaUsuario, db)
             Dim daCuenta As New SqlClient.SqlDataAdapter(cmdCuenta)
             Dim dtCuenta As New DataTable
             daCuenta.Fill(dtCuenta)
@@ -743,7 +744,7 @@ Public Class FrmPDFBloque
 
         R = Nothing
         ' Removes the last per-invoice view so it does not remain after the batch.
-        BorrarVista("consultarecibográfico")
+        BorrarVista(VistaUsuario)
         If ConErrores = True Then
             ' The log is overwritten on each run. It holds one line per failed statement, so one
             ' invoice can appear several times.
