@@ -339,4 +339,45 @@ Public Class EventosTests
         GuardarIndivTrasCargaFallida(tv, tv.PanelCuentaCorreoIndiv, tv.cbTipo, tv.btnOKMailIndiv)
     End Sub
 
+    <Fact>
+    Public Sub Grafica_FiltroDePotenciaConComaYEnterAntesDeCargarLosClientes()
+        Using f As New IxveVex.frmGrafica
+            ' Enter in the name field before the customer list exists: nothing to search, and no error.
+            Assert.Empty(Mensajes(Sub() Lanzar(f.txtNombre, "KeyPress", New KeyPressEventArgs(ChrW(13)))))
+            Dim clientes As New DataTable
+            clientes.Columns.Add("Empresa", GetType(Integer))
+            clientes.Columns.Add("Potencia", GetType(Double))
+            clientes.Columns.Add("Tarifa", GetType(String))
+            clientes.Columns.Add("condabo", GetType(String))
+            clientes.Rows.Add(1, 1.2, "2.0TD", "Alta")
+            clientes.Rows.Add(1, 2.0, "2.0TD", "Alta")
+            clientes.Rows.Add(1, 3.3, "2.0TD", "Alta")
+            GetType(IxveVex.frmGrafica).GetField("dvDatos", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, New DataView(clientes))
+            f.rbPot.Checked = True
+            ' A power bound typed with the decimal comma, as the field allows.
+            f.txtPotDesde.Text = "1,5"
+            Assert.Empty(Mensajes(Sub() Lanzar(f.txtPotDesde, "KeyPress", New KeyPressEventArgs(ChrW(13)))))
+            Assert.Equal("2 Registros", f.lblTotalRegistros.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Grafica_ExportarDevuelveLaCulturaDelHilo()
+        Dim cultura = Threading.Thread.CurrentThread.CurrentCulture
+        Try
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+            Using f As New IxveVex.frmGrafica
+                ' A chart table with no readings: the stand-in's sheets can't be renamed, as writing one would.
+                Dim ds As New DataSet
+                Dim tabla As DataTable = ds.Tables.Add("General")
+                tabla.Columns.Add("fechamed", GetType(String))
+                tabla.Columns.Add("activaeinc", GetType(Double))
+                GetType(IxveVex.frmGrafica).GetMethod("exportaExcel", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {ds})
+                Assert.Equal("en-US", Threading.Thread.CurrentThread.CurrentCulture.Name)
+            End Using
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = cultura
+        End Try
+    End Sub
+
 End Class
