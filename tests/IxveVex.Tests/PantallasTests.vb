@@ -213,4 +213,23 @@ Public Class PantallasTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ImportarCierres_EnUnaCarpetaConS04EnSuNombreSoloSeTratanLosFicherosS04()
+        Dim carpeta As String = IO.Path.Combine(IO.Path.GetTempPath(), "CierresS04_" & Guid.NewGuid().ToString("N"))
+        IO.Directory.CreateDirectory(carpeta)
+        Dim otro As String = IO.Path.Combine(carpeta, "leeme.txt")
+        IO.File.WriteAllText(otro, "Notas de la carpeta de cierres")
+        Try
+            Using f As New IxveVex.frmImportarCierres
+                GetType(IxveVex.frmImportarCierres).GetField("rutaImportarManual", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, carpeta)
+                f.BGImportarManualCierres = New ComponentModel.BackgroundWorker With {.WorkerReportsProgress = True}
+                Dim trabajo = GetType(IxveVex.frmImportarCierres).GetMethod("BGImportarManualCierres_DoWork", BindingFlags.NonPublic Or BindingFlags.Instance)
+                Assert.Empty(Mensajes(Sub() trabajo.Invoke(f, {f.BGImportarManualCierres, New ComponentModel.DoWorkEventArgs(Nothing)})))
+                Assert.True(IO.File.Exists(otro))
+            End Using
+        Finally
+            IO.Directory.Delete(carpeta, True)
+        End Try
+    End Sub
+
 End Class
