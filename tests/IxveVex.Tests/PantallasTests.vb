@@ -232,4 +232,81 @@ Public Class PantallasTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' OCSUM report: the detail of one combination and delay band adds up every grouped row that
+    ''' matches it (rows that differ only in a name or tariff text), and the rejections keep one
+    ''' entry per reason code.
+    ''' </summary>
+    <Fact>
+    Public Sub FormulariosOCSUM_CadaBandaSumaTodasSusFilasYLosRechazosCadaMotivo()
+        Dim tipo = GetType(IxveVex.frmFormulariosOCSUM)
+        Dim Vista = Function(extra As String(), filas As Object()()) As DataView
+                        Dim t As New DataTable
+                        For Each c In {"ProvinciaSum", "Entidad", "EmpresaEmisora", "CodigoProceso", "TipoCliente", "TarifaXML"}
+                            t.Columns.Add(c, GetType(String))
+                        Next
+                        t.Columns.Add("Retraso", GetType(Integer))
+                        For Each c In extra
+                            t.Columns.Add(c, If(c = "CodigoMotivo", GetType(String), GetType(Integer)))
+                        Next
+                        For Each fila In filas
+                            t.Rows.Add(New Object() {"8", "D1", "77", "C3", "5", "2.0TD"}.Concat(fila).ToArray())
+                        Next
+                        Return New DataView(t)
+                    End Function
+        Using f As New IxveVex.frmFormulariosOCSUM
+            ' The views each lookup builds once per report, already built for this end date.
+            Dim Poner = Sub(campo As String, cache As String, valor As DataView)
+                            tipo.GetField(campo, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, valor)
+                            tipo.GetField(cache, BindingFlags.NonPublic Or BindingFlags.Instance)?.SetValue(f, IxveVex.Datos.fechaFin)
+                        End Sub
+            Poner("dvActivadas", "fechaFinActivadas", Vista({"TotalSolicitudes", "TMRetraso"}, {New Object() {2, 3, 30}, New Object() {2, 2, 40}}))
+            Poner("dvAceptadas", "fechaFinAceptadas", Vista({"TotalSolicitudes", "TM"}, {New Object() {2, 3, 30}, New Object() {2, 2, 40}}))
+            Poner("dvPendientesActivacion", "fechaFinPendientesActivacion", Vista({"TotalSolicitudes"}, {New Object() {1, 3}, New Object() {1, 2}}))
+            Poner("dvPendientes", "fechaFinPendientes", Vista({"TotalSolicitudes"}, {New Object() {3, 3}, New Object() {3, 2}}))
+            Poner("dvRechazadas", "fechaFinRechazadas", Vista({"TotalSolicitudes", "TM", "CodigoMotivo"}, {New Object() {2, 3, 30, "01"}, New Object() {2, 2, 40, "02"}}))
+            Dim activadas As List(Of IxveVex.MensajeSolicitudesRealizadasDatosSolicitudesDetalleActivadas) = Nothing
+            Dim aceptadas As List(Of IxveVex.MensajeSolicitudesRealizadasDatosSolicitudesDetalleAceptadas) = Nothing
+            Dim pdteActivacion As List(Of IxveVex.MensajeSolicitudesRealizadasDatosSolicitudesDetallePdteActivacion) = Nothing
+            Dim pendientes As List(Of IxveVex.MensajeSolicitudesRealizadasDatosSolicitudesDetallePendientesRespuesta) = Nothing
+            Dim rechazadas As List(Of IxveVex.MensajeSolicitudesRealizadasDatosSolicitudesDetalleRechazadas) = Nothing
+            Assert.Empty(Mensajes(Sub()
+                                      activadas = f.GetActivacion("8", "D1", "77", "C3", "5", "2.0TD")
+                                      aceptadas = f.GetAceptadas("8", "D1", "77", "C3", "5", "2.0TD")
+                                      pdteActivacion = f.GetPendienteActivacion("8", "D1", "77", "C3", "5", "2.0TD")
+                                      pendientes = f.getPendientes("8", "D1", "77", "C3", "5", "2.0TD")
+                                      rechazadas = f.GetRechazadas("8", "D1", "77", "C3", "5", "2.0TD")
+                                  End Sub))
+            ' Band 2: 3 + 2 requests, (30 + 40) / 5 = 14 days on average.
+            Assert.Equal({"05|5|14"}, activadas.Select(Function(d) d.TipoRetraso & "|" & d.NumSolicitudesActivadas & "|" & d.TMActivacion))
+            Assert.Equal({"05|5|14"}, aceptadas.Select(Function(d) d.TipoRetraso & "|" & d.NumSolicitudesAceptadas & "|" & d.TMSolicitudesAceptadas))
+            Assert.Equal({"00|5"}, pdteActivacion.Select(Function(d) d.TipoRetraso & "|" & d.NumSolicitudesPdteActivacion))
+            Assert.Equal({"15|5"}, pendientes.Select(Function(d) d.TipoRetraso & "|" & d.NumSolicitudesPendientes))
+            Assert.Equal({"05|01|3|10", "05|02|2|20"}, rechazadas.Select(Function(d) d.TipoRetraso & "|" & d.MotivoRechazo & "|" & d.NumSolicitudesRechazadas & "|" & d.TMSolicitudesRechazadas))
+        End Using
+    End Sub
+
+    ''' <summary>OCSUM report: checking a written file against the schema leaves the schema file closed.</summary>
+    <Fact>
+    Public Sub FormulariosOCSUM_LaValidacionDejaElEsquemaCerrado()
+        Dim carpeta = IO.Path.Combine(IxveVex.Datos.AppPath(), "FicherosXSD")
+        Dim creada = Not IO.Directory.Exists(carpeta)
+        IO.Directory.CreateDirectory(carpeta)
+        Dim esquema = IO.Path.Combine(carpeta, "SolicitudesRealizadas_V1.0.xsd")
+        Dim fichero = IO.Path.GetTempFileName()
+        Try
+            IO.File.WriteAllText(esquema, "<xs:schema xmlns:xs=""http://www.w3.org/2001/XMLSchema""><xs:element name=""a"" type=""xs:string""/></xs:schema>")
+            IO.File.WriteAllText(fichero, "<a>x</a>")
+            Using f As New IxveVex.frmFormulariosOCSUM
+                Assert.True(CBool(GetType(IxveVex.frmFormulariosOCSUM).GetMethod("validarXML", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {fichero})))
+            End Using
+            ' Nothing holds the schema open any more: it opens for writing with no sharing.
+            Using exclusivo As New IO.FileStream(esquema, IO.FileMode.Open, IO.FileAccess.ReadWrite, IO.FileShare.None)
+            End Using
+        Finally
+            IO.File.Delete(fichero)
+            If creada Then IO.Directory.Delete(carpeta, True) Else IO.File.Delete(esquema)
+        End Try
+    End Sub
+
 End Class
