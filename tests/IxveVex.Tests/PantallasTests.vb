@@ -309,4 +309,221 @@ Public Class PantallasTests
         End Try
     End Sub
 
+    ''' <summary>Sets a form's private field, as Load would from the database.</summary>
+    Private Shared Sub Campo(f As Object, nombre As String, valor As Object)
+        f.GetType().GetField(nombre, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, valor)
+    End Sub
+
+    <Fact>
+    Public Sub MantActividades_CadaLimiteMiraSuCampoYUnGuardadoFallidoSigueEnEdicion()
+        Using f As New IxveVex.frmMantActividades
+            Dim t As New DataTable
+            t.Columns.Add("Codigo", GetType(Integer))
+            For Each columna In {"Descripcion", "Abreviada", "Porcentaje", "Anexo"}
+                t.Columns.Add(columna, GetType(String))
+            Next
+            t.Rows.Add(3, "Comercio", "COM", "5", "A")
+            Campo(f, "dtDatos", t)
+            f.gridDatos.SetDataBinding(t, "", True)
+            Lanzar(f.Modificar, "Click", EventArgs.Empty)
+            ' A full percentage box blocks neither the code nor the name; a full name box blocks the name.
+            f.txtPerc.Text = "123456"
+            Dim tecla As New KeyPressEventArgs("7"c)
+            Lanzar(f.txtCodigo, "KeyPress", tecla)
+            Assert.False(tecla.Handled)
+            tecla = New KeyPressEventArgs("x"c)
+            Lanzar(f.txtNombre, "KeyPress", tecla)
+            Assert.False(tecla.Handled)
+            f.txtNombre.Text = New String("n"c, 50)
+            Lanzar(f.txtNombre, "KeyPress", tecla)
+            Assert.True(tecla.Handled)
+            ' The update cannot run here (no database): the form stays in edit mode with what was typed.
+            f.txtNombre.Text = "Comercio menor"
+            Assert.NotEmpty(Mensajes(Sub() Lanzar(f.Guardar, "Click", EventArgs.Empty)))
+            Assert.True(f.Guardar.Enabled)
+            Assert.Equal("Comercio menor", f.txtNombre.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MantConceptosPreciosREE_ModificarTomaLaFamiliaYGuardarPideLosCamposYNoSaleSiFalla()
+        Using f As New IxveVex.frmMantConceptosPreciosREE
+            Dim familias As New DataTable
+            familias.Columns.Add("Codigo", GetType(Integer))
+            familias.Columns.Add("Descripcion", GetType(String))
+            familias.Rows.Add(DBNull.Value, "")
+            familias.Rows.Add(1, "Ajustes")
+            familias.Rows.Add(2, "Servicios")
+            f.cmbFamilias.DataSource = familias
+            f.cmbFamilias.DisplayMember = "Descripcion"
+            f.cmbFamilias.ValueMember = "Codigo"
+            Dim t As New DataTable
+            For Each columna In {"Concepto", "Descripcion"}
+                t.Columns.Add(columna, GetType(String))
+            Next
+            t.Columns.Add("CodigoAPI", GetType(Integer))
+            t.Columns.Add("Familia", GetType(Integer))
+            t.Columns.Add("NombreFamilia", GetType(String))
+            t.Columns.Add("Territorio", GetType(String))
+            t.Rows.Add("RT3", "Restricciones", 1, 2, "Servicios", "PENINSULA")
+            Campo(f, "dtUsuarios", t)
+            f.gridDatos.SetDataBinding(t, "", True)
+            Lanzar(f.Nuevo, "Click", EventArgs.Empty)
+            Lanzar(f.Cancelar, "Click", EventArgs.Empty)
+            Lanzar(f.Modificar, "Click", EventArgs.Empty)
+            Assert.Equal(2, f.cmbFamilias.SelectedValue)
+            Assert.True(f.txtCodigo.ReadOnly)
+            ' An empty name is asked for before any database work.
+            f.txtNombre.Text = ""
+            Assert.Equal({"MSG Introduzca los campos obligatorios"}, Mensajes(Sub() Lanzar(f.Guardar, "Click", EventArgs.Empty)))
+            ' The update cannot run here (no database): the form stays in edit mode with what was typed.
+            f.txtNombre.Text = "Restricciones técnicas"
+            Assert.NotEmpty(Mensajes(Sub() Lanzar(f.Guardar, "Click", EventArgs.Empty)))
+            Assert.True(f.Guardar.Enabled)
+            Assert.Equal("Restricciones técnicas", f.txtNombre.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MantExenciones_NuevoTrasModificarDejaEscribirElClienteYUnGuardadoFallidoSigueEnEdicion()
+        Using f As New IxveVex.frmMantExenciones
+            Dim t As New DataTable
+            t.Columns.Add("Cliente", GetType(Integer))
+            t.Columns.Add("Nombre", GetType(String))
+            t.Columns.Add("Exencion", GetType(String))
+            t.Columns.Add("Descripcion", GetType(String))
+            t.Columns.Add("Porcentaje", GetType(Double))
+            t.Columns.Add("Aplicar", GetType(Double))
+            t.Rows.Add(4711, "Fundiciones Norte", "2", "Metalurgia", 85.0, 100.0)
+            Campo(f, "dtDatos", t)
+            f.gridDatos.SetDataBinding(t, "")
+            ' The client and activity lists the code and name boxes search, as Load reads them.
+            Dim clientes As New DataTable
+            clientes.Columns.Add("CodAbonado", GetType(Integer))
+            clientes.Columns.Add("NombreAbonado", GetType(String))
+            Campo(f, "dtBuscarCli", clientes)
+            Dim actividades As New DataTable
+            actividades.Columns.Add("Codigo", GetType(Integer))
+            actividades.Columns.Add("Descripcion", GetType(String))
+            actividades.Columns.Add("Porcentaje", GetType(Double))
+            Campo(f, "dtBuscarEx", actividades)
+            Lanzar(f.Modificar, "Click", EventArgs.Empty)
+            ' The update cannot run here (no database): the form stays in edit mode with what was typed.
+            f.txtAplc.Text = "50"
+            Assert.NotEmpty(Mensajes(Sub() Lanzar(f.Guardar, "Click", EventArgs.Empty)))
+            Assert.True(f.Guardar.Enabled)
+            Assert.Equal("50", f.txtAplc.Text)
+            Lanzar(f.Cancelar, "Click", EventArgs.Empty)
+            Lanzar(f.Nuevo, "Click", EventArgs.Empty)
+            Assert.False(f.txtNombre.ReadOnly)
+            ' A letter in the activity code then another key: the search just finds nothing.
+            f.txtCodEx.Text = "a"
+            Lanzar(f.txtCodEx, "KeyDown", New KeyEventArgs(Keys.B))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MantPagosCapacidadTarifas_ElValorSeFormateaYSinPeriodoNoSeGraba()
+        Using f As New IxveVex.frmMantPagosCapacidadTarifas
+            Dim t As New DataTable
+            t.Columns.Add("Tarifa", GetType(Integer))
+            t.Columns.Add("Descripcion", GetType(String))
+            t.Columns.Add("FechaDesde", GetType(Date))
+            t.Columns.Add("FechaHasta", GetType(Date))
+            t.Columns.Add("Periodo", GetType(Integer))
+            t.Columns.Add("Valor", GetType(Double))
+            t.Rows.Add(3, "2.0TD", New Date(2024, 1, 1), New Date(2024, 12, 31), 1, 1234.5)
+            Campo(f, "dtDatos", t)
+            f.gridDatos.SetDataBinding(New DataView(t), "", True)
+            Dim textos As String() = Nothing
+            Assert.Empty(Mensajes(Sub() textos = Enumerable.Range(0, 6).Select(Function(c) f.gridDatos.Columns(c).CellText(0)).ToArray()))
+            Assert.Equal("P1 Punta", textos(4))
+            Assert.Equal(Format(1234.5, "###,##0.00"), textos(5))
+            ' A new value without a period is refused before any database work.
+            Lanzar(f.Nuevo, "Click", EventArgs.Empty)
+            f.txtValor.Text = "12,5"
+            Assert.Equal({"MSG Introduzca los campos obligatorios"}, Mensajes(Sub() Lanzar(f.Guardar, "Click", EventArgs.Empty)))
+            Assert.True(f.Guardar.Enabled)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ModifCobrosCaja_ElReciboAdmiteRetroceso()
+        Using f As New IxveVex.frmModifCobrosCaja
+            Dim tecla As New KeyPressEventArgs(ChrW(8))
+            Lanzar(f.txtNumeroRecibo, "KeyPress", tecla)
+            Assert.False(tecla.Handled)
+            tecla = New KeyPressEventArgs("a"c)
+            Lanzar(f.txtNumeroRecibo, "KeyPress", tecla)
+            Assert.True(tecla.Handled)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ImportarInventarioManual_OtroFormatoDevuelveLosBotonesYUnFalloNoAcabaEnFinalizada()
+        Using f As New IxveVex.frmImportarInventarioManual
+            f.txtRuta.Text = "inventario.csv"
+            Lanzar(f.btnImportar, "Click", EventArgs.Empty)
+            Assert.True(f.btnImportar.Enabled)
+            Assert.True(f.btnExaminar.Enabled)
+            ' The text import cannot reach the database here: the error goes on to the worker's completion.
+            Dim fichero = IO.Path.GetTempFileName()
+            Try
+                IO.File.WriteAllText(fichero, "ES0021000000000001AB" & vbCrLf)
+                Dim importar = GetType(IxveVex.frmImportarInventarioManual).GetMethod("ImportarFicherosTexto", BindingFlags.NonPublic Or BindingFlags.Instance)
+                Assert.Empty(Mensajes(Sub() Assert.Throws(Of TargetInvocationException)(Sub() importar.Invoke(f, {fichero}))))
+            Finally
+                IO.File.Delete(fichero)
+            End Try
+            Dim fin = GetType(IxveVex.frmImportarInventarioManual).GetMethod("BGImportarFicheroTexto_RunWorkerCompleted", BindingFlags.NonPublic Or BindingFlags.Instance)
+            Dim resultado As New System.ComponentModel.RunWorkerCompletedEventArgs(Nothing, New IO.IOException("Fichero en uso"), False)
+            Assert.Equal({"MSG Fichero en uso"}, Mensajes(Sub() fin.Invoke(f, {f.BGImportarFicheroTexto, resultado})))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TPApliTarifaPlanaFacturas_PrimeroUltimoYDobleClicFijanCodigoNombreYCliente()
+        Using f As New IxveVex.frmTPApliTarifaPlanaFacturas
+            Dim clientes As New DataTable
+            clientes.Columns.Add("CodAbonado", GetType(Integer))
+            clientes.Columns.Add("NombreAbonado", GetType(String))
+            clientes.Rows.Add(17, "Luis")
+            clientes.Rows.Add(7, "Ana")
+            clientes.Rows.Add(27, "Marta")
+            Campo(f, "dtBuscar", clientes)
+            f.GridBuscar.SetDataBinding(clientes, "", True)
+            Dim cliente = GetType(IxveVex.frmTPApliTarifaPlanaFacturas).GetField("CodCli", BindingFlags.NonPublic Or BindingFlags.Instance)
+            ' Each button reloads the invoices, which ends in a message box here (no database).
+            Mensajes(Sub() Lanzar(f.Ultimo, "Click", EventArgs.Empty))
+            Assert.Equal("27", f.txtCod.Text)
+            Assert.Equal("Marta", f.TxtNombre.Text)
+            Mensajes(Sub() Lanzar(f.Primero, "Click", EventArgs.Empty))
+            Assert.Equal("17", f.txtCod.Text)
+            Assert.Equal("Luis", f.TxtNombre.Text)
+            ' Code 7 is part of 17 and 27 too; the row double-clicked is the one taken.
+            f.GridBuscar.Row = 1
+            Mensajes(Sub() Lanzar(f.GridBuscar, "DoubleClick", EventArgs.Empty))
+            Assert.Equal("7", f.txtCod.Text)
+            Assert.Equal("Ana", f.TxtNombre.Text)
+            Assert.Equal(7, cliente.GetValue(f))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MantCalendario_CargarPideElCodigoDeTipoNoSuDescripcion()
+        Dim f As IxveVex.frmMantCalendario = Nothing
+        Mensajes(Sub() f = New IxveVex.frmMantCalendario)
+        Using f
+            f.TxtAño.Text = "2024"
+            f.ComboMes.SelectedIndex = 2
+            ' A type without description loads (here it ends in the database's message boxes).
+            f.TxtTipo1.Text = "1"
+            f.TxtTipo2.Text = ""
+            Assert.DoesNotContain("MSG Faltan datos en año o mes o tipo de calendario.", Mensajes(Sub() Lanzar(f.btnCargar, "Click", EventArgs.Empty)))
+            f.TxtTipo1.Text = ""
+            f.TxtTipo2.Text = "Nacional"
+            Assert.Contains("MSG Faltan datos en año o mes o tipo de calendario.", Mensajes(Sub() Lanzar(f.btnCargar, "Click", EventArgs.Empty)))
+        End Using
+    End Sub
+
 End Class
