@@ -127,6 +127,7 @@ control:
         limpieza = True
         TxtNombre.Text = dtBuscar.Rows(FilaSeleccionada)("NombreAbonado")
         CodCli = dtBuscar.Rows(FilaSeleccionada)("CodAbonado")
+        txtCod.Text = CodCli
         limpieza = False
         If dtBuscar.Rows(FilaSeleccionada)("FechaInicio") IsNot DBNull.Value Then
             TxtDesde.Text = Format(dtBuscar.Rows(FilaSeleccionada)("FechaInicio"), "dd/MM/yyyy")
@@ -156,6 +157,7 @@ control:
         limpieza = True
         TxtNombre.Text = dtBuscar.Rows(FilaSeleccionada)("NombreAbonado")
         CodCli = dtBuscar.Rows(FilaSeleccionada)("CodAbonado")
+        txtCod.Text = CodCli
         If dtBuscar.Rows(FilaSeleccionada)("FechaInicio") IsNot DBNull.Value Then
             TxtDesde.Text = Format(dtBuscar.Rows(FilaSeleccionada)("FechaInicio"), "dd/MM/yyyy")
             DTPDesde.Text = TxtDesde.Text
@@ -327,9 +329,11 @@ control:
                 " (case isnull(TPC.kWhControl,0) when 0 then 0 else (sum(isnull(TarifaPlanaFacturas.kWhConsumido,0)) + isnull(facturapeaje.totconsumop1,0)+isnull(FacturaPeaje.TotConsumoP2,0)+isnull(FacturaPeaje.TotConsumoP3,0)+isnull(FacturaPeaje.TotConsumoP4,0)+isnull(FacturaPeaje.TotConsumoP5,0)+isnull(FacturaPeaje.TotConsumoP6,0)) * 100/isnull(TPC.kWhControl,0) end) as PorcentajeConsumido " &
                 " FROM ReciboGrafico RG" &
                 " INNER JOIN Recibo R ON RG.CodAbonado = R.CODIGO_CLIENTE " &
-                " AND RG.NumFactura=R.CODIGO_FACTURA INNER JOIN TarifaPlanaClientes TPC ON RG.Empresa=TPC.Empresa AND RG.CodAbonado=TPC.Cliente inner join FacturaPeaje on RG.empresa=FacturaPeaje.empresa and RG.añolectura=FacturaPeaje.Año and RG.BimLectura=FacturaPeaje.Mes and RG.CodAbonado=FacturaPeaje.codabonado and RG.NumFactura=FacturaPeaje.NumFactura left join TarifaPlanaFacturas on RG.empresa=TarifaPlanaFacturas.empresa and RG.CodAbonado=TarifaPlanaFacturas.Cliente " &
+                " AND RG.NumFactura=R.CODIGO_FACTURA AND RG.Empresa=R.CODIGO_EMPRESA " &
+                " CROSS APPLY (SELECT TOP 1 T.Tipo, T.Aplicacion, T.Periodo, T.kWhControl FROM TarifaPlanaClientes T WHERE T.Empresa=RG.Empresa AND T.Cliente=RG.CodAbonado AND T.Periodo<>@Semanal " &
+                " ORDER BY CASE WHEN (T.FechaInicio IS NULL OR T.FechaInicio<=RG.Fecha) AND (T.FechaFinal IS NULL OR T.FechaFinal>=RG.Fecha) THEN 0 ELSE 1 END) TPC inner join FacturaPeaje on RG.empresa=FacturaPeaje.empresa and RG.añolectura=FacturaPeaje.Año and RG.BimLectura=FacturaPeaje.Mes and RG.CodAbonado=FacturaPeaje.codabonado and RG.NumFactura=FacturaPeaje.NumFactura left join TarifaPlanaFacturas on RG.empresa=TarifaPlanaFacturas.empresa and RG.CodAbonado=TarifaPlanaFacturas.Cliente " &
                 " WHERE RG.Empresa=@Empresa and TPC.Periodo<>@Semanal" &
-                " AND RG.NumFactura NOT IN (select distinct Factura from TarifaPlanaFacturas )"
+                " AND RG.NumFactura NOT IN (select distinct Factura from TarifaPlanaFacturas WHERE Empresa=@Empresa )"
             ' Each optional filter is added under the same condition as its parameter below.
             ' Change both together.
             If IsDate(TxtDesde.Text) Then sql = sql & " AND RG.Fecha>=@FechaInicial"
@@ -709,8 +713,9 @@ control:
                     GridBuscar.Visible = True
                 ElseIf Dt.Rows.Count = 0 Then
                     Exit Sub
-                ElseIf txtCod.Text = Dt.Rows(0)("CodAbonado") AndAlso TxtNombre.Text = Dt.Rows(0)("NombreAbonado") Then
-                    GridBuscar.Visible = False
+                ElseIf txtCod.Text = Dt.Rows(0)("CodAbonado") Then
+                    CodCli = Dt.Rows(0)("CodAbonado")
+                    If TxtNombre.Text = Dt.Rows(0)("NombreAbonado") Then GridBuscar.Visible = False
                 End If
             Else
                 TxtNombre.Text = ""
@@ -757,8 +762,11 @@ control:
     Private Sub TxtNombre_KeyPress(sender As Object, e As KeyPressEventArgs) Handles TxtNombre.KeyPress
         If e.KeyChar = Chr(13) Then
             If GridBuscar.Visible Then
+                limpieza = True
                 txtCod.Text = GridBuscar(GridBuscar.Row)("CodAbonado")
+                CodCli = txtCod.Text
                 TxtNombre.Text = GridBuscar(GridBuscar.Row)("NombreAbonado")
+                limpieza = False
                 GridBuscar.Visible = False
             ElseIf e.KeyChar = Chr(8) Or e.KeyChar = Chr(46) Then ' Retroceso borrado
                 If TxtNombre.Text = "" Then
@@ -823,9 +831,11 @@ control:
     ''' </summary>
     Private Sub GridBuscar_DoubleClick(sender As Object, e As EventArgs) Handles GridBuscar.DoubleClick
         Try
+            limpieza = True
             txtCod.Text = GridBuscar(GridBuscar.Row)(0)
             CodCli = GridBuscar(GridBuscar.Row)(0)
             TxtNombre.Text = GridBuscar(GridBuscar.Row)(1)
+            limpieza = False
             If GridBuscar(GridBuscar.Row)(2).ToString <> "" Then
                 TxtDesde.Text = Format(GridBuscar(GridBuscar.Row)(2), "dd/MM/yyyy")
                 DTPDesde.Text = TxtDesde.Text
@@ -876,9 +886,9 @@ control:
             ' literal.
             cr.DataDefinition.FormulaFields("Empresa").Text = "'" & NombreEmpresa & "'"
             If txtCod.Text <> "" AndAlso TxtNombre.Text <> "" Then
-                cr.DataDefinition.FormulaFields("Cliente").Text = "'" & txtCod.Text & " - " & TxtNombre.Text & "'"
+                cr.DataDefinition.FormulaFields("Cliente").Text = "'" & txtCod.Text & " - " & TxtNombre.Text.Replace("'", "''") & "'"
             ElseIf txtCod.Text = "" AndAlso TxtNombre.Text <> "" Then
-                cr.DataDefinition.FormulaFields("Cliente").Text = "'" & TxtNombre.Text & "'"
+                cr.DataDefinition.FormulaFields("Cliente").Text = "'" & TxtNombre.Text.Replace("'", "''") & "'"
             ElseIf TxtNombre.Text = "" AndAlso txtCod.Text <> "" Then
                 cr.DataDefinition.FormulaFields("Cliente").Text = "'" & txtCod.Text & "'"
             Else
@@ -1167,6 +1177,7 @@ control:
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
+        MostrarDatos()
     End Sub
 
 End Class
