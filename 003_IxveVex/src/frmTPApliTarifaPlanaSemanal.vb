@@ -118,6 +118,7 @@ err_anterior:
         limpieza = True
         TxtNombre.Text = dtBuscar.Rows(FilaSeleccionada).Item("NombreAbonado")
         CodCli = dtBuscar.Rows(FilaSeleccionada).Item("CodAbonado")
+        txtCod.Text = CodCli
         limpieza = False
 
         Visualizar.PerformClick()
@@ -135,6 +136,7 @@ err_primero:
         limpieza = True
         TxtNombre.Text = dtBuscar.Rows(FilaSeleccionada).Item("NombreAbonado")
         CodCli = dtBuscar.Rows(FilaSeleccionada).Item("CodAbonado")
+        txtCod.Text = CodCli
         limpieza = False
 
         Visualizar.PerformClick()
@@ -289,8 +291,8 @@ err_primero:
               " RG.BaseImponible AS BaseImponibleFacturada, RG.ImporteIVA, RG.Importe, " &
               " R.IMPORTE AS Recibo, RG.TipoPeriodo, RG.AM " &
               "FROM ReciboGrafico RG INNER JOIN Recibo R ON RG.CodAbonado = R.CODIGO_CLIENTE " &
-              " AND RG.NumFactura=R.CODIGO_FACTURA INNER JOIN TarifaPlanaClientes TPC ON RG.Empresa=TPC.Empresa AND RG.CodAbonado=TPC.Cliente" &
-              " WHERE RG.Empresa=@Empresa and TPC.Periodo=@Semana AND RG.NumFactura NOT IN (select distinct FacturaRecibo from TarifaPlanaFacturas where FacturaRecibo is not null )"
+              " AND RG.NumFactura=R.CODIGO_FACTURA AND RG.Empresa=R.CODIGO_EMPRESA INNER JOIN TarifaPlanaClientes TPC ON RG.Empresa=TPC.Empresa AND RG.CodAbonado=TPC.Cliente" &
+              " WHERE RG.Empresa=@Empresa and TPC.Periodo=@Semana AND RG.NumFactura NOT IN (select distinct FacturaRecibo from TarifaPlanaFacturas where FacturaRecibo is not null and Empresa=@Empresa )"
 
         ' Each optional filter is appended under the same condition that adds its parameter below;
         ' the two must stay in step or the command fails.
@@ -595,7 +597,10 @@ err_primero:
                 ElseIf dt.Rows.Count = 0 Then
                     Exit Sub
                 Else
-                    If txtCod.Text = dt.Rows(0).Item("CodAbonado") AndAlso TxtNombre.Text = dt.Rows(0).Item("NombreAbonado") Then GridBuscar.Visible = False
+                    If txtCod.Text = dt.Rows(0).Item("CodAbonado") Then
+                        CodCli = dt.Rows(0).Item("CodAbonado")
+                        If TxtNombre.Text = dt.Rows(0).Item("NombreAbonado") Then GridBuscar.Visible = False
+                    End If
                 End If
             Else
                 ' A cleared or non-numeric code removes the client filter and reloads the whole
@@ -647,8 +652,11 @@ err_primero:
     Private Sub TxtNombre_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TxtNombre.KeyPress
         If e.KeyChar = vbCr Then
             If GridBuscar.Visible = True Then
+                limpieza = True
                 txtCod.Text = GridBuscar(GridBuscar.Row).Item("CodAbonado")
+                CodCli = txtCod.Text
                 TxtNombre.Text = GridBuscar(GridBuscar.Row).Item("NombreAbonado")
+                limpieza = False
                 GridBuscar.Visible = False
             End If
         ElseIf e.KeyChar = Chr(8) Or e.KeyChar = "." Then
@@ -712,9 +720,11 @@ err_primero:
     Private Sub GridBuscar_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles GridBuscar.DoubleClick
         ' Columns are read by position: 0 is CodAbonado and 1 is NombreAbonado, in the order of
         ' the Load query.
+        limpieza = True
         txtCod.Text = GridBuscar(GridBuscar.Row).Item(0)
         CodCli = GridBuscar(GridBuscar.Row).Item(0)
         TxtNombre.Text = GridBuscar(GridBuscar.Row).Item(1)
+        limpieza = False
         ' The list is hidden only when the chosen code is found in dtBuscar, which also keeps
         ' FilaSeleccionada in step.
         For i = 0 To dtBuscar.Rows.Count - 1
@@ -743,9 +753,9 @@ err_primero:
             ' quotes. The totals are the on-screen box texts, so a zero total prints blank.
             Documento.DataDefinition.FormulaFields("Empresa").Text = "'" & NombreEmpresa & "'"
             If txtCod.Text <> "" AndAlso TxtNombre.Text <> "" Then
-                Documento.DataDefinition.FormulaFields("Cliente").Text = "'" & txtCod.Text & " - " & TxtNombre.Text & "'"
+                Documento.DataDefinition.FormulaFields("Cliente").Text = "'" & txtCod.Text & " - " & TxtNombre.Text.Replace("'", "''") & "'"
             ElseIf txtCod.Text = "" AndAlso TxtNombre.Text <> "" Then
-                Documento.DataDefinition.FormulaFields("Cliente").Text = "'" & TxtNombre.Text & "'"
+                Documento.DataDefinition.FormulaFields("Cliente").Text = "'" & TxtNombre.Text.Replace("'", "''") & "'"
             ElseIf TxtNombre.Text = "" AndAlso txtCod.Text <> "" Then
                 Documento.DataDefinition.FormulaFields("Cliente").Text = "'" & txtCod.Text & "'"
             Else
