@@ -131,20 +131,22 @@ Public Class frmTPTraspasoFacturasTarifaPlana
             Dim dFechaInicio As Date = txtDesde.Text
             Dim dFechaFin As Date = txtHasta.Text
             If MessageBox.Show("¿Desea realizar el traspaso ahora?", "welnerio", MessageBoxButtons.OKCancel, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1) <> Windows.Forms.DialogResult.OK Then Exit Sub
-            ' Invoices whose number already appears in TarifaPlanaFacturas, for any company, are
-            ' left out, so running the same range again does not pick them up. DISTINCT only
-            ' collapses identical rows, so an invoice still yields one row for each distinct
-            ' receipt amount and each TIPO and Aplicacion pair.
+            ' Invoices whose number already appears in TarifaPlanaFacturas for this company are
+            ' left out, so running the same range again does not pick them up. Each invoice takes
+            ' one plan row of its client, preferring the one in force on the invoice date. DISTINCT
+            ' only collapses identical rows, so an invoice still yields one row for each distinct
+            ' receipt amount.
             sql = "SELECT DISTINCT RG.Fecha, RG.NumFactura, RG.CodAbonado, RG.NombreAbonado, " & _
                   " RG.NIF, RG.CUPS, TPC.TIPO, TPC.Aplicacion, RG.BaseImponible, " & _
                   " RG.BaseImponible AS BaseImponibleFacturada, RG.ImporteIVA, RG.Importe, " & _
                   " R.IMPORTE AS Recibo " & _
                   "FROM ReciboGrafico RG " & _
                   "INNER JOIN Recibo R ON RG.CodAbonado = R.CODIGO_CLIENTE " & _
-                  " AND RG.NumFactura=R.CODIGO_FACTURA " & _
-                  "INNER JOIN TarifaPlanaClientes TPC ON RG.Empresa=TPC.Empresa AND RG.CodAbonado=TPC.Cliente " & _
+                  " AND RG.NumFactura=R.CODIGO_FACTURA AND RG.Empresa=R.CODIGO_EMPRESA " & _
+                  "CROSS APPLY (SELECT TOP 1 T.Tipo, T.Aplicacion FROM TarifaPlanaClientes T WHERE T.Empresa=RG.Empresa AND T.Cliente=RG.CodAbonado " & _
+                  "ORDER BY CASE WHEN (T.FechaInicio IS NULL OR T.FechaInicio<=RG.Fecha) AND (T.FechaFinal IS NULL OR T.FechaFinal>=RG.Fecha) THEN 0 ELSE 1 END) TPC " & _
                   "WHERE RG.Empresa=@Empresa " & _
-                  "AND RG.NumFactura NOT IN (select distinct Factura from TarifaPlanaFacturas)"
+                  "AND RG.NumFactura NOT IN (select distinct Factura from TarifaPlanaFacturas WHERE Empresa=@Empresa)"
             If IsDate(txtDesde.Text) Then
                 sql &= " AND Fecha>=@FechaInicial"
             End If
