@@ -453,8 +453,8 @@ Public Class frmTPApliTarifaPlanaRecibos
                 For Each row As DataRow In FilasEncontradas
                     filtrado.ImportRow(row)
                 Next
-                ' Several matches open the pick list. With a single match, the list is hidden only
-                ' when both code and name already match it.
+                ' Several matches open the pick list. A single match equal to the code becomes the
+                ' chosen customer; the list is hidden when the name matches it too.
                 If filtrado.Rows.Count > 1 Then
                     GridBuscar.DataSource = filtrado
                     GridBuscar.Refresh()
@@ -462,8 +462,9 @@ Public Class frmTPApliTarifaPlanaRecibos
                 ElseIf filtrado.Rows.Count = 0 Then
                     Exit Sub
                 Else
-                    If txtCod.Text = filtrado.Rows(0).Item("CodAbonado") AndAlso TxtNombre.Text = filtrado.Rows(0).Item("NombreAbonado") Then
-                        GridBuscar.Visible = False
+                    If txtCod.Text = filtrado.Rows(0).Item("CodAbonado") Then
+                        CodCli = CInt(filtrado.Rows(0).Item("CodAbonado"))
+                        If TxtNombre.Text = filtrado.Rows(0).Item("NombreAbonado") Then GridBuscar.Visible = False
                     End If
                 End If
             Else
@@ -518,8 +519,11 @@ Public Class frmTPApliTarifaPlanaRecibos
     Private Sub TxtNombre_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TxtNombre.KeyPress
         If e.KeyChar = Chr(13) Then
             If GridBuscar.Visible Then
+                limpieza = True
                 txtCod.Text = GridBuscar(GridBuscar.Row)("CodAbonado")
+                CodCli = CInt(txtCod.Text)
                 Me.TxtNombre.Text = GridBuscar(GridBuscar.Row)("NombreAbonado")
+                limpieza = False
                 GridBuscar.Visible = False
             ElseIf e.KeyChar = Chr(8) Or e.KeyChar = "."c Then
                 If TxtNombre.Text = "" Then
@@ -587,9 +591,11 @@ Public Class frmTPApliTarifaPlanaRecibos
     Private Sub GridBuscar_DoubleClick(sender As Object, e As EventArgs) Handles GridBuscar.DoubleClick
         ' The columns are read by position, so the pick list must keep CodAbonado first and
         ' NombreAbonado second.
+        limpieza = True
         txtCod.Text = GridBuscar(GridBuscar.Row)(0)
         CodCli = GridBuscar(GridBuscar.Row)(0)
         Me.TxtNombre.Text = GridBuscar(GridBuscar.Row)(1)
+        limpieza = False
 
         For i As Integer = 0 To dtBuscar.Rows.Count - 1
             If dtBuscar.Rows(i).Item("CodAbonado") = GridBuscar(GridBuscar.Row)(0) Then
@@ -616,9 +622,9 @@ Public Class frmTPApliTarifaPlanaRecibos
             ' Formula values are wrapped in single quotes so Crystal reads them as text.
             rpt.DataDefinition.FormulaFields("Empresa").Text = "'" & NombreEmpresa & "'"
             If txtCod.Text <> "" AndAlso Me.TxtNombre.Text <> "" Then
-                rpt.DataDefinition.FormulaFields("Cliente").Text = "'" & txtCod.Text & " - " & TxtNombre.Text & "'"
+                rpt.DataDefinition.FormulaFields("Cliente").Text = "'" & txtCod.Text & " - " & TxtNombre.Text.Replace("'", "''") & "'"
             ElseIf txtCod.Text = "" AndAlso Me.TxtNombre.Text <> "" Then
-                rpt.DataDefinition.FormulaFields("Cliente").Text = "'" & TxtNombre.Text & "'"
+                rpt.DataDefinition.FormulaFields("Cliente").Text = "'" & TxtNombre.Text.Replace("'", "''") & "'"
             ElseIf TxtNombre.Text = "" AndAlso txtCod.Text <> "" Then
                 rpt.DataDefinition.FormulaFields("Cliente").Text = "'" & txtCod.Text & "'"
             Else
