@@ -566,8 +566,11 @@ ERR:    MessageBox.Show(Err.Description, "Welnerio")
     Private Sub TxtNombre_KeyPress(sender As Object, e As KeyPressEventArgs) Handles TxtNombre.KeyPress
         If e.KeyChar = Chr(13) Then
             If GridBuscar.Visible = True Then
+                limpieza = True
                 txtCod.Text = GridBuscar.Item(GridBuscar.Row)("CodAbonado")
+                CodCli = txtCod.Text
                 TxtNombre.Text = GridBuscar.Item(GridBuscar.Row)("NombreAbonado")
+                limpieza = False
                 GridBuscar.Visible = False
             End If
         ElseIf e.KeyChar = Chr(8) Or e.KeyChar = "." Then
@@ -623,9 +626,11 @@ ERR:    MessageBox.Show(Err.Description, "Welnerio")
     Private Sub GridBuscar_DoubleClick(sender As Object, e As EventArgs) Handles GridBuscar.DoubleClick
         ' Columns are read by position, with 0 as CodAbonado and 1 as NombreAbonado, following the
         ' column order of the query in the Load handler.
+        limpieza = True
         txtCod.Text = GridBuscar.Item(GridBuscar.Row)(0)
         CodCli = GridBuscar.Item(GridBuscar.Row)(0)
         TxtNombre.Text = GridBuscar.Item(GridBuscar.Row)(1)
+        limpieza = False
         ' FilaSeleccionada is synced to the picked customer, so the navigation buttons move on
         ' from it.
         For _Fila As Integer = 0 To dtBuscar.Rows.Count - 1
@@ -655,7 +660,7 @@ ERR:    MessageBox.Show(Err.Description, "Welnerio")
             ' Formula text is a Crystal expression, so each value is wrapped in single quotes as a
             ' string literal. Totals go in as the formatted text shown on the form.
             IMPRINFORME.DataDefinition.FormulaFields("Empresa").Text = "'" & NombreEmpresa & "'"
-            IMPRINFORME.DataDefinition.FormulaFields("Cliente").Text = "'" & txtCod.Text & " - " & TxtNombre.Text & "'"
+            IMPRINFORME.DataDefinition.FormulaFields("Cliente").Text = "'" & txtCod.Text & " - " & TxtNombre.Text.Replace("'", "''") & "'"
             IMPRINFORME.DataDefinition.FormulaFields("FDesde").Text = "'" & TxtDesde.Text & "'"
             IMPRINFORME.DataDefinition.FormulaFields("FHasta").Text = "'" & TxtHasta.Text & "'"
             IMPRINFORME.DataDefinition.FormulaFields("TotalBaseOriginal").Text = "'" & txtSumaBaseOriginal.Text & "'"
