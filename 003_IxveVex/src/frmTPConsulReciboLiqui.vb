@@ -639,9 +639,11 @@ ERR:
             If GridBuscar.Visible Then
 
                 ' Takes the highlighted row of whichever list is shown, full or filtered.
+                limpieza = True
                 txtCod.Text = GridBuscar(GridBuscar.Row)("CodAbonado")
                 CodCli = txtCod.Text
                 TxtNombre.Text = GridBuscar(GridBuscar.Row)("NombreAbonado")
+                limpieza = False
                 GridBuscar.Visible = False
             End If
         ElseIf e.KeyChar = ChrW(Keys.Back) Or e.KeyChar = "."c Then
@@ -706,9 +708,11 @@ ERR:
     End Sub
     Private Sub GridBuscar_DoubleClick(sender As Object, e As EventArgs) Handles GridBuscar.DoubleClick
         ' Columns 0 and 1 are CodAbonado and NombreAbonado, in the order of the lookup query.
+        limpieza = True
         txtCod.Text = GridBuscar(GridBuscar.Row)(0)
         CodCli = GridBuscar(GridBuscar.Row)(0)
         TxtNombre.Text = GridBuscar(GridBuscar.Row)(1)
+        limpieza = False
         ' The grid may show a filtered copy, so its row number is not a position in dtBuscar. The
         ' position is looked up by code so that the step buttons continue from this customer.
         For I As Integer = 0 To dtBuscar.Rows.Count - 1
@@ -743,7 +747,7 @@ ERR:
             ' to become a string literal.
             report.DataDefinition.FormulaFields("Empresa").Text = "'" & NombreEmpresa & "'"
 
-            report.DataDefinition.FormulaFields("Cliente").Text = "'" & txtCod.Text & " - " & TxtNombre.Text & "'"
+            report.DataDefinition.FormulaFields("Cliente").Text = "'" & txtCod.Text & " - " & TxtNombre.Text.Replace("'", "''") & "'"
             report.DataDefinition.FormulaFields("FDesde").Text = "'" & TxtDesde.Text & "'"
             report.DataDefinition.FormulaFields("FHasta").Text = "'" & TxtHasta.Text & "'"
 
