@@ -506,6 +506,30 @@ Public Class PantallasTests
             Assert.Equal("7", f.txtCod.Text)
             Assert.Equal("Ana", f.TxtNombre.Text)
             Assert.Equal(7, cliente.GetValue(f))
+            ' The sibling screens carry the same buttons and list; the control screen's list also has the plan dates.
+            clientes.Columns.Add("FechaInicio", GetType(Date))
+            clientes.Columns.Add("FechaFinal", GetType(Date))
+            For Each tipo In {GetType(IxveVex.frmTPApliTarifaPlanaFacturasControl), GetType(IxveVex.frmTPApliTarifaPlanaSemanal),
+                              GetType(IxveVex.frmTPApliTarifaPlanaRecibos), GetType(IxveVex.frmTPConsulFacturaBaseILiqui), GetType(IxveVex.frmTPConsulReciboLiqui)}
+                Using otro As Form = Activator.CreateInstance(tipo)
+                    Dim parte = Function(nombre As String) tipo.GetProperty(nombre, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(otro)
+                    Dim lista As C1.Win.C1TrueDBGrid.C1TrueDBGrid = parte("GridBuscar")
+                    Campo(otro, "dtBuscar", clientes)
+                    lista.SetDataBinding(clientes, "", True)
+                    ' The receipts screen's buttons step through its receipts, not the clients.
+                    If tipo IsNot GetType(IxveVex.frmTPApliTarifaPlanaRecibos) Then
+                        Mensajes(Sub() Lanzar(parte("Ultimo"), "Click", EventArgs.Empty))
+                        Assert.Equal("27", parte("txtCod").Text)
+                        Mensajes(Sub() Lanzar(parte("Primero"), "Click", EventArgs.Empty))
+                        Assert.Equal("17", parte("txtCod").Text)
+                    End If
+                    lista.Row = 1
+                    Mensajes(Sub() Lanzar(lista, "DoubleClick", EventArgs.Empty))
+                    Assert.Equal("7", parte("txtCod").Text)
+                    Assert.Equal("Ana", parte("TxtNombre").Text)
+                    Assert.Equal(7, tipo.GetField("CodCli", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(otro))
+                End Using
+            Next
         End Using
     End Sub
 
