@@ -528,8 +528,16 @@ Public Class PantallasTests
                     Assert.Equal("7", parte("txtCod").Text)
                     Assert.Equal("Ana", parte("TxtNombre").Text)
                     Assert.Equal(7, tipo.GetField("CodCli", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(otro))
+                    ' A typed code that only one client has is that client (the consult screens list it to be confirmed).
+                    If Not tipo.Name.StartsWith("frmTPConsul") Then
+                        Mensajes(Sub() parte("txtCod").Text = "27")
+                        Assert.Equal(27, tipo.GetField("CodCli", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(otro))
+                    End If
                 End Using
             Next
+            ' A typed code that only one client has is that client.
+            Mensajes(Sub() f.txtCod.Text = "27")
+            Assert.Equal(27, cliente.GetValue(f))
         End Using
     End Sub
 
