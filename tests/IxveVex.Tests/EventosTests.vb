@@ -38,7 +38,7 @@ Public Class EventosTests
                 Next
                 dt.Columns.Add("Facturado", GetType(String))
                 dt.Rows.Add(1, 7, 1)
-                GetType(IxveVex.frmGenerarD1).GetField("dtDatos", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, dt)
+                Campo(f, "dtDatos", dt)
                 f.txtAñoComprobar.Text = "24"
                 f.txtMesComprobar.Text = "3"
                 Assert.Equal({"MSG Indique el año (4 cifras) y el periodo (1 a 6) a comprobar"}, Mensajes(Sub() Lanzar(f.btnOkComprobar, "Click", EventArgs.Empty)))
@@ -113,7 +113,7 @@ Public Class EventosTests
             Dim comunidades As New DataTable
             comunidades.Columns.Add("Codigo", GetType(Integer))
             comunidades.Columns.Add("Descripcion", GetType(String))
-            GetType(IxveVex.frmConsulFacturasIE).GetField("dtBuscar", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, comunidades)
+            Campo(f, "dtBuscar", comunidades)
             ' A company with no communities, as the form's Load allows: a typed letter goes through.
             Dim letra As New KeyPressEventArgs("a"c)
             Lanzar(f.TxtCom, "KeyPress", letra)
@@ -136,13 +136,13 @@ Public Class EventosTests
         remesas.Rows.Add(57)
         Dim enter As New KeyPressEventArgs(ChrW(13))
         Using f As New IxveVex.frmDiscoBanco34
-            GetType(IxveVex.frmDiscoBanco34).GetField("dtRemesas", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, remesas)
+            Campo(f, "dtRemesas", remesas)
             f.txtRemesa.Text = "57a"
             Lanzar(f.txtRemesa, "KeyPress", enter)
             Assert.Equal("", f.txtRemesa.Text)
         End Using
         Using f As New IxveVex.frmDiscoDevoluciones34
-            GetType(IxveVex.frmDiscoDevoluciones34).GetField("dtRemesas", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, remesas)
+            Campo(f, "dtRemesas", remesas)
             f.txtRemesa.Text = "57a"
             Lanzar(f.txtRemesa, "KeyPress", enter)
             Assert.Equal("", f.txtRemesa.Text)
@@ -208,7 +208,7 @@ Public Class EventosTests
             Dim flags = BindingFlags.NonPublic Or BindingFlags.Instance
             ' A search that finds nothing after one that found three shows 0.
             f.lblNumReg.Text = "3 Registros"
-            GetType(IxveVex.frmGenerarD1).GetField("dtDatos", flags).SetValue(f, New DataTable)
+            Campo(f, "dtDatos", New DataTable)
             GetType(IxveVex.frmGenerarD1).GetMethod("FiltrarGrid", flags).Invoke(f, Nothing)
             Assert.Equal("0 Registros", f.lblNumReg.Text)
             ' A customer filter that cannot be applied does not open the customer list.
@@ -216,7 +216,7 @@ Public Class EventosTests
             For Each columna In {"CODABONADO", "RUTA", "CENTROTRANSFORMACION", "POTENCIA"}
                 clientes.Columns.Add(columna, GetType(Integer))
             Next
-            GetType(IxveVex.frmGenerarD1).GetField("dvClientes", flags).SetValue(f, New DataView(clientes))
+            Campo(f, "dvClientes", New DataView(clientes))
             f.txtCodCli1.Text = "12a"
             Assert.Single(Mensajes(Sub() Lanzar(f.btnCodCliDesde, "Click", EventArgs.Empty)))
             Assert.Null(f.GridClientes.DataSource)
@@ -244,7 +244,7 @@ Public Class EventosTests
                 clientes.Rows.Add(1, 1.2D)
                 clientes.Rows.Add(2, 3.45D)
                 Dim vista As New DataView(clientes)
-                GetType(IxveVex.frmGenerarD1).GetField("dvClientes", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, vista)
+                Campo(f, "dvClientes", vista)
                 Assert.Empty(Mensajes(Sub() GetType(IxveVex.frmGenerarD1).GetMethod("FiltrarClientes", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, Nothing)))
                 Assert.Equal(2, vista(0)("CODABONADO"))
                 Assert.Equal(1, vista.Count)
@@ -352,7 +352,7 @@ Public Class EventosTests
             clientes.Rows.Add(1, 1.2, "2.0TD", "Alta")
             clientes.Rows.Add(1, 2.0, "2.0TD", "Alta")
             clientes.Rows.Add(1, 3.3, "2.0TD", "Alta")
-            GetType(IxveVex.frmGrafica).GetField("dvDatos", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, New DataView(clientes))
+            Campo(f, "dvDatos", New DataView(clientes))
             f.rbPot.Checked = True
             ' A power bound typed with the decimal comma, as the field allows.
             f.txtPotDesde.Text = "1,5"

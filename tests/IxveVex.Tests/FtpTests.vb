@@ -56,6 +56,19 @@ Public Class FtpTests
         Return mensajes
     End Function
 
+    ''' <summary>An FTP session on the test server, handed to the form as the one its job opens.</summary>
+    Private Function Abrir(f As IxveVex.frmFTP) As WinSCP.Session
+        Dim sesion As New WinSCP.Session
+        sesion.Open(New WinSCP.SessionOptions With {.Protocol = WinSCP.Protocol.Ftp, .HostName = "127.0.0.1", .PortNumber = servidor.Puerto, .UserName = "usuario", .Password = "clave"})
+        Campo(f, "sesionSFTP", sesion)
+        Return sesion
+    End Function
+
+    ''' <summary>The download job's step for retailer 0007's "peticiones" folder.</summary>
+    Private Function RecibirFichero(f As IxveVex.frmFTP) As Boolean
+        Return CBool(GetType(IxveVex.frmFTP).GetMethod("recibirFichero", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {"", "0007/peticiones", local, "", "", "0", ""}))
+    End Function
+
     Private Function EnServidor(carpeta As String) As String()
         Return Directory.GetFiles(Path.Combine(raiz, "srv", carpeta)).Select(Function(f) Path.GetFileName(f) & "=" & File.ReadAllText(f)).OrderBy(Function(s) s).ToArray()
     End Function
@@ -89,11 +102,8 @@ Public Class FtpTests
         Directory.CreateDirectory(Path.Combine(peticiones, "tratados"))
         File.WriteAllText(Path.Combine(peticiones, "p.xml"), "<p/>")
         File.WriteAllText(Path.Combine(peticiones, "q.txt"), "q")
-        Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
-        Using f As New IxveVex.frmFTP, sesion As New WinSCP.Session
-            sesion.Open(New WinSCP.SessionOptions With {.Protocol = WinSCP.Protocol.Ftp, .HostName = "127.0.0.1", .PortNumber = servidor.Puerto, .UserName = "usuario", .Password = "clave"})
-            GetType(IxveVex.frmFTP).GetField("sesionSFTP", flags).SetValue(f, sesion)
-            Assert.True(CBool(GetType(IxveVex.frmFTP).GetMethod("recibirFichero", flags).Invoke(f, {"", "0007/peticiones", local, "", "", "0", ""})))
+        Using f As New IxveVex.frmFTP, sesion = Abrir(f)
+            Assert.True(RecibirFichero(f))
         End Using
         Assert.Equal("<p/>", File.ReadAllText(Path.Combine(local, "p.xml")))
         Assert.Equal({"q.txt=q"}, EnServidor("0007/peticiones"))
@@ -121,11 +131,8 @@ Public Class FtpTests
                 File.WriteAllText(Path.Combine(peticiones, "r.xml"), "<r/>")
             End Sub) With {.IsBackground = True}
         llegada.Start()
-        Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
-        Using f As New IxveVex.frmFTP, sesion As New WinSCP.Session
-            sesion.Open(New WinSCP.SessionOptions With {.Protocol = WinSCP.Protocol.Ftp, .HostName = "127.0.0.1", .PortNumber = servidor.Puerto, .UserName = "usuario", .Password = "clave"})
-            GetType(IxveVex.frmFTP).GetField("sesionSFTP", flags).SetValue(f, sesion)
-            Assert.True(CBool(GetType(IxveVex.frmFTP).GetMethod("recibirFichero", flags).Invoke(f, {"", "0007/peticiones", local, "", "", "0", ""})))
+        Using f As New IxveVex.frmFTP, sesion = Abrir(f)
+            Assert.True(RecibirFichero(f))
         End Using
         Assert.True(llegada.Join(10000))
         Assert.Equal({"r.xml=<r/>"}, EnServidor("0007/peticiones"))
@@ -135,11 +142,8 @@ Public Class FtpTests
     <Fact>
     Public Sub RecibirFicheroAvisaSiNoPuedeBajarNiPasarATratados()
         Dim peticiones = Path.Combine(raiz, "srv", "0007", "peticiones")
-        Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
-        Using f As New IxveVex.frmFTP, sesion As New WinSCP.Session
-            sesion.Open(New WinSCP.SessionOptions With {.Protocol = WinSCP.Protocol.Ftp, .HostName = "127.0.0.1", .PortNumber = servidor.Puerto, .UserName = "usuario", .Password = "clave"})
-            GetType(IxveVex.frmFTP).GetField("sesionSFTP", flags).SetValue(f, sesion)
-            Dim recibir As Action = Sub() GetType(IxveVex.frmFTP).GetMethod("recibirFichero", flags).Invoke(f, {"", "0007/peticiones", local, "", "", "0", ""})
+        Using f As New IxveVex.frmFTP, sesion = Abrir(f)
+            Dim recibir As Action = Sub() RecibirFichero(f)
             ' No "peticiones" folder on the server.
             Assert.Equal({"MSG Error descargando ficheros."}, Lanzador.Mensajes(recibir))
             ' A "peticiones" folder without "tratados": the file comes down but cannot be moved.

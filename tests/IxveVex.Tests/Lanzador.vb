@@ -37,6 +37,11 @@ Public Module Lanzador
         Return "FORM " & f.GetType().Name & " " & f.Text
     End Function
 
+    ''' <summary>Sets a form's private field, as Load would from the database.</summary>
+    Public Sub Campo(f As Object, nombre As String, valor As Object)
+        f.GetType().GetField(nombre, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, valor)
+    End Sub
+
     ''' <summary>Runs accion and returns the texts of the message boxes it showed, closing each one.</summary>
     Public Function Mensajes(accion As Action) As List(Of String)
         Dim textos As New List(Of String)

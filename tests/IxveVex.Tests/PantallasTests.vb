@@ -80,8 +80,8 @@ Public Class PantallasTests
             Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("es-ES")
             Using f As New IxveVex.FrmFactuCompraPool
                 ' No invoices loaded: Cancelar clears the form for the next one.
-                GetType(IxveVex.FrmFactuCompraPool).GetField("dtMover", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, New DataTable)
-                GetType(IxveVex.FrmFactuCompraPool).GetField("dtConceptos", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, New DataTable)
+                Campo(f, "dtMover", New DataTable)
+                Campo(f, "dtConceptos", New DataTable)
                 ' Mono's pickers read their Text only in their own display format, Windows' with the culture.
                 For Each picker In {f.DTPFechaFac, f.DTPDesde, f.DTPHasta, f.DTPVto}
                     picker.Format = DateTimePickerFormat.Short
@@ -221,7 +221,7 @@ Public Class PantallasTests
         IO.File.WriteAllText(otro, "Notas de la carpeta de cierres")
         Try
             Using f As New IxveVex.frmImportarCierres
-                GetType(IxveVex.frmImportarCierres).GetField("rutaImportarManual", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, carpeta)
+                Campo(f, "rutaImportarManual", carpeta)
                 f.BGImportarManualCierres = New ComponentModel.BackgroundWorker With {.WorkerReportsProgress = True}
                 Dim trabajo = GetType(IxveVex.frmImportarCierres).GetMethod("BGImportarManualCierres_DoWork", BindingFlags.NonPublic Or BindingFlags.Instance)
                 Assert.Empty(Mensajes(Sub() trabajo.Invoke(f, {f.BGImportarManualCierres, New ComponentModel.DoWorkEventArgs(Nothing)})))
@@ -239,7 +239,6 @@ Public Class PantallasTests
     ''' </summary>
     <Fact>
     Public Sub FormulariosOCSUM_CadaBandaSumaTodasSusFilasYLosRechazosCadaMotivo()
-        Dim tipo = GetType(IxveVex.frmFormulariosOCSUM)
         Dim Vista = Function(extra As String(), filas As Object()()) As DataView
                         Dim t As New DataTable
                         For Each c In {"ProvinciaSum", "Entidad", "EmpresaEmisora", "CodigoProceso", "TipoCliente", "TarifaXML"}
@@ -255,16 +254,12 @@ Public Class PantallasTests
                         Return New DataView(t)
                     End Function
         Using f As New IxveVex.frmFormulariosOCSUM
-            ' The views each lookup builds once per report, already built for this end date.
-            Dim Poner = Sub(campo As String, cache As String, valor As DataView)
-                            tipo.GetField(campo, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, valor)
-                            tipo.GetField(cache, BindingFlags.NonPublic Or BindingFlags.Instance)?.SetValue(f, IxveVex.Datos.fechaFin)
-                        End Sub
-            Poner("dvActivadas", "fechaFinActivadas", Vista({"TotalSolicitudes", "TMRetraso"}, {New Object() {2, 3, 30}, New Object() {2, 2, 40}}))
-            Poner("dvAceptadas", "fechaFinAceptadas", Vista({"TotalSolicitudes", "TM"}, {New Object() {2, 3, 30}, New Object() {2, 2, 40}}))
-            Poner("dvPendientesActivacion", "fechaFinPendientesActivacion", Vista({"TotalSolicitudes"}, {New Object() {1, 3}, New Object() {1, 2}}))
-            Poner("dvPendientes", "fechaFinPendientes", Vista({"TotalSolicitudes"}, {New Object() {3, 3}, New Object() {3, 2}}))
-            Poner("dvRechazadas", "fechaFinRechazadas", Vista({"TotalSolicitudes", "TM", "CodigoMotivo"}, {New Object() {2, 3, 30, "01"}, New Object() {2, 2, 40, "02"}}))
+            ' The views each lookup builds once per report, already built.
+            Campo(f, "dvActivadas", Vista({"TotalSolicitudes", "TMRetraso"}, {New Object() {2, 3, 30}, New Object() {2, 2, 40}}))
+            Campo(f, "dvAceptadas", Vista({"TotalSolicitudes", "TM"}, {New Object() {2, 3, 30}, New Object() {2, 2, 40}}))
+            Campo(f, "dvPendientesActivacion", Vista({"TotalSolicitudes"}, {New Object() {1, 3}, New Object() {1, 2}}))
+            Campo(f, "dvPendientes", Vista({"TotalSolicitudes"}, {New Object() {3, 3}, New Object() {3, 2}}))
+            Campo(f, "dvRechazadas", Vista({"TotalSolicitudes", "TM", "CodigoMotivo"}, {New Object() {2, 3, 30, "01"}, New Object() {2, 2, 40, "02"}}))
             Dim activadas As List(Of IxveVex.MensajeSolicitudesRealizadasDatosSolicitudesDetalleActivadas) = Nothing
             Dim aceptadas As List(Of IxveVex.MensajeSolicitudesRealizadasDatosSolicitudesDetalleAceptadas) = Nothing
             Dim pdteActivacion As List(Of IxveVex.MensajeSolicitudesRealizadasDatosSolicitudesDetallePdteActivacion) = Nothing
@@ -307,11 +302,6 @@ Public Class PantallasTests
             IO.File.Delete(fichero)
             If creada Then IO.Directory.Delete(carpeta, True) Else IO.File.Delete(esquema)
         End Try
-    End Sub
-
-    ''' <summary>Sets a form's private field, as Load would from the database.</summary>
-    Private Shared Sub Campo(f As Object, nombre As String, valor As Object)
-        f.GetType().GetField(nombre, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, valor)
     End Sub
 
     <Fact>
