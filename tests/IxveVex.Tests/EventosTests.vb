@@ -38,7 +38,7 @@ Public Class EventosTests
                 Next
                 dt.Columns.Add("Facturado", GetType(String))
                 dt.Rows.Add(1, 7, 1)
-                Campo(f, "dtDatos", dt)
+                GetType(IxveVex.frmGenerarD1).GetField("dtDatos", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, dt)
                 f.txtAñoComprobar.Text = "24"
                 f.txtMesComprobar.Text = "3"
                 Assert.Equal({"MSG Indique el año (4 cifras) y el periodo (1 a 6) a comprobar"}, Mensajes(Sub() Lanzar(f.btnOkComprobar, "Click", EventArgs.Empty)))
@@ -113,7 +113,7 @@ Public Class EventosTests
             Dim comunidades As New DataTable
             comunidades.Columns.Add("Codigo", GetType(Integer))
             comunidades.Columns.Add("Descripcion", GetType(String))
-            Campo(f, "dtBuscar", comunidades)
+            GetType(IxveVex.frmConsulFacturasIE).GetField("dtBuscar", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, comunidades)
             ' A company with no communities, as the form's Load allows: a typed letter goes through.
             Dim letra As New KeyPressEventArgs("a"c)
             Lanzar(f.TxtCom, "KeyPress", letra)

@@ -102,8 +102,11 @@ Public Class FtpTests
         Directory.CreateDirectory(Path.Combine(peticiones, "tratados"))
         File.WriteAllText(Path.Combine(peticiones, "p.xml"), "<p/>")
         File.WriteAllText(Path.Combine(peticiones, "q.txt"), "q")
-        Using f As New IxveVex.frmFTP, sesion = Abrir(f)
-            Assert.True(RecibirFichero(f))
+        Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        Using f As New IxveVex.frmFTP, sesion As New WinSCP.Session
+            sesion.Open(New WinSCP.SessionOptions With {.Protocol = WinSCP.Protocol.Ftp, .HostName = "127.0.0.1", .PortNumber = servidor.Puerto, .UserName = "usuario", .Password = "clave"})
+            GetType(IxveVex.frmFTP).GetField("sesionSFTP", flags).SetValue(f, sesion)
+            Assert.True(CBool(GetType(IxveVex.frmFTP).GetMethod("recibirFichero", flags).Invoke(f, {"", "0007/peticiones", local, "", "", "0", ""})))
         End Using
         Assert.Equal("<p/>", File.ReadAllText(Path.Combine(local, "p.xml")))
         Assert.Equal({"q.txt=q"}, EnServidor("0007/peticiones"))

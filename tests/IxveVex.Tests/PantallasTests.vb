@@ -80,8 +80,8 @@ Public Class PantallasTests
             Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("es-ES")
             Using f As New IxveVex.FrmFactuCompraPool
                 ' No invoices loaded: Cancelar clears the form for the next one.
-                Campo(f, "dtMover", New DataTable)
-                Campo(f, "dtConceptos", New DataTable)
+                GetType(IxveVex.FrmFactuCompraPool).GetField("dtMover", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, New DataTable)
+                GetType(IxveVex.FrmFactuCompraPool).GetField("dtConceptos", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, New DataTable)
                 ' Mono's pickers read their Text only in their own display format, Windows' with the culture.
                 For Each picker In {f.DTPFechaFac, f.DTPDesde, f.DTPHasta, f.DTPVto}
                     picker.Format = DateTimePickerFormat.Short
