@@ -15,6 +15,8 @@ Public Class frmTPConsulLiquiFacturas
     Dim sql As String
     Dim CodCli As Integer
     Dim limpieza As Boolean = False
+    Dim DesdeConsulta As String = ""
+    Dim HastaConsulta As String = ""
 
     Private Sub frmConsulFacturaBaseILiqui_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
@@ -157,6 +159,8 @@ Public Class frmTPConsulLiquiFacturas
         ' Si las fechas estan informadas, modificamos los parametros de las consultas
         If IsDate(TxtDesde.Text) Then Condicion = Condicion & " AND L.FechaOriginal>=@FechaInicial"
         If IsDate(TxtHasta.Text) Then Condicion = Condicion & " AND L.FechaOriginal<=@FechaFinal"
+        DesdeConsulta = If(IsDate(TxtDesde.Text), TxtDesde.Text, "")
+        HastaConsulta = If(IsDate(TxtHasta.Text), TxtHasta.Text, "")
 
         ' Returns one row per customer, with amounts summed over all of the company's settlements
         ' within the range.
@@ -353,9 +357,9 @@ Public Class frmTPConsulLiquiFacturas
             rpt.SetDataSource(dtDatos)
             'pasamos el nombre empresa
             rpt.DataDefinition.FormulaFields.Item("Empresa").Text = "'" & NombreEmpresa & "'"
-            ' The boxes' text is passed as typed, so a side with no date filter prints empty.
-            rpt.DataDefinition.FormulaFields.Item("FDesde").Text = "'" & TxtDesde.Text & "'"
-            rpt.DataDefinition.FormulaFields.Item("FHasta").Text = "'" & TxtHasta.Text & "'"
+            ' The dates used by the last Visualizar are passed, so a side with no date filter prints empty.
+            rpt.DataDefinition.FormulaFields.Item("FDesde").Text = "'" & DesdeConsulta & "'"
+            rpt.DataDefinition.FormulaFields.Item("FHasta").Text = "'" & HastaConsulta & "'"
             rpt.DataDefinition.FormulaFields.Item("SumaBaseO").Text = "'" & txtSumaBaseO.Text & "'"
             rpt.DataDefinition.FormulaFields.Item("SumaBaseF").Text = "'" & txtSumaBaseF.Text & "'"
             rpt.DataDefinition.FormulaFields.Item("SumaBaseL").Text = "'" & txtSumaBaseL.Text & "'"
@@ -365,6 +369,10 @@ Public Class frmTPConsulLiquiFacturas
 
             ' The viewer fills the form and starts hidden. Bringing it to the front covers the
             ' grid until Salir hides it again.
+            If TypeOf crv.ReportSource Is crTPConsulLiquiFacturas Then
+                CType(crv.ReportSource, crTPConsulLiquiFacturas).Close()
+                CType(crv.ReportSource, crTPConsulLiquiFacturas).Dispose()
+            End If
             crv.ReportSource = rpt
             crv.Visible = True
             crv.BringToFront()
