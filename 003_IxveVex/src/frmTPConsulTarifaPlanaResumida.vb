@@ -4,6 +4,7 @@ Public Class frmTPConsulTarifaPlanaResumida
     Dim dtBuscar As DataTable, da As SqlDataAdapter, dtDatos As DataTable
     Dim FilaSeleccionada As Integer, sql As String, CodCli As Integer
     Dim limpieza As Boolean = False
+    Dim DesdeConsulta As String = "", HastaConsulta As String = ""
 
     Private Sub TxtDesde_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TxtDesde.KeyPress
         Try
@@ -137,6 +138,8 @@ Public Class frmTPConsulTarifaPlanaResumida
         If IsDate(TxtHasta.Text) Then
             sql = sql & " AND FechaFactura<=@FechaFinal"
         End If
+        DesdeConsulta = If(IsDate(TxtDesde.Text), TxtDesde.Text, "")
+        HastaConsulta = If(IsDate(TxtHasta.Text), TxtHasta.Text, "")
         ' A CodCli of 0 means every customer.
         If CodCli <> 0 Then
             sql = sql & " AND Cliente=@CodigoCliente"
@@ -183,7 +186,7 @@ Public Class frmTPConsulTarifaPlanaResumida
             If row("Aplicacion") = "SR" Then
                 ConsuResu = True
                 row("DesvioRecibo") = ParseBD(row("ImporteReciboOrigen"), 0.1) + ImporteReciboResumido
-                ImporteReciboResumido = ImporteReciboResumido + row("ImporteReciboOrigen")
+                ImporteReciboResumido = ImporteReciboResumido + ParseBD(row("ImporteReciboOrigen"), 0.1)
             Else
                 row("DesvioRecibo") = ParseBD(row("ImporteReciboActual"), 0.1) - ParseBD(row("ImporteReciboOrigen"), 0.1)
             End If
@@ -308,8 +311,8 @@ Public Class frmTPConsulTarifaPlanaResumida
             ' quotes as a string literal. The totals come from the formatted text boxes, so blanks
             ' and separators match the screen.
             crw.DataDefinition.FormulaFields.Item("Empresa").Text = "'" & NombreEmpresa & "'"
-            crw.DataDefinition.FormulaFields.Item("FDesde").Text = "'" & TxtDesde.Text & "'"
-            crw.DataDefinition.FormulaFields.Item("FHasta").Text = "'" & TxtHasta.Text & "'"
+            crw.DataDefinition.FormulaFields.Item("FDesde").Text = "'" & DesdeConsulta & "'"
+            crw.DataDefinition.FormulaFields.Item("FHasta").Text = "'" & HastaConsulta & "'"
             crw.DataDefinition.FormulaFields.Item("TBaseO").Text = "'" & txtSumaBaseO.Text & "'"
             crw.DataDefinition.FormulaFields.Item("TIVAO").Text = "'" & txtSumaIVAO.Text & "'"
             crw.DataDefinition.FormulaFields.Item("TImporteO").Text = "'" & txtTotalO.Text & "'"
@@ -321,6 +324,10 @@ Public Class frmTPConsulTarifaPlanaResumida
             crw.DataDefinition.FormulaFields.Item("TRModificado").Text = "'" & txtSumaRMod.Text & "'"
             crw.DataDefinition.FormulaFields.Item("TRDesvio").Text = "'" & txtSumaRDesvio.Text & "'"
             crw.DataDefinition.FormulaFields.Item("TkWh").Text = "'" & txtSumaKWh.Text & "'"
+            If TypeOf crv.ReportSource Is crTPResumida Then
+                CType(crv.ReportSource, crTPResumida).Close()
+                CType(crv.ReportSource, crTPResumida).Dispose()
+            End If
             crv.ReportSource = crw
             crv.Visible = True
             crv.BringToFront()

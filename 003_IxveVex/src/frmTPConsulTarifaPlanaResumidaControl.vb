@@ -24,6 +24,8 @@ Public Class frmTPConsulTarifaPlanaResumidaControl
   Dim CodCli As Integer
 
   Dim limpieza As Boolean = False
+  Dim DesdeConsulta As String = ""
+  Dim HastaConsulta As String = ""
 
   Private Sub TxtDesde_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TxtDesde.KeyPress
     Try
@@ -179,6 +181,8 @@ Public Class frmTPConsulTarifaPlanaResumidaControl
       If IsDate(TxtHasta.Text) Then
         sql += " AND TarifaPlanaFacturas.FechaFactura<=@FechaFinal"
       End If
+      DesdeConsulta = If(IsDate(TxtDesde.Text), TxtDesde.Text, "")
+      HastaConsulta = If(IsDate(TxtHasta.Text), TxtHasta.Text, "")
       If CodCli <> 0 Then
         sql += " AND TarifaPlanaFacturas.Cliente=@CodigoCliente"
       End If
@@ -262,7 +266,7 @@ Public Class frmTPConsulTarifaPlanaResumidaControl
         If dr("Aplicacion") = "SR" Then
           alguno_sr = True
           dr("DesvioRecibo") = ParseBD(dr("ImporteReciboOrigen"), 0.1) + tot_recorig_sr
-          tot_recorig_sr += dr("ImporteReciboOrigen")
+          tot_recorig_sr += ParseBD(dr("ImporteReciboOrigen"), 0.1)
         Else
           dr("DesvioRecibo") = ParseBD(dr("ImporteReciboActual"), 0.1) - ParseBD(dr("ImporteReciboOrigen"), 0.1)
         End If
@@ -442,8 +446,8 @@ Public Class frmTPConsulTarifaPlanaResumidaControl
       ' Formula fields take quoted strings, so the totals arrive already formatted from the text
       ' boxes.
       cr.DataDefinition.FormulaFields("Empresa").Text = "'" & NombreEmpresa & "'"
-      cr.DataDefinition.FormulaFields("FDesde").Text = "'" & TxtDesde.Text & "'"
-      cr.DataDefinition.FormulaFields("FHasta").Text = "'" & TxtHasta.Text & "'"
+      cr.DataDefinition.FormulaFields("FDesde").Text = "'" & DesdeConsulta & "'"
+      cr.DataDefinition.FormulaFields("FHasta").Text = "'" & HastaConsulta & "'"
       cr.DataDefinition.FormulaFields("TBaseO").Text = "'" & txtSumaBaseO.Text & "'"
       cr.DataDefinition.FormulaFields("TIVAO").Text = "'" & txtSumaIVAO.Text & "'"
       cr.DataDefinition.FormulaFields("TImporteO").Text = "'" & txtTotalO.Text & "'"
@@ -452,6 +456,10 @@ Public Class frmTPConsulTarifaPlanaResumidaControl
       cr.DataDefinition.FormulaFields("TImporteTP").Text = "'" & txtTotalTP.Text & "'"
       cr.DataDefinition.FormulaFields("TDesviosTP").Text = "'" & txtSumaDesvioTP.Text & "'"
 
+      If TypeOf crv.ReportSource Is crTPResumidaControl Then
+        CType(crv.ReportSource, crTPResumidaControl).Close()
+        CType(crv.ReportSource, crTPResumidaControl).Dispose()
+      End If
       crv.ReportSource = cr
       crv.Visible = True
       crv.BringToFront()
