@@ -22,7 +22,7 @@ vbError:
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
         Dim sFichero As String
         Dim sBuffer As String
-        Dim oStreamWriter As StreamWriter
+        Dim oStreamWriter As StreamWriter = Nothing
         Try
             'Leemos el archivo
             sFichero = TextBox1.Text
@@ -39,11 +39,8 @@ vbError:
             ' them. The semicolon goes too: "a;\nb" becomes "a\rb".
             sBuffer = sBuffer.Replace(";" & vbLf, vbCr)
 
-            'Borramos el archivo original
-            File.Delete(sFichero)
-
             'Generamos el nuevo arhivo
-            oStreamWriter = New StreamWriter(sFichero)
+            oStreamWriter = New StreamWriter(sFichero & ".tmp")
             ' WriteLine adds a line terminator after the whole buffer, so the rewritten file gains
             ' one at its end.
             oStreamWriter.WriteLine(sBuffer)
@@ -51,8 +48,14 @@ vbError:
             oStreamWriter.Close()
             oStreamWriter.Dispose()
             oStreamWriter = Nothing
+
+            'Borramos el archivo original
+            File.Delete(sFichero)
+            File.Move(sFichero & ".tmp", sFichero)
         Catch ex As Exception
             MsgBox(ex.Message.ToString, MsgBoxStyle.Critical)
+        Finally
+            If oStreamWriter IsNot Nothing Then oStreamWriter.Dispose()
         End Try
     End Sub
 End Class
