@@ -71,7 +71,7 @@ L0:
 
                 ' False replaces any existing file at the chosen path. Encoding.UTF8 makes
                 ' StreamWriter write a byte order mark at the start of the file.
-                Dim escritor As New StreamWriter(FicheroSalida, False, System.Text.Encoding.UTF8)
+                Using escritor As New StreamWriter(FicheroSalida, False, System.Text.Encoding.UTF8)
                 Dim linea As New Text.StringBuilder
 
                 ' Every field, including the last one, is followed by a semicolon, so each line
@@ -96,6 +96,7 @@ L0:
                 escritor.Write(linea.ToString)
                 escritor.Flush()
                 escritor.Close()
+                End Using
 
                 MessageBox.Show("Proceso completado", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
             End If
@@ -135,7 +136,7 @@ L0:
                 Dim Consulta As New DataTable
                 adaptador.Fill(Consulta)
 
-                Dim escritor As New StreamWriter(FicheroSalida, False, System.Text.Encoding.UTF8)
+                Using escritor As New StreamWriter(FicheroSalida, False, System.Text.Encoding.UTF8)
                 Dim linea As New Text.StringBuilder
 
                 For i As Integer = 0 To Consulta.Columns.Count - 1
@@ -153,6 +154,7 @@ L0:
                 escritor.Write(linea.ToString)
                 escritor.Flush()
                 escritor.Close()
+                End Using
 
                 MessageBox.Show("Proceso completado", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
             End If
@@ -214,7 +216,7 @@ L0:
                 Dim Consulta As New DataTable
                 adaptador.Fill(Consulta)
 
-                Dim escritor As New StreamWriter(FicheroSalida, False, System.Text.Encoding.UTF8)
+                Using escritor As New StreamWriter(FicheroSalida, False, System.Text.Encoding.UTF8)
                 Dim linea As New Text.StringBuilder
 
                 For i As Integer = 0 To Consulta.Columns.Count - 1
@@ -232,6 +234,7 @@ L0:
                 escritor.Write(linea.ToString)
                 escritor.Flush()
                 escritor.Close()
+                End Using
 
                 MessageBox.Show("Proceso completado", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
             End If
