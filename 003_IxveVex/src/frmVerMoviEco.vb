@@ -457,9 +457,9 @@ Public Class frmVerMoviEco
     End Sub
 
     Private Sub Visualizar_Click(sender As Object, e As EventArgs) Handles Visualizar.Click
-        ' Nothing happens, and no message is shown, unless both dates and a code are filled in.
+        ' Nothing happens, and no message is shown, unless both dates and a selected code are filled in.
         If TxtDesde.Text <> "" And TxtHasta.Text <> "" Then
-            If Not txtCod.Text = "" Then
+            If Not txtCod.Text = "" AndAlso txtCod.Text = Codigo.ToString Then
                 MostrarDatos()
             End If
         End If
@@ -622,7 +622,7 @@ Public Class frmVerMoviEco
                 cmd.ExecuteNonQuery()
             End If
             Dim SqlCrear As String
-            SqlCrear = "CREATE TABLE tmpcrMoviEco (Fecha Date NOT NULL, Orden int NOT NULL, TipoMovimiento nvarchar(10) NOT NULL, NumeroFactura nvarchar(20) NULL, NumeroRecibo int NULL, NumeroRemesa int NULL, NumeroCaja int NULL, EstadoRecibo nvarchar(2) NULL, EstadoImpagado nvarchar(2) NULL, ImporteGastos Float NULL, Debe Float NULL, Haber float NULL, Saldo float NULL)"
+            SqlCrear = "CREATE TABLE tmpcrMoviEco (Fecha Date NOT NULL, Orden int NOT NULL, TipoMovimiento nvarchar(20) NOT NULL, NumeroFactura nvarchar(20) NULL, NumeroRecibo int NULL, NumeroRemesa int NULL, NumeroCaja int NULL, EstadoRecibo nvarchar(2) NULL, EstadoImpagado nvarchar(2) NULL, ImporteGastos Float NULL, Debe Float NULL, Haber float NULL, Saldo float NULL)"
             cmd = New SqlCommand(SqlCrear, db)
             cmd.ExecuteNonQuery()
             For Each row In dtDatos.Rows
@@ -648,7 +648,7 @@ Public Class frmVerMoviEco
             ' Crystal formula fields take string literals, so each value is wrapped in single
             ' quotes. The totals are passed as the text already formatted on screen.
             Report.DataDefinition.FormulaFields("Empresa").Text = "'" & NombreEmpresa & "'"
-            Report.DataDefinition.FormulaFields("Cliente").Text = "'" & txtCod.Text & " - " & txtNom.Text & "'"
+            Report.DataDefinition.FormulaFields("Cliente").Text = "'" & txtCod.Text & " - " & txtNom.Text.Replace("'", "''") & "'"
             Report.DataDefinition.FormulaFields("FDesde").Text = "'" & TxtDesde.Text & "'"
             Report.DataDefinition.FormulaFields("FHasta").Text = "'" & TxtHasta.Text & "'"
             Report.DataDefinition.FormulaFields("TotGastos").Text = "'" & txtGastos.Text & "'"
