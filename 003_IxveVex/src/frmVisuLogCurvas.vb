@@ -121,7 +121,7 @@ Public Class frmVisuLogCurvas
 
     Private Sub Filtrar()
         Try
-            ' Filtrar also runs from the date lost-focus handler, so dvDatos may be unset if the
+            ' Filtrar also runs from the dates' lost-focus handlers, so dvDatos may be unset if the
             ' load failed.
             If dvDatos Is Nothing Then
                 Exit Sub
@@ -130,10 +130,10 @@ Public Class frmVisuLogCurvas
             ' The company clause must stay first because every later clause starts with "and".
             ' This is a DataView RowFilter expression, not SQL.
             Dim sWhere As String = "Empresa=" & CodigoEmpresa & " "
-            ' The times widen the range to whole days, from 00:00 of the first day to 23:59 of the
-            ' last.
+            ' The times widen the range to whole days, from 00:00 of the first day to 00:00 of the
+            ' day after the last, which is left out.
             If txtFechaDesde.Text <> "" Then sWhere = sWhere & "and Fecha >= '" & txtFechaDesde.Text & " 00:00' "
-            If txtFechaHasta.Text <> "" Then sWhere = sWhere & "and Fecha <= '" & txtFechaHasta.Text & " 23:59' "
+            If txtFechaHasta.Text <> "" Then sWhere = sWhere & "and Fecha < '" & Format(DateTime.Parse(txtFechaHasta.Text).AddDays(1), "dd/MM/yyyy") & " 00:00' "
             If cbAccion.Text <> "" Then
                 Dim LetraAccion As String = ""
                 Select Case cbAccion.Text
@@ -203,7 +203,7 @@ Public Class frmVisuLogCurvas
             Else
                 dtpFechaHasta.Value = Now()
             End If
-
+            Filtrar()
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
