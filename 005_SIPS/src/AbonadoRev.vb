@@ -108,7 +108,7 @@ Public Class AbonadoRev
     ''' </summary>
     Public Function GetPropertiesValues() As Object()
         Dim PI() As Reflection.PropertyInfo = Me.GetProperties
-        Dim OBJ(PI.Length) As Object
+        Dim OBJ(PI.Length - 1) As Object
         For i As Integer = 0 To PI.GetUpperBound(0)
             ' Each value is read through the property's getter, so any property added to the class
             ' is picked up without changing this loop.
