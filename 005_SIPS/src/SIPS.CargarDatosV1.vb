@@ -54,15 +54,15 @@ Partial Public Class SIPS
 
             Dim listAuxV1 As New List(Of String)
 
-            ' The name filter scans the LOPD table with a prefix match on the upper-cased name.
-            ' When a code is also given, the row restriction set above stays on this scan.
-            If filtrarNombre Then
+            ' With a code given, the name filter scans the LOPD table with a prefix match on the
+            ' upper-cased name, and the row restriction set above stays on this scan.
+            If filtrarNombre And filtrarCUPS Then
                 Dim c As New Hypertable.ColumnPredicate
                 c.ColumnFamily = "nombreTitular"
                 c.SearchValue = System.Text.Encoding.UTF8.GetBytes(txtFiltroNombreV1.Text.ToUpper)
                 c.Match = MatchKind.Prefix
                 s.AddColumnPredicate(c)
-                Dim userScanner As Hypertable.ITableScanner = tableLOPD.CreateScanner(s)
+                Using userScanner As Hypertable.ITableScanner = tableLOPD.CreateScanner(s)
                 CargarGridBGV1.ReportProgress(0, "     Filtrando la informacion...")
 
                 Dim cell2 As New Hypertable.Cell
@@ -71,6 +71,7 @@ Partial Public Class SIPS
                     CargarGridBGV1.ReportProgress(0, " Filtrando la informacion...(" & listAuxV1.Count & ")")
                     If CargarGridBGV1.CancellationPending Then Exit Sub
                 Loop
+                End Using
             ElseIf Not filtrarCUPS Then
                 ' 1 means a city index was used, 2 a province index, and 3 the name index. The
                 ' value decides which of the remaining filters are added afterwards.
@@ -90,7 +91,7 @@ Partial Public Class SIPS
                     c.SearchValue = System.Text.Encoding.UTF8.GetBytes(txtDisV1.Text & txtTarifaV1.Text & txtFiltroCPV1.Text)
                     c.Match = MatchKind.Exact
                     s.AddColumnPredicate(c)
-                    Dim userScanner As Hypertable.ITableScanner = table.CreateScanner(s)
+                    Using userScanner As Hypertable.ITableScanner = table.CreateScanner(s)
                     CargarGridBGV1.ReportProgress(0, "     Filtrando la informacion...")
 
                     Dim cell2 As New Hypertable.Cell
@@ -99,6 +100,7 @@ Partial Public Class SIPS
                         CargarGridBGV1.ReportProgress(0, " Filtrando la informacion...(" & listAuxV1.Count & ")")
                         If CargarGridBGV1.CancellationPending Then Exit Sub
                     Loop
+                    End Using
                 ElseIf Not txtDisV1.Text = "" And Not txtTarifaV1.Text = "" And Not txtDisV1.Text = "Distribuidora..." And Not txtTarifaV1.Text = "Tarifa..." Then
                     entro = True
                     Dim c As New Hypertable.ColumnPredicate
@@ -106,7 +108,7 @@ Partial Public Class SIPS
                     c.SearchValue = System.Text.Encoding.UTF8.GetBytes(txtDisV1.Text & txtTarifaV1.Text)
                     c.Match = MatchKind.Exact
                     s.AddColumnPredicate(c)
-                    Dim userScanner As Hypertable.ITableScanner = table.CreateScanner(s)
+                    Using userScanner As Hypertable.ITableScanner = table.CreateScanner(s)
                     CargarGridBGV1.ReportProgress(0, "     Filtrando la informacion...")
 
                     Dim cell2 As New Hypertable.Cell
@@ -115,6 +117,7 @@ Partial Public Class SIPS
                         CargarGridBGV1.ReportProgress(0, " Filtrando la informacion...(" & listAuxV1.Count & ")")
                         If CargarGridBGV1.CancellationPending Then Exit Sub
                     Loop
+                    End Using
                 ElseIf Not txtDisV1.Text = "" And Not txtFiltroCPV1.Text = "" And Not txtDisV1.Text = "Distribuidora..." And Not txtFiltroCPV1.Text = "CP..." Then
                     entro = True
                     Dim c As New Hypertable.ColumnPredicate
@@ -122,7 +125,7 @@ Partial Public Class SIPS
                     c.SearchValue = System.Text.Encoding.UTF8.GetBytes(txtDisV1.Text & txtFiltroCPV1.Text)
                     c.Match = MatchKind.Exact
                     s.AddColumnPredicate(c)
-                    Dim userScanner As Hypertable.ITableScanner = table.CreateScanner(s)
+                    Using userScanner As Hypertable.ITableScanner = table.CreateScanner(s)
                     CargarGridBGV1.ReportProgress(0, "     Filtrando la informacion...")
 
                     Dim cell2 As New Hypertable.Cell
@@ -131,6 +134,7 @@ Partial Public Class SIPS
                         CargarGridBGV1.ReportProgress(0, " Filtrando la informacion...(" & listAuxV1.Count & ")")
                         If CargarGridBGV1.CancellationPending Then Exit Sub
                     Loop
+                    End Using
                 ElseIf Not txtTarifaV1.Text = "" And Not txtFiltroCPV1.Text = "" And Not txtTarifaV1.Text = "Tarifa..." And Not txtFiltroCPV1.Text = "CP..." Then
                     entro = True
                     Dim c As New Hypertable.ColumnPredicate
@@ -138,7 +142,7 @@ Partial Public Class SIPS
                     c.SearchValue = System.Text.Encoding.UTF8.GetBytes(txtTarifaV1.Text & txtFiltroCPV1.Text)
                     c.Match = MatchKind.Exact
                     s.AddColumnPredicate(c)
-                    Dim userScanner As Hypertable.ITableScanner = table.CreateScanner(s)
+                    Using userScanner As Hypertable.ITableScanner = table.CreateScanner(s)
                     CargarGridBGV1.ReportProgress(0, "     Filtrando la informacion...")
 
                     Dim cell2 As New Hypertable.Cell
@@ -147,6 +151,7 @@ Partial Public Class SIPS
                         CargarGridBGV1.ReportProgress(0, " Filtrando la informacion...(" & listAuxV1.Count & ")")
                         If CargarGridBGV1.CancellationPending Then Exit Sub
                     Loop
+                    End Using
                 End If
 
                 ' City and province combinations are used only when no distributor, tariff or
@@ -160,7 +165,7 @@ Partial Public Class SIPS
                         c.SearchValue = System.Text.Encoding.UTF8.GetBytes(txtDisV1.Text & txtFiltroCiudadV1.Text.ToUpper)
                         c.Match = MatchKind.Exact
                         s.AddColumnPredicate(c)
-                        Dim userScanner As Hypertable.ITableScanner = table.CreateScanner(s)
+                        Using userScanner As Hypertable.ITableScanner = table.CreateScanner(s)
                         CargarGridBGV1.ReportProgress(0, "     Filtrando la informacion...")
 
                         Dim cell2 As New Hypertable.Cell
@@ -169,6 +174,7 @@ Partial Public Class SIPS
                             CargarGridBGV1.ReportProgress(0, " Filtrando la informacion...(" & listAuxV1.Count & ")")
                             If CargarGridBGV1.CancellationPending Then Exit Sub
                         Loop
+                        End Using
                     ElseIf Not txtDisV1.Text = "" And Not txtFiltroProvinciaV1.Text = "" And Not txtDisV1.Text = "Distribuidora..." And Not txtFiltroProvinciaV1.Text = "Provincia..." Then
                         comparador = 2
                         Dim c As New Hypertable.ColumnPredicate
@@ -176,7 +182,7 @@ Partial Public Class SIPS
                         c.SearchValue = System.Text.Encoding.UTF8.GetBytes(txtDisV1.Text & txtFiltroProvinciaV1.Text.ToUpper)
                         c.Match = MatchKind.Exact
                         s.AddColumnPredicate(c)
-                        Dim userScanner As Hypertable.ITableScanner = table.CreateScanner(s)
+                        Using userScanner As Hypertable.ITableScanner = table.CreateScanner(s)
                         CargarGridBGV1.ReportProgress(0, "     Filtrando la informacion...")
 
                         Dim cell2 As New Hypertable.Cell
@@ -185,6 +191,7 @@ Partial Public Class SIPS
                             CargarGridBGV1.ReportProgress(0, " Filtrando la informacion...(" & listAuxV1.Count & ")")
                             If CargarGridBGV1.CancellationPending Then Exit Sub
                         Loop
+                        End Using
                     ElseIf Not txtTarifaV1.Text = "" And Not txtFiltroCiudadV1.Text = "" And Not txtTarifaV1.Text = "Tarifa..." And Not txtFiltroCiudadV1.Text = "Ciudad..." Then
                         comparador = 1
                         Dim c As New Hypertable.ColumnPredicate
@@ -192,7 +199,7 @@ Partial Public Class SIPS
                         c.SearchValue = System.Text.Encoding.UTF8.GetBytes(txtTarifaV1.Text & txtFiltroCiudadV1.Text.ToUpper)
                         c.Match = MatchKind.Exact
                         s.AddColumnPredicate(c)
-                        Dim userScanner As Hypertable.ITableScanner = table.CreateScanner(s)
+                        Using userScanner As Hypertable.ITableScanner = table.CreateScanner(s)
                         CargarGridBGV1.ReportProgress(0, "     Filtrando la informacion...")
 
                         Dim cell2 As New Hypertable.Cell
@@ -201,6 +208,7 @@ Partial Public Class SIPS
                             CargarGridBGV1.ReportProgress(0, " Filtrando la informacion...(" & listAuxV1.Count & ")")
                             If CargarGridBGV1.CancellationPending Then Exit Sub
                         Loop
+                        End Using
                     ElseIf Not txtTarifaV1.Text = "" And Not txtFiltroProvinciaV1.Text = "" And Not txtTarifaV1.Text = "Tarifa..." And Not txtFiltroProvinciaV1.Text = "Provincia..." Then
                         comparador = 2
                         Dim c As New Hypertable.ColumnPredicate
@@ -208,7 +216,7 @@ Partial Public Class SIPS
                         c.SearchValue = System.Text.Encoding.UTF8.GetBytes(txtTarifaV1.Text & txtFiltroProvinciaV1.Text.ToUpper)
                         c.Match = MatchKind.Exact
                         s.AddColumnPredicate(c)
-                        Dim userScanner As Hypertable.ITableScanner = table.CreateScanner(s)
+                        Using userScanner As Hypertable.ITableScanner = table.CreateScanner(s)
                         CargarGridBGV1.ReportProgress(0, "     Filtrando la informacion...")
 
                         Dim cell2 As New Hypertable.Cell
@@ -217,6 +225,7 @@ Partial Public Class SIPS
                             CargarGridBGV1.ReportProgress(0, " Filtrando la informacion...(" & listAuxV1.Count & ")")
                             If CargarGridBGV1.CancellationPending Then Exit Sub
                         Loop
+                        End Using
                     ElseIf Not txtFiltroCPV1.Text = "" And Not txtFiltroCiudadV1.Text = "" And Not txtFiltroCPV1.Text = "CP..." And Not txtFiltroCiudadV1.Text = "Ciudad..." Then
                         comparador = 1
                         Dim c As New Hypertable.ColumnPredicate
@@ -226,7 +235,7 @@ Partial Public Class SIPS
                         c.SearchValue = System.Text.Encoding.UTF8.GetBytes(txtFiltroCPV1.Text & txtFiltroCiudadV1.Text.ToUpper)
                         c.Match = MatchKind.Exact
                         s.AddColumnPredicate(c)
-                        Dim userScanner As Hypertable.ITableScanner = table.CreateScanner(s)
+                        Using userScanner As Hypertable.ITableScanner = table.CreateScanner(s)
                         CargarGridBGV1.ReportProgress(0, "     Filtrando la informacion...")
 
                         Dim cell2 As New Hypertable.Cell
@@ -235,6 +244,7 @@ Partial Public Class SIPS
                             CargarGridBGV1.ReportProgress(0, " Filtrando la informacion...(" & listAuxV1.Count & ")")
                             If CargarGridBGV1.CancellationPending Then Exit Sub
                         Loop
+                        End Using
                     ElseIf Not txtFiltroCPV1.Text = "" And Not txtFiltroProvinciaV1.Text = "" And Not txtFiltroCPV1.Text = "CP..." And Not txtFiltroProvinciaV1.Text = "Provincia..." Then
                         comparador = 2
                         Dim c As New Hypertable.ColumnPredicate
@@ -242,7 +252,7 @@ Partial Public Class SIPS
                         c.SearchValue = System.Text.Encoding.UTF8.GetBytes(txtFiltroCPV1.Text & txtFiltroProvinciaV1.Text.ToUpper)
                         c.Match = MatchKind.Exact
                         s.AddColumnPredicate(c)
-                        Dim userScanner As Hypertable.ITableScanner = table.CreateScanner(s)
+                        Using userScanner As Hypertable.ITableScanner = table.CreateScanner(s)
                         CargarGridBGV1.ReportProgress(0, "     Filtrando la informacion...")
 
                         Dim cell2 As New Hypertable.Cell
@@ -251,22 +261,7 @@ Partial Public Class SIPS
                             CargarGridBGV1.ReportProgress(0, " Filtrando la informacion...(" & listAuxV1.Count & ")")
                             If CargarGridBGV1.CancellationPending Then Exit Sub
                         Loop
-                    ElseIf Not txtFiltroNombreV1.Text = "" And Not txtFiltroNombreV1.Text = "Nombre..." Then
-                        comparador = 3
-                        Dim c As New Hypertable.ColumnPredicate
-                        c.ColumnFamily = "nombreTitular"
-                        c.SearchValue = System.Text.Encoding.UTF8.GetBytes(txtFiltroNombreV1.Text.ToUpper)
-                        c.Match = MatchKind.Prefix
-                        s.AddColumnPredicate(c)
-                        Dim userScanner As Hypertable.ITableScanner = tableLOPD.CreateScanner(s)
-                        CargarGridBGV1.ReportProgress(0, "     Filtrando la informacion...")
-
-                        Dim cell2 As New Hypertable.Cell
-                        Do While userScanner.Next(cell2)
-                            listAuxV1.Add(cell2.Key.Row)
-                            CargarGridBGV1.ReportProgress(0, " Filtrando la informacion...(" & listAuxV1.Count & ")")
-                            If CargarGridBGV1.CancellationPending Then Exit Sub
-                        Loop
+                        End Using
                     ElseIf Not txtDisV1.Text = "" And Not txtDisV1.Text = "Distribuidora..." Then
                         entro = True
                         Dim c As New Hypertable.ColumnPredicate
@@ -274,7 +269,7 @@ Partial Public Class SIPS
                         c.SearchValue = System.Text.Encoding.UTF8.GetBytes(txtDisV1.Text)
                         c.Match = MatchKind.Exact
                         s.AddColumnPredicate(c)
-                        Dim userScanner As Hypertable.ITableScanner = table.CreateScanner(s)
+                        Using userScanner As Hypertable.ITableScanner = table.CreateScanner(s)
                         CargarGridBGV1.ReportProgress(0, "     Filtrando la informacion...")
 
                         Dim cell2 As New Hypertable.Cell
@@ -283,6 +278,7 @@ Partial Public Class SIPS
                             CargarGridBGV1.ReportProgress(0, " Filtrando la informacion...(" & listAuxV1.Count & ")")
                             If CargarGridBGV1.CancellationPending Then Exit Sub
                         Loop
+                        End Using
                     ElseIf Not txtTarifaV1.Text = "" And Not txtTarifaV1.Text = "Tarifa..." Then
                         entro = True
                         Dim c As New Hypertable.ColumnPredicate
@@ -290,20 +286,7 @@ Partial Public Class SIPS
                         c.SearchValue = System.Text.Encoding.UTF8.GetBytes(txtTarifaV1.Text)
                         c.Match = MatchKind.Exact
                         s.AddColumnPredicate(c)
-                        Dim userScanner As Hypertable.ITableScanner = table.CreateScanner(s)
-                        CargarGridBGV1.ReportProgress(0, "     Filtrando la informacion...")
-                        Dim cell2 As New Hypertable.Cell
-                        Do While userScanner.Next(cell2)
-                            listAuxV1.Add(cell2.Key.Row)
-                        Loop
-                    ElseIf Not txtFiltroCPV1.Text = "" And Not txtFiltroCPV1.Text = "CP..." Then
-                        entro = True
-                        Dim c As New Hypertable.ColumnPredicate
-                        c.ColumnFamily = "codigoPostalPS"
-                        c.SearchValue = System.Text.Encoding.UTF8.GetBytes(txtFiltroCPV1.Text)
-                        c.Match = MatchKind.Exact
-                        s.AddColumnPredicate(c)
-                        Dim userScanner As Hypertable.ITableScanner = table.CreateScanner(s)
+                        Using userScanner As Hypertable.ITableScanner = table.CreateScanner(s)
                         CargarGridBGV1.ReportProgress(0, "     Filtrando la informacion...")
                         Dim cell2 As New Hypertable.Cell
                         Do While userScanner.Next(cell2)
@@ -311,6 +294,40 @@ Partial Public Class SIPS
                             CargarGridBGV1.ReportProgress(0, " Filtrando la informacion...(" & listAuxV1.Count & ")")
                             If CargarGridBGV1.CancellationPending Then Exit Sub
                         Loop
+                        End Using
+                    ElseIf Not txtFiltroCPV1.Text = "" And Not txtFiltroCPV1.Text = "CP..." Then
+                        entro = True
+                        Dim c As New Hypertable.ColumnPredicate
+                        c.ColumnFamily = "codigoPostalPS"
+                        c.SearchValue = System.Text.Encoding.UTF8.GetBytes(txtFiltroCPV1.Text)
+                        c.Match = MatchKind.Exact
+                        s.AddColumnPredicate(c)
+                        Using userScanner As Hypertable.ITableScanner = table.CreateScanner(s)
+                        CargarGridBGV1.ReportProgress(0, "     Filtrando la informacion...")
+                        Dim cell2 As New Hypertable.Cell
+                        Do While userScanner.Next(cell2)
+                            listAuxV1.Add(cell2.Key.Row)
+                            CargarGridBGV1.ReportProgress(0, " Filtrando la informacion...(" & listAuxV1.Count & ")")
+                            If CargarGridBGV1.CancellationPending Then Exit Sub
+                        Loop
+                        End Using
+                    ElseIf Not txtFiltroNombreV1.Text = "" And Not txtFiltroNombreV1.Text = "Nombre..." Then
+                        comparador = 3
+                        Dim c As New Hypertable.ColumnPredicate
+                        c.ColumnFamily = "nombreTitular"
+                        c.SearchValue = System.Text.Encoding.UTF8.GetBytes(txtFiltroNombreV1.Text.ToUpper)
+                        c.Match = MatchKind.Prefix
+                        s.AddColumnPredicate(c)
+                        Using userScanner As Hypertable.ITableScanner = tableLOPD.CreateScanner(s)
+                        CargarGridBGV1.ReportProgress(0, "     Filtrando la informacion...")
+
+                        Dim cell2 As New Hypertable.Cell
+                        Do While userScanner.Next(cell2)
+                            listAuxV1.Add(cell2.Key.Row)
+                            CargarGridBGV1.ReportProgress(0, " Filtrando la informacion...(" & listAuxV1.Count & ")")
+                            If CargarGridBGV1.CancellationPending Then Exit Sub
+                        Loop
+                        End Using
                     End If
                 End If
 
@@ -377,8 +394,8 @@ Partial Public Class SIPS
                 End If
             End If
 
-            Dim scanner As Hypertable.ITableScanner = table.CreateScanner(s)
-            Dim userScanner2 As Object = tableLOPD.CreateScanner(s)
+            Using scanner As Hypertable.ITableScanner = table.CreateScanner(s)
+            Using userScanner2 As Hypertable.ITableScanner = tableLOPD.CreateScanner(s)
 
             CargarGridBGV1.ReportProgress(0, "        Cargando los datos...")
 
@@ -394,7 +411,7 @@ Partial Public Class SIPS
             Dim cell As New Hypertable.Cell
             Dim antListo As String = ""
 
-            ' The rows read here come from the LOPD table, through a late-bound Object.
+            ' The rows read here come from the LOPD table.
             Do While userScanner2.Next(cell)
                 ' Only row keys starting with "ES" are treated as supply codes. Any other key is
                 ' skipped.
@@ -419,6 +436,8 @@ Partial Public Class SIPS
                 conTotalV1 += 1
                 toddoV1.Paginas(toddoV1.Paginas.Count - 1).Abonados.Add(abonadoAct)
             Loop
+            End Using
+            End Using
 
             Dim l As Integer = 0
 

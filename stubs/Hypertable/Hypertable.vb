@@ -35,14 +35,17 @@ Namespace Hypertable
     End Interface
 
     Public Interface INamespace
+        Inherits IDisposable
         Function OpenTable(name As String) As ITable
     End Interface
 
     Public Interface ITable
+        Inherits IDisposable
         Function CreateScanner(scanSpec As ScanSpec) As ITableScanner
     End Interface
 
     Public Interface ITableScanner
+        Inherits IDisposable
         Function [Next](cell As Cell) As Boolean
     End Interface
 
@@ -101,6 +104,10 @@ Namespace Hypertable
             If Not File.Exists(fichero) Then Throw New FileNotFoundException("Table does not exist: " & name, fichero)
             Return New Tabla(fichero)
         End Function
+
+        ' Holds no open handle: each table file is read whole when a scanner is created.
+        Public Sub Dispose() Implements IDisposable.Dispose
+        End Sub
     End Class
 
     Friend Class Tabla
@@ -126,6 +133,9 @@ Namespace Hypertable
             ' OrderBy is stable, so the cells of one row keep their file order.
             Return New Escaner(Filtrar(celdas.OrderBy(Function(c) c.Key.Row, StringComparer.Ordinal).ToList(), If(scanSpec, New ScanSpec)))
         End Function
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+        End Sub
 
         Private Shared Function Desescapar(s As String) As String
             If Not s.Contains("\") Then Return s
@@ -210,6 +220,11 @@ Namespace Hypertable
             posicion += 1
             Return True
         End Function
+
+        ' A disposed scanner returns no more cells.
+        Public Sub Dispose() Implements IDisposable.Dispose
+            posicion = celdas.Count
+        End Sub
     End Class
 
     Public Class Key
