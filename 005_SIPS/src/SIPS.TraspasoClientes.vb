@@ -323,11 +323,18 @@ ErrorTraspasoAltas:
         Hoja.Visible = Microsoft.Office.Interop.Excel.XlSheetVisibility.xlSheetVisible
         Hoja.Activate()
 
+        System.Threading.Thread.CurrentThread.CurrentCulture = diaSistema
+
         Exit Sub
 
 ErrorLectura:
 
         MessageBox.Show(Err.Description, "Welnerio")
+        If Hoja Is Nothing Then
+            Cursor.Current = Cursors.Default
+            If diaSistema IsNot Nothing Then System.Threading.Thread.CurrentThread.CurrentCulture = diaSistema
+            Exit Sub
+        End If
         ' Resume Next continues after the failing statement. One bad cell shows a message and the
         ' export goes on with the rest.
         Resume Next
