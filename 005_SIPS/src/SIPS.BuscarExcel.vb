@@ -162,7 +162,7 @@ Partial Public Class SIPS
                 scan_spec.KeysOnly = True
 
 
-                Dim scanner As ITableScanner = table.CreateScanner(scan_spec)
+                Using scanner As ITableScanner = table.CreateScanner(scan_spec)
                 toddo = New Todo
                 toddo.Paginas = New List(Of Pagina)
                 toddo.Paginas.Add(New Pagina)
@@ -198,6 +198,7 @@ Partial Public Class SIPS
                     lCupsBD.Add(Anterior)
                     toddo.Paginas(toddo.Paginas.Count - 1).Abonados.Add(Abon)
                 End While
+                End Using
                 NoEncontrados = ""
                 ' A not-found list is built only when fewer keys were found than the sheet has
                 ' rows. If the counts match, the list stays empty.
@@ -210,7 +211,7 @@ Partial Public Class SIPS
                             If Not rowDTE(0).ToString = "" Then
                                 ' Both sides are compared on their first 20 characters, the same
                                 ' cut used to build the lookup list.
-                                If rowDTE(0).ToString.Substring(0, 20) = cup.Substring(0, 20) Then
+                                If rowDTE(0).ToString.Length >= 20 AndAlso rowDTE(0).ToString.Substring(0, 20) = cup.Substring(0, 20) Then
                                     Encontrado = True
                                     Exit For
                                 End If
@@ -233,9 +234,19 @@ Partial Public Class SIPS
             Else
                 dtCupsExcel = Nothing
                 cupsDesdeExcel = False
+                toddo = New Todo
+                toddo.Paginas = New List(Of Pagina)
+                toddo.Paginas.Add(New Pagina)
+                toddo.Paginas(0).nPagina = 1
+                toddo.Paginas(0).Abonados = New List(Of Abonado)
             End If
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Welnerio")
+            toddo = New Todo
+            toddo.Paginas = New List(Of Pagina)
+            toddo.Paginas.Add(New Pagina)
+            toddo.Paginas(0).nPagina = 1
+            toddo.Paginas(0).Abonados = New List(Of Abonado)
         End Try
     End Sub
 
@@ -333,7 +344,7 @@ Partial Public Class SIPS
                 Dim lCups As New List(Of String)
                 Dim lCupsBD As New List(Of String)
                 For Each rowDT As DataRow In dtCupsExcel.Rows
-                    If rowDT(0).length >= 20 Then
+                    If rowDT(0).ToString.Length >= 20 Then
                         lCups.Add(rowDT(0).Substring(0, 20))
                     End If
                 Next
@@ -350,7 +361,7 @@ Partial Public Class SIPS
                 scan_spec.KeysOnly = True
 
 
-                Dim scanner As ITableScanner = table.CreateScanner(scan_spec)
+                Using scanner As ITableScanner = table.CreateScanner(scan_spec)
                 toddoV1 = New Todo
                 toddoV1.Paginas = New List(Of Pagina)
                 toddoV1.Paginas.Add(New Pagina)
@@ -379,12 +390,13 @@ Partial Public Class SIPS
                     lCupsBD.Add(Anterior)
                     toddoV1.Paginas(toddoV1.Paginas.Count - 1).Abonados.Add(Abon)
                 End While
+                End Using
                 NoEncontrados = ""
                 If conTotalV1 < dtCupsExcel.Rows.Count Then
                     For Each rowDTE As DataRow In dtCupsExcel.Rows
                         Dim Encontrado As Boolean = False
                         For Each cup As String In lCupsBD
-                            If rowDTE(0).ToString.Substring(0, 20) = cup.Substring(0, 20) Then
+                            If rowDTE(0).ToString = "" OrElse (rowDTE(0).ToString.Length >= 20 AndAlso rowDTE(0).ToString.Substring(0, 20) = cup.Substring(0, 20)) Then
                                 Encontrado = True
                                 Exit For
                             End If
@@ -403,9 +415,19 @@ Partial Public Class SIPS
             Else
                 dtCupsExcel = Nothing
                 cupsDesdeExcel = False
+                toddoV1 = New Todo
+                toddoV1.Paginas = New List(Of Pagina)
+                toddoV1.Paginas.Add(New Pagina)
+                toddoV1.Paginas(0).nPagina = 1
+                toddoV1.Paginas(0).Abonados = New List(Of Abonado)
             End If
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Welnerio")
+            toddoV1 = New Todo
+            toddoV1.Paginas = New List(Of Pagina)
+            toddoV1.Paginas.Add(New Pagina)
+            toddoV1.Paginas(0).nPagina = 1
+            toddoV1.Paginas(0).Abonados = New List(Of Abonado)
         End Try
 
     End Sub
