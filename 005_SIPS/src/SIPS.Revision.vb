@@ -11,6 +11,7 @@ Partial Public Class SIPS
     Private Sub BuscarExcelBGV1_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BuscarExcelBGV1.RunWorkerCompleted
         Try
             paginaMostrada = 0
+            paginaMostradaV1 = 0
             If toddoV1.Paginas IsNot Nothing Then
                 If toddoV1.Paginas(0).Abonados.Count = 0 Then
                     lblTotalV1.Text = "0 coincidencias"
@@ -61,6 +62,7 @@ Partial Public Class SIPS
 #Region "Revision"
 
     Private Sub btnActRevision_Click(sender As Object, e As EventArgs) Handles btnActRevision.Click
+        If CargarRevisionBG IsNot Nothing AndAlso CargarRevisionBG.IsBusy Then Exit Sub
         If gridRevision.DataSource IsNot Nothing Then
             gridRevision.SetDataBinding(Nothing, "")
             gridRevision.GroupedColumns.Clear()
@@ -85,41 +87,47 @@ Partial Public Class SIPS
 
             Dim consulta As String = ""
             Dim parametros As New List(Of SqlParameter)
+            Dim revCups As String = CStr(Me.Invoke(New Func(Of String)(Function() txtRevCups.Text)))
+            Dim revDis As String = CStr(Me.Invoke(New Func(Of String)(Function() txtRevDis.Text)))
+            Dim revNombre As String = CStr(Me.Invoke(New Func(Of String)(Function() txtRevNombre.Text)))
+            Dim revCiudad As String = CStr(Me.Invoke(New Func(Of String)(Function() txtRevCiudad.Text)))
+            Dim revProvincia As String = CStr(Me.Invoke(New Func(Of String)(Function() txtRevProvincia.Text)))
+            Dim revContrato As Boolean = CBool(Me.Invoke(New Func(Of Boolean)(Function() chkContrato.Checked)))
             If fechaAlta <> "" Then
                 consulta = consulta & " and fechaAltaComer > @fechaAlta "
                 parametros.Add(New SqlParameter("@fechaAlta", fechaAlta))
             End If
-            If txtRevCups.Text <> "" Then
+            If revCups <> "" Then
                 consulta = consulta & " and cups like @cups"
                 ' The text is passed as a parameter wrapped in %, so a % or _ typed by the user
                 ' still acts as a LIKE wildcard.
-                parametros.Add(New SqlParameter("@cups", "%" & txtRevCups.Text & "%"))
+                parametros.Add(New SqlParameter("@cups", "%" & revCups & "%"))
             End If
-            If txtRevDis.Text <> "" Then
+            If revDis <> "" Then
                 consulta = consulta & " and d.Nombre = @dis"
-                parametros.Add(New SqlParameter("@dis", txtRevDis.Text))
+                parametros.Add(New SqlParameter("@dis", revDis))
             End If
-            If txtRevNombre.Text <> "" Then
+            If revNombre <> "" Then
                 consulta = consulta & " and a.nombreAbonado like @nombre"
-                parametros.Add(New SqlParameter("@nombre", "%" & txtRevNombre.Text & "%"))
+                parametros.Add(New SqlParameter("@nombre", "%" & revNombre & "%"))
             End If
-            If txtRevCiudad.Text <> "" Then
+            If revCiudad <> "" Then
                 consulta = consulta & " and ciu.[texto-ciudad] like @ciudad"
-                parametros.Add(New SqlParameter("@ciudad", "%" & txtRevCiudad.Text & "%"))
+                parametros.Add(New SqlParameter("@ciudad", "%" & revCiudad & "%"))
             End If
-            If txtRevProvincia.Text <> "" Then
+            If revProvincia <> "" Then
                 consulta = consulta & " and prov.[prov-nom] like @provincia"
-                parametros.Add(New SqlParameter("@provincia", "%" & txtRevProvincia.Text & "%"))
+                parametros.Add(New SqlParameter("@provincia", "%" & revProvincia & "%"))
             End If
-            If txtRevProvincia.Text <> "" Then
+            If revProvincia <> "" Then
                 consulta = consulta & " and prov.[prov-nom] like @provincia2"
-                parametros.Add(New SqlParameter("@provincia2", "%" & txtRevProvincia.Text & "%"))
+                parametros.Add(New SqlParameter("@provincia2", "%" & revProvincia & "%"))
             End If
             If tarifaRev <> "" Then
                 consulta = consulta & " and t.texto like @tarifa"
                 parametros.Add(New SqlParameter("@tarifa", "%" & tarifaRev & "%"))
             End If
-            If chkContrato.Checked = True Then
+            If revContrato = True Then
                 consulta = consulta & " and a.aplimax = 'C' "
             End If
 
@@ -141,6 +149,7 @@ Partial Public Class SIPS
             dataAdapter.Fill(tablaRev2)
 
             If tablaRev2.Rows.Count = 0 Then
+                todoRev = New TodoRev
                 CargarRevisionBG.ReportProgress(99, "")
                 Exit Sub
             End If
@@ -174,7 +183,7 @@ Partial Public Class SIPS
                 spec = New ScanSpec().AddRow(conTodo)
 
                 spec.KeysOnly = True
-                Dim scanner As ITableScanner = table.CreateScanner(spec)
+                Using scanner As ITableScanner = table.CreateScanner(spec)
 
                 todoRev = New TodoRev
                 todoRev.Paginas = New List(Of PaginaRev)
@@ -204,6 +213,7 @@ Partial Public Class SIPS
 
                     End If
                 End While
+                End Using
 
             End If
             CargarRevisionBG.ReportProgress(2, "...Procesando información...")
@@ -290,14 +300,13 @@ Partial Public Class SIPS
                 If If(item.codigoTarifaATREnVigor, String.Empty).Trim.ToUpper <> If(FichaV1.codigoTarifaATREnVigor, String.Empty).Trim.ToUpper Then FichaV1.distintoTarifa = True
 
 
-                ' A null power value becomes an empty string, and CDbl of an empty string raises,
-                ' which aborts the whole load. Text is parsed with the current culture.
-                FichaV1.potenciasContratadasEnWP1 = CDbl(rowEnergia("pc1").ToString)
-                FichaV1.potenciasContratadasEnWP2 = CDbl(rowEnergia("pc2").ToString)
-                FichaV1.potenciasContratadasEnWP3 = CDbl(rowEnergia("pc3").ToString)
-                FichaV1.potenciasContratadasEnWP4 = CDbl(rowEnergia("pc4").ToString)
-                FichaV1.potenciasContratadasEnWP5 = CDbl(rowEnergia("pc5").ToString)
-                FichaV1.potenciasContratadasEnWP6 = CDbl(rowEnergia("pc6").ToString)
+                ' A null power value is left unset. Text is parsed with the current culture.
+                If Not IsDBNull(rowEnergia("pc1")) Then FichaV1.potenciasContratadasEnWP1 = CDbl(rowEnergia("pc1").ToString)
+                If Not IsDBNull(rowEnergia("pc2")) Then FichaV1.potenciasContratadasEnWP2 = CDbl(rowEnergia("pc2").ToString)
+                If Not IsDBNull(rowEnergia("pc3")) Then FichaV1.potenciasContratadasEnWP3 = CDbl(rowEnergia("pc3").ToString)
+                If Not IsDBNull(rowEnergia("pc4")) Then FichaV1.potenciasContratadasEnWP4 = CDbl(rowEnergia("pc4").ToString)
+                If Not IsDBNull(rowEnergia("pc5")) Then FichaV1.potenciasContratadasEnWP5 = CDbl(rowEnergia("pc5").ToString)
+                If Not IsDBNull(rowEnergia("pc6")) Then FichaV1.potenciasContratadasEnWP6 = CDbl(rowEnergia("pc6").ToString)
 
                 FichaV1.Origen = "Energía"
                 todoRev.Paginas(0).Abonados.Add(FichaV1)
@@ -307,6 +316,7 @@ Partial Public Class SIPS
         Catch ex As Exception
             ' Progress 99 with an empty text clears the status label on failure, and 98 does the
             ' same on success. The handler shows only UserState.
+            todoRev = New TodoRev
             CargarRevisionBG.ReportProgress(99, "")
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
