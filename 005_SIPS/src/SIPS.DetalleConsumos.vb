@@ -174,15 +174,15 @@ errormanager:
 
     ''' <summary>
     ''' Scans the Consumos table for one supply code and builds one reading per column qualifier.
-    ''' The qualifier is used as the reading's end date. Any exception returns an empty list, which
-    ''' looks the same as a supply point with no readings.
+    ''' The qualifier is used as the reading's end date. Any exception shows a message box and
+    ''' returns an empty list.
     ''' </summary>
     Public Function getConsumos(cups As String) As Consumos
         Try
             Dim buscador As New BuscadorLectura
             conectarHT()
-            Dim ns As INamespace = Client.OpenNamespace(Datos.nombreBD)
-            Dim t As ITable = ns.OpenTable("Consumos")
+            Using ns As INamespace = Client.OpenNamespace(Datos.nombreBD)
+            Using t As ITable = ns.OpenTable("Consumos")
             Dim l As New Consumos
             l.lecturas = New List(Of Lectura)
 
@@ -193,7 +193,7 @@ errormanager:
 
             Dim scan As New ScanSpec()
             scan.AddRow(cups)
-            Dim scanner As ITableScanner = t.CreateScanner(scan)
+            Using scanner As ITableScanner = t.CreateScanner(scan)
 
             ' q is declared outside the loop so that every cell in a qualifier group writes to the
             ' same reading.
@@ -339,7 +339,11 @@ errormanager:
             Loop
 
             Return l
+            End Using
+            End Using
+            End Using
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "Welnerio")
             Dim t As New Consumos
             t.lecturas = New List(Of Lectura)
             Return t
