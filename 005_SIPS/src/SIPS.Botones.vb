@@ -481,13 +481,13 @@ L0:
         If Not IsNumeric(txtNResultados.Text) Then
             MessageBox.Show("El parámetro no es correcto", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
             Exit Sub
-        ElseIf CDbl(txtNResultados.Text) <= 0 Then
+        ElseIf Math.Round(CDbl(txtNResultados.Text)) <= 0 OrElse Math.Round(CDbl(txtNResultados.Text)) > Integer.MaxValue Then
             MessageBox.Show("El parámetro no es correcto", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
             Exit Sub
         End If
 
         ' CInt rounds to the nearest even number, so "2.5" stores 2 and "3.5" stores 4. A value
-        ' beyond the Int32 range passes the checks above and throws here, with no Try around it.
+        ' that rounds to zero or beyond the Int32 range is rejected by the checks above.
         NResultados = CInt(txtNResultados.Text)
 
         pnlConfigurar.Visible = False
@@ -497,7 +497,7 @@ L0:
         If Not IsNumeric(txtNResultadosV1.Text) Then
             MessageBox.Show("El parámetro no es correcto", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
             Exit Sub
-        ElseIf CDbl(txtNResultadosV1.Text) <= 0 Then
+        ElseIf Math.Round(CDbl(txtNResultadosV1.Text)) <= 0 OrElse Math.Round(CDbl(txtNResultadosV1.Text)) > Integer.MaxValue Then
             MessageBox.Show("El parámetro no es correcto", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
             Exit Sub
         End If
