@@ -15,7 +15,7 @@ Partial Public Class SIPS
     Public Function GetPropertiesValues() As Object()
         Dim Props() = GetProperties()
         Dim i As Integer
-        ReDim GetPropertiesValues(Props.Length)
+        ReDim GetPropertiesValues(Props.Length - 1)
 
         For i = 0 To Props.Length - 1
             GetPropertiesValues(i) = Me.GetType().GetProperty(Props(i).Name).GetValue(Me, Nothing)
@@ -208,7 +208,7 @@ Partial Public Class SIPS
             ' Header names come from the first subscriber of the shown page. Every row is an
             ' Abonado, so the columns match the values written below. Date-typed columns get the
             ' dd/MM/yyyy style.
-            Dim props() As Reflection.PropertyInfo = toddoV1.Paginas.Item(paginaMostrada).Abonados.First.GetProperties
+            Dim props() As Reflection.PropertyInfo = toddoV1.Paginas.Item(paginaMostradaV1).Abonados.First.GetProperties
             For column = 0 To props.GetUpperBound(0)
                 book.Sheets(0).Item(0, column).Value = props(column).Name
                 If props(column).PropertyType Is GetType(Date) Then
@@ -323,7 +323,7 @@ Partial Public Class SIPS
             estilo2.AlignHorz = XLAlignHorzEnum.Center
             estilo2.Format = "dd/MM/yyyy"
 
-            Dim props() As Reflection.PropertyInfo = toddoV1.Paginas.Item(paginaMostrada).Abonados.First.GetProperties
+            Dim props() As Reflection.PropertyInfo = toddoV1.Paginas.Item(paginaMostradaV1).Abonados.First.GetProperties
             For column = 0 To props.GetUpperBound(0)
                 book.Sheets(0).Item(0, column).Value = props(column).Name
                 If props(column).PropertyType Is GetType(Date) Then
