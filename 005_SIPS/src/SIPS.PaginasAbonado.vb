@@ -41,7 +41,9 @@ Partial Public Class SIPS
             pnlCargandoListado.Visible = False
             paginaMostradaV1 = 0
             ' A cancelled run keeps the previous labels and grid and only unlocks the tab.
-            If Not e.Cancelled Then
+            If e.Error IsNot Nothing Then
+                MessageBox.Show(e.Error.Message, "Welnerio")
+            ElseIf Not e.Cancelled Then
                 ' This needs at least one page. No matches means the first page has no Abonados.
                 If toddoV1.Paginas(0).Abonados.Count = 0 Then
                     lblTotalV1.Text = "0 coincidencias"
@@ -61,6 +63,7 @@ Partial Public Class SIPS
             bloquearTabTraspasoV1(False)
         Catch f As Exception
             MessageBox.Show(f.Message, "Welnerio")
+            bloquearTabTraspasoV1(False)
         End Try
     End Sub
 
@@ -88,7 +91,7 @@ Partial Public Class SIPS
 
         Public Function GetPropertiesValues() As Object()
             Dim myProperties = GetProperties()
-            Dim arr(myProperties.Length) As Object
+            Dim arr(myProperties.Length - 1) As Object
 
             For i As Integer = 0 To myProperties.GetUpperBound(0)
                 arr(i) = Me.GetType().GetProperty(myProperties(i).Name).GetValue(Me, Nothing)
