@@ -64,7 +64,7 @@ Partial Public Class SIPS
             Dim prI As System.Reflection.PropertyInfo() = GetProperties()
             ' Each slot i holds the value of the property at index i of GetProperties, so the
             ' names and values line up by position as long as both come from the same call.
-            Dim valores(prI.Length) As Object
+            Dim valores(prI.Length - 1) As Object
             For i As Integer = 0 To prI.GetUpperBound(0)
                 ' Properties are looked up again by name on the runtime type, so a subclass that
                 ' redeclares a property with the same name makes this lookup ambiguous and throw.
@@ -98,7 +98,7 @@ Partial Public Class SIPS
 
         Public Function GetPropertiesValues() As Object()
             Dim prI As System.Reflection.PropertyInfo() = GetProperties()
-            Dim valores(prI.Length) As Object
+            Dim valores(prI.Length - 1) As Object
             For i As Integer = 0 To prI.GetUpperBound(0)
                 valores(i) = Me.GetType().GetProperty(prI(i).Name).GetValue(Me, Nothing)
             Next
@@ -149,7 +149,7 @@ Partial Public Class SIPS
 
         Public Function GetPropertiesValues() As Object()
             Dim prI As System.Reflection.PropertyInfo() = GetProperties()
-            Dim valores(prI.Length) As Object
+            Dim valores(prI.Length - 1) As Object
             For i As Integer = 0 To prI.GetUpperBound(0)
                 valores(i) = Me.GetType().GetProperty(prI(i).Name).GetValue(Me, Nothing)
             Next
