@@ -317,6 +317,7 @@ Partial Public Class SIPS
         Dim archivoLectura As System.IO.StreamReader
 
         archivoLectura = File.OpenText(RutaCompletaArchivo)
+        If archivoLectura Is Nothing Then Return dataTablaInfo
         datos = archivoLectura.ReadLine.Split(Separador)
 
         For i = 0 To datos.Length - 1
