@@ -266,7 +266,7 @@ Partial Public Class SIPS
                 Dt2 = New DataTable
                 Cmd2.CommandText = "SELECT * FROM TablaProvincias WHERE [prov-emp] = " & CodigoEmpresa & " and [prov-nom] = @provincia"
                 Cmd2.Parameters.Clear()
-                Cmd2.Parameters.AddWithValue("@provincia", abonadoXML.codigoProvinciaPS.ToString.Trim)
+                Cmd2.Parameters.AddWithValue("@provincia", abonadoXML.codigoProvinciaPS.ToString.Trim.Replace("'", ""))
                 Ad2 = New SqlDataAdapter
                 Ad2.SelectCommand = Cmd2
                 Cb2.DataAdapter = Ad2
@@ -376,7 +376,7 @@ Partial Public Class SIPS
                         w_Tensión = w_Cod + 1
                     End If
                     Cmd7 = New SqlCommand("Insert into TENSIONSUMINISTRO (Empresa,Codigo,descripcion) values(" & CodigoEmpresa & ", " & w_Tensión & ", @descripcion)", dbSIGE)
-                    Cmd7.Parameters.AddWithValue("@descripcion", abonadoXML.codigoTensionV)
+                    Cmd7.Parameters.AddWithValue("@descripcion", abonadoXML.codigoTensionV.ToString.Trim)
                     Cmd7.ExecuteNonQuery()
                     Fila2("Tensión") = w_Tensión
                 End If
