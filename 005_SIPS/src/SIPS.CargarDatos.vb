@@ -78,7 +78,7 @@ Partial Public Class SIPS
                     cp.SearchValue = System.Text.Encoding.UTF8.GetBytes(txtDis.Text & txtTar.Text & txtFiltroCP.Text)
                     cp.Match = MatchKind.Exact
                     scanSpec1.AddColumnPredicate(cp)
-                    Dim s As ITableScanner = table.CreateScanner(scanSpec1)
+                    Using s As ITableScanner = table.CreateScanner(scanSpec1)
 
                     CargarGridBG.ReportProgress(0, "     Filtrando la informacion...")
 
@@ -98,6 +98,7 @@ Partial Public Class SIPS
                     End While
 
 
+                    End Using
                 ElseIf txtDis.Text <> "" And txtTar.Text <> "" And txtDis.Text <> "Distribuidora..." And txtTar.Text <> "Tarifa..." Then
                     distriTarifaCPbool = True
                     Dim cp As New ColumnPredicate()
@@ -105,7 +106,7 @@ Partial Public Class SIPS
                     cp.SearchValue = System.Text.Encoding.UTF8.GetBytes(txtDis.Text & txtTar.Text)
                     cp.Match = MatchKind.Exact
                     scanSpec1.AddColumnPredicate(cp)
-                    Dim s As ITableScanner = table.CreateScanner(scanSpec1)
+                    Using s As ITableScanner = table.CreateScanner(scanSpec1)
 
                     CargarGridBG.ReportProgress(0, "     Filtrando la informacion...")
 
@@ -121,6 +122,7 @@ Partial Public Class SIPS
                         End If
                     End While
 
+                    End Using
                 ElseIf txtDis.Text <> "" And txtFiltroCP.Text <> "" And txtDis.Text <> "Distribuidora..." And txtFiltroCP.Text <> "CP..." Then
                     distriTarifaCPbool = True
                     Dim cp As New ColumnPredicate()
@@ -128,7 +130,7 @@ Partial Public Class SIPS
                     cp.SearchValue = System.Text.Encoding.UTF8.GetBytes(txtDis.Text & txtFiltroCP.Text)
                     cp.Match = MatchKind.Exact
                     scanSpec1.AddColumnPredicate(cp)
-                    Dim s As ITableScanner = table.CreateScanner(scanSpec1)
+                    Using s As ITableScanner = table.CreateScanner(scanSpec1)
 
                     CargarGridBG.ReportProgress(0, "     Filtrando la informacion...")
 
@@ -143,6 +145,7 @@ Partial Public Class SIPS
                             Exit Sub
                         End If
                     End While
+                    End Using
                 ElseIf txtTar.Text <> "" And txtFiltroCP.Text <> "" And txtTar.Text <> "Tarifa..." And txtFiltroCP.Text <> "CP..." Then
                     distriTarifaCPbool = True
                     Dim cp As New ColumnPredicate()
@@ -150,7 +153,7 @@ Partial Public Class SIPS
                     cp.SearchValue = System.Text.Encoding.UTF8.GetBytes(txtTar.Text & txtFiltroCP.Text)
                     cp.Match = MatchKind.Exact
                     scanSpec1.AddColumnPredicate(cp)
-                    Dim s As ITableScanner = table.CreateScanner(scanSpec1)
+                    Using s As ITableScanner = table.CreateScanner(scanSpec1)
 
                     CargarGridBG.ReportProgress(0, "     Filtrando la informacion...")
 
@@ -166,6 +169,7 @@ Partial Public Class SIPS
                         End If
                     End While
 
+                    End Using
                 End If
                 ' Pair indexes with a city set distriCiudad to 1 and pairs with a province set it
                 ' to 2. The single-field branches set distriTarifaCPbool instead, so both city and
@@ -178,7 +182,7 @@ Partial Public Class SIPS
                         cp.SearchValue = System.Text.Encoding.UTF8.GetBytes(txtDis.Text & txtFiltroCiudad.Text.ToUpper)
                         cp.Match = MatchKind.Exact
                         scanSpec1.AddColumnPredicate(cp)
-                        Dim s As ITableScanner = table.CreateScanner(scanSpec1)
+                        Using s As ITableScanner = table.CreateScanner(scanSpec1)
 
                         CargarGridBG.ReportProgress(0, "     Filtrando la informacion...")
 
@@ -194,6 +198,7 @@ Partial Public Class SIPS
                             End If
                         End While
 
+                        End Using
                     ElseIf txtDis.Text <> "" And txtFiltroProvincia.Text <> "" And txtDis.Text <> "Distribuidora..." And txtFiltroProvincia.Text <> "Provincia..." Then
                         distriCiudad = 2
                         Dim cp As New ColumnPredicate()
@@ -201,7 +206,7 @@ Partial Public Class SIPS
                         cp.SearchValue = System.Text.Encoding.UTF8.GetBytes(txtDis.Text & txtFiltroProvincia.Text.ToUpper)
                         cp.Match = MatchKind.Exact
                         scanSpec1.AddColumnPredicate(cp)
-                        Dim s As ITableScanner = table.CreateScanner(scanSpec1)
+                        Using s As ITableScanner = table.CreateScanner(scanSpec1)
 
                         CargarGridBG.ReportProgress(0, "     Filtrando la informacion...")
 
@@ -216,6 +221,7 @@ Partial Public Class SIPS
                                 Exit Sub
                             End If
                         End While
+                        End Using
                     ElseIf txtTar.Text <> "" And txtFiltroCiudad.Text <> "" And txtTar.Text <> "Tarifa..." And txtFiltroCiudad.Text <> "Ciudad..." Then
                         distriCiudad = 1
                         Dim cp As New ColumnPredicate()
@@ -223,7 +229,7 @@ Partial Public Class SIPS
                         cp.SearchValue = System.Text.Encoding.UTF8.GetBytes(txtTar.Text & txtFiltroCiudad.Text.ToUpper)
                         cp.Match = MatchKind.Exact
                         scanSpec1.AddColumnPredicate(cp)
-                        Dim s As ITableScanner = table.CreateScanner(scanSpec1)
+                        Using s As ITableScanner = table.CreateScanner(scanSpec1)
 
                         CargarGridBG.ReportProgress(0, "     Filtrando la informacion...")
 
@@ -239,6 +245,7 @@ Partial Public Class SIPS
                             End If
                         End While
 
+                        End Using
                     ElseIf txtTar.Text <> "" And txtFiltroProvincia.Text <> "" And txtTar.Text <> "Tarifa..." And txtFiltroProvincia.Text <> "Provincia..." Then
                         distriCiudad = 2
                         Dim cp As New ColumnPredicate()
@@ -246,7 +253,7 @@ Partial Public Class SIPS
                         cp.SearchValue = System.Text.Encoding.UTF8.GetBytes(txtTar.Text & txtFiltroProvincia.Text.ToUpper)
                         cp.Match = MatchKind.Exact
                         scanSpec1.AddColumnPredicate(cp)
-                        Dim s As ITableScanner = table.CreateScanner(scanSpec1)
+                        Using s As ITableScanner = table.CreateScanner(scanSpec1)
 
                         CargarGridBG.ReportProgress(0, "     Filtrando la informacion...")
 
@@ -261,6 +268,7 @@ Partial Public Class SIPS
                                 Exit Sub
                             End If
                         End While
+                        End Using
                     ElseIf txtFiltroCP.Text <> "" And txtFiltroCiudad.Text <> "" And txtFiltroCP.Text <> "CP..." And txtFiltroCiudad.Text <> "Ciudad..." Then
                         distriCiudad = 1
                         Dim cp As New ColumnPredicate()
@@ -268,7 +276,7 @@ Partial Public Class SIPS
                         cp.SearchValue = System.Text.Encoding.UTF8.GetBytes(txtFiltroCP.Text & txtFiltroCiudad.Text.ToUpper)
                         cp.Match = MatchKind.Exact
                         scanSpec1.AddColumnPredicate(cp)
-                        Dim s As ITableScanner = table.CreateScanner(scanSpec1)
+                        Using s As ITableScanner = table.CreateScanner(scanSpec1)
 
                         CargarGridBG.ReportProgress(0, "     Filtrando la informacion...")
 
@@ -283,6 +291,7 @@ Partial Public Class SIPS
                                 Exit Sub
                             End If
                         End While
+                        End Using
                     ElseIf txtFiltroCP.Text <> "" And txtFiltroProvincia.Text <> "" And txtFiltroCP.Text <> "CP..." And txtFiltroProvincia.Text <> "Provincia..." Then
                         distriCiudad = 2
                         Dim cp As New ColumnPredicate()
@@ -290,7 +299,7 @@ Partial Public Class SIPS
                         cp.SearchValue = System.Text.Encoding.UTF8.GetBytes(txtFiltroCP.Text & txtFiltroProvincia.Text.ToUpper)
                         cp.Match = MatchKind.Exact
                         scanSpec1.AddColumnPredicate(cp)
-                        Dim s As ITableScanner = table.CreateScanner(scanSpec1)
+                        Using s As ITableScanner = table.CreateScanner(scanSpec1)
 
                         CargarGridBG.ReportProgress(0, "     Filtrando la informacion...")
 
@@ -305,6 +314,7 @@ Partial Public Class SIPS
                                 Exit Sub
                             End If
                         End While
+                        End Using
                     ElseIf txtDis.Text <> "" And txtDis.Text <> "Distribuidora..." Then
                         distriTarifaCPbool = True
                         Dim cp As New ColumnPredicate()
@@ -312,7 +322,7 @@ Partial Public Class SIPS
                         cp.SearchValue = System.Text.Encoding.UTF8.GetBytes(txtDis.Text)
                         cp.Match = MatchKind.Exact
                         scanSpec1.AddColumnPredicate(cp)
-                        Dim s As ITableScanner = table.CreateScanner(scanSpec1)
+                        Using s As ITableScanner = table.CreateScanner(scanSpec1)
 
                         CargarGridBG.ReportProgress(0, "     Filtrando la informacion...")
 
@@ -328,6 +338,7 @@ Partial Public Class SIPS
                             End If
                         End While
 
+                        End Using
                     ElseIf txtTar.Text <> "" And txtTar.Text <> "Tarifa..." Then
                         distriTarifaCPbool = True
 
@@ -336,7 +347,7 @@ Partial Public Class SIPS
                         cp.SearchValue = System.Text.Encoding.UTF8.GetBytes(txtTar.Text)
                         cp.Match = MatchKind.Exact
                         scanSpec1.AddColumnPredicate(cp)
-                        Dim s As ITableScanner = table.CreateScanner(scanSpec1)
+                        Using s As ITableScanner = table.CreateScanner(scanSpec1)
 
                         CargarGridBG.ReportProgress(0, "     Filtrando la informacion...")
 
@@ -351,6 +362,7 @@ Partial Public Class SIPS
                                 Exit Sub
                             End If
                         End While
+                        End Using
                     ElseIf txtFiltroCP.Text <> "" And txtFiltroCP.Text <> "CP..." Then
                         distriTarifaCPbool = True
 
@@ -359,7 +371,7 @@ Partial Public Class SIPS
                         cp.SearchValue = System.Text.Encoding.UTF8.GetBytes(txtFiltroCP.Text)
                         cp.Match = MatchKind.Exact
                         scanSpec1.AddColumnPredicate(cp)
-                        Dim s As ITableScanner = table.CreateScanner(scanSpec1)
+                        Using s As ITableScanner = table.CreateScanner(scanSpec1)
 
                         CargarGridBG.ReportProgress(0, "     Filtrando la informacion...")
 
@@ -374,6 +386,7 @@ Partial Public Class SIPS
                                 Exit Sub
                             End If
                         End While
+                        End Using
                     End If
                 End If
                 ' With no codes found, including when no filter was filled in, the result is one
@@ -422,7 +435,7 @@ Partial Public Class SIPS
                 End If
 
             End If
-            Dim sPrincipal As ITableScanner = table.CreateScanner(scanSpec1)
+            Using sPrincipal As ITableScanner = table.CreateScanner(scanSpec1)
             CargarGridBG.ReportProgress(0, "        Cargando los datos...")
             ' toddo is replaced only once the scanner is created, so a failure before this point
             ' leaves the previous results in place.
@@ -463,6 +476,7 @@ Partial Public Class SIPS
                 conTotal += 1
                 toddo.Paginas(toddo.Paginas.Count - 1).Abonados.Add(nAbo)
             End While
+            End Using
 
             Dim k As Integer = 0
 
