@@ -205,7 +205,7 @@ Partial Public Class SIPS
             f.Format = "dd/MM/yyyy"
 
             'Añadimos la cabecera
-            Dim props As PropertyInfo() = toddoV1.Paginas.Item(paginaMostrada).Abonados.First.GetProperties()
+            Dim props As PropertyInfo() = toddoV1.Paginas.Item(paginaMostradaV1).Abonados.First.GetProperties()
             For i As Integer = 0 To props.GetUpperBound(0)
                 book.Sheets(0)(0, i).Value = props(i).Name
                 If props(i).PropertyType = GetType(DateTime) Then book.Sheets(0).Columns(i).Style = f
