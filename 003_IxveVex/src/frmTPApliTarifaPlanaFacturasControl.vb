@@ -24,6 +24,8 @@ Public Class frmTPApliTarifaPlanaFacturasControl
     ''' code fill both boxes without reopening the search list.
     ''' </summary>
     Private limpieza As Boolean = False
+    Private DesdeConsulta As String = ""
+    Private HastaConsulta As String = ""
 
     ''' <summary>
     ''' Builds the client search list with one row per client and plan date range, so a client with
@@ -66,6 +68,7 @@ Public Class frmTPApliTarifaPlanaFacturasControl
     Private Sub Siguiente_Click(sender As Object, e As EventArgs) Handles Siguiente.Click
         On Error GoTo control
         If dtBuscar.Rows.Count = 0 Then Exit Sub
+        If CodCli = 0 Then FilaSeleccionada = -1
         If FilaSeleccionada = dtBuscar.Rows.Count - 1 Then
             MessageBox.Show("No hay mas registros")
             Exit Sub
@@ -110,6 +113,20 @@ control:
             limpieza = True
             TxtNombre.Text = dtBuscar.Rows(FilaSeleccionada)("NombreAbonado")
             CodCli = dtBuscar.Rows(FilaSeleccionada)("CodAbonado")
+            If dtBuscar.Rows(FilaSeleccionada)("FechaInicio") IsNot DBNull.Value Then
+                TxtDesde.Text = Format(dtBuscar.Rows(FilaSeleccionada)("FechaInicio"), "dd/MM/yyyy")
+                DTPDesde.Text = TxtDesde.Text
+                If Format(CDate(TxtDesde.Text), "dd/MM/yyyy") <> Format(Fecha1, "dd/MM/yyyy") Then
+                    Fecha1 = CDate(TxtDesde.Text)
+                End If
+            End If
+            If dtBuscar.Rows(FilaSeleccionada)("FechaFinal") IsNot DBNull.Value Then
+                TxtHasta.Text = Format(dtBuscar.Rows(FilaSeleccionada)("FechaFinal"), "dd/MM/yyyy")
+                DTPHasta.Text = TxtHasta.Text
+                If Format(CDate(TxtHasta.Text), "dd/MM/yyyy") <> Format(Fecha2, "dd/MM/yyyy") Then
+                    Fecha2 = CDate(TxtHasta.Text)
+                End If
+            End If
             txtCod.Text = CodCli
             limpieza = False
             Visualizar.PerformClick()
@@ -338,6 +355,8 @@ control:
             ' Change both together.
             If IsDate(TxtDesde.Text) Then sql = sql & " AND RG.Fecha>=@FechaInicial"
             If IsDate(TxtHasta.Text) Then sql = sql & " AND RG.Fecha<=@FechaFinal"
+            DesdeConsulta = If(IsDate(TxtDesde.Text), TxtDesde.Text, "")
+            HastaConsulta = If(IsDate(TxtHasta.Text), TxtHasta.Text, "")
             If CodCli <> 0 Then sql = sql & " AND RG.CodAbonado=@CodigoCliente"
             ' Every non-aggregated column of the select list must appear here because kWhConsumido
             ' is summed.
@@ -469,8 +488,8 @@ control:
             txtSumaFac.Text = IIf(Suma_Base2 <> 0, Suma_Base2.ToString("N"), "")
             txtSumaIVA.Text = IIf(Suma_Cuota <> 0, Suma_Cuota.ToString("N"), "")
             txtTotal.Text = IIf(Suma_Importe <> 0, Suma_Importe.ToString("N"), "")
-            txtSumaRecibo.Text = IIf(Suma_RAntes <> 0, Suma_RAntes, "")
-            txtSumaRActual.Text = IIf(Suma_RDespues <> 0, Suma_RDespues, "")
+            txtSumaRecibo.Text = IIf(Suma_RAntes <> 0, Suma_RAntes.ToString("N"), "")
+            txtSumaRActual.Text = IIf(Suma_RDespues <> 0, Suma_RDespues.ToString("N"), "")
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
@@ -628,7 +647,9 @@ control:
         Else
             If e.KeyCode = Keys.Down Or e.KeyCode = Keys.Up Then
                 If Not txtCod.Text.Trim = "" Then
-                    Dim CadenaBusqueda As String = "CONVERT(CodAbonado, System.String)  LIKE '*" & Integer.Parse(txtCod.Text) & "*'"
+                    Dim CodBuscado As Integer
+                    If Not Integer.TryParse(txtCod.Text, CodBuscado) Then Exit Sub
+                    Dim CadenaBusqueda As String = "CONVERT(CodAbonado, System.String)  LIKE '*" & CodBuscado & "*'"
                     Dim DRS() As DataRow = dtBuscar.Select(CadenaBusqueda)
                     Dim Dt As New DataTable
                     Dt = dtBuscar.Clone
@@ -768,15 +789,15 @@ control:
                 TxtNombre.Text = GridBuscar(GridBuscar.Row)("NombreAbonado")
                 limpieza = False
                 GridBuscar.Visible = False
-            ElseIf e.KeyChar = Chr(8) Or e.KeyChar = Chr(46) Then ' Retroceso borrado
-                If TxtNombre.Text = "" Then
-                    CodCli = 0
-                    limpieza = True
-                    txtCod.Text = ""
-                    limpieza = False
-                End If
             End If
             Exit Sub
+        ElseIf e.KeyChar = Chr(8) Or e.KeyChar = Chr(46) Then ' Retroceso borrado
+            If TxtNombre.Text = "" Then
+                CodCli = 0
+                limpieza = True
+                txtCod.Text = ""
+                limpieza = False
+            End If
         End If
     End Sub
 
@@ -875,7 +896,7 @@ control:
 
     ''' <summary>
     ''' The report is bound to dtDatos, including the columns added in MostrarDatos. Header values
-    ''' are taken from the boxes as displayed.
+    ''' are taken from the boxes as displayed, the dates from the last listing.
     ''' </summary>
     Private Sub Imprimir_Click(sender As Object, e As EventArgs) Handles Imprimir.Click
         Try
@@ -894,8 +915,8 @@ control:
             Else
                 cr.DataDefinition.FormulaFields("Cliente").Text = "'Todos'"
             End If
-            cr.DataDefinition.FormulaFields("FDesde").Text = "'" & TxtDesde.Text & "'"
-            cr.DataDefinition.FormulaFields("FHasta").Text = "'" & TxtHasta.Text & "'"
+            cr.DataDefinition.FormulaFields("FDesde").Text = "'" & DesdeConsulta & "'"
+            cr.DataDefinition.FormulaFields("FHasta").Text = "'" & HastaConsulta & "'"
             cr.DataDefinition.FormulaFields("SumaBase").Text = "'" & txtSumaBase.Text & "'"
             cr.DataDefinition.FormulaFields("SumaDed").Text = "'" & txtSumaDed.Text & "'"
             cr.DataDefinition.FormulaFields("SumaFac").Text = "'" & txtSumaFac.Text & "'"
@@ -903,6 +924,10 @@ control:
             cr.DataDefinition.FormulaFields("Total").Text = "'" & txtTotal.Text & "'"
             cr.DataDefinition.FormulaFields("SumaRecibo").Text = "'" & txtSumaRecibo.Text & "'"
             cr.DataDefinition.FormulaFields("SumaRActual").Text = "'" & txtSumaRActual.Text & "'"
+            If TypeOf crv.ReportSource Is crTPApliTarifaPlanaFacturasControl Then
+                CType(crv.ReportSource, crTPApliTarifaPlanaFacturasControl).Close()
+                CType(crv.ReportSource, crTPApliTarifaPlanaFacturasControl).Dispose()
+            End If
             crv.ReportSource = cr
             crv.Visible = True
             crv.BringToFront()
