@@ -380,6 +380,7 @@ Public Class frmTPApliTarifaPlanaRecibos
                 End If
             End If
         Else
+            Try
             ' With the list hidden, only the Up and Down keys open it, filtered by the typed code
             ' or showing all customers.
             If e.KeyCode <> Keys.Down And e.KeyCode <> Keys.Up Then Exit Sub
@@ -401,6 +402,9 @@ Public Class frmTPApliTarifaPlanaRecibos
                 GridBuscar.DataSource = dtBuscar
                 GridBuscar.Visible = True
             End If
+            Catch ex As Exception
+                MessageBox.Show(ex.Message, "Welnerio")
+            End Try
 
         End If
     End Sub
@@ -525,13 +529,13 @@ Public Class frmTPApliTarifaPlanaRecibos
                 Me.TxtNombre.Text = GridBuscar(GridBuscar.Row)("NombreAbonado")
                 limpieza = False
                 GridBuscar.Visible = False
-            ElseIf e.KeyChar = Chr(8) Or e.KeyChar = "."c Then
-                If TxtNombre.Text = "" Then
-                    CodCli = 0
-                    limpieza = True
-                    txtCod.Text = ""
-                    limpieza = False
-                End If
+            End If
+        ElseIf e.KeyChar = Chr(8) Or e.KeyChar = "."c Then
+            If TxtNombre.Text = "" Then
+                CodCli = 0
+                limpieza = True
+                txtCod.Text = ""
+                limpieza = False
             End If
         End If
     End Sub
@@ -566,14 +570,16 @@ Public Class frmTPApliTarifaPlanaRecibos
                         txtCod.Text = filtrado.Rows(0).Item("CodAbonado")
                         CodCli = CInt(filtrado.Rows(0).Item("CodAbonado"))
 
-                        ' FilaSeleccionada is set to the matching row's position in dtBuscar.
-                        For i As Integer = 0 To dtBuscar.Rows.Count - 1
-                            If dtBuscar.Rows(i).Item("CodAbonado") = filtrado.Rows(0).Item("CodAbonado") Then
-                                FilaSeleccionada = i
-                                GridBuscar.Visible = False
-                                Exit For
-                            End If
-                        Next
+                        ' FilaSeleccionada is set to the matching row's position in dtDatos.
+                        GridBuscar.Visible = False
+                        If dtDatos IsNot Nothing Then
+                            For i As Integer = 0 To dtDatos.Rows.Count - 1
+                                If dtDatos.Rows(i).Item("CodAbonado") = filtrado.Rows(0).Item("CodAbonado") Then
+                                    FilaSeleccionada = i
+                                    Exit For
+                                End If
+                            Next
+                        End If
                     End If
                 End If
             Else
@@ -597,13 +603,15 @@ Public Class frmTPApliTarifaPlanaRecibos
         Me.TxtNombre.Text = GridBuscar(GridBuscar.Row)(1)
         limpieza = False
 
-        For i As Integer = 0 To dtBuscar.Rows.Count - 1
-            If dtBuscar.Rows(i).Item("CodAbonado") = GridBuscar(GridBuscar.Row)(0) Then
-                FilaSeleccionada = i
-                GridBuscar.Visible = False
-                Exit For
-            End If
-        Next
+        GridBuscar.Visible = False
+        If dtDatos IsNot Nothing Then
+            For i As Integer = 0 To dtDatos.Rows.Count - 1
+                If dtDatos.Rows(i).Item("CodAbonado") = CodCli Then
+                    FilaSeleccionada = i
+                    Exit For
+                End If
+            Next
+        End If
     End Sub
     Private Sub btnCom_Click(sender As Object, e As EventArgs) Handles btnCom.Click
         If GridBuscar.Visible Then
@@ -641,6 +649,10 @@ Public Class frmTPApliTarifaPlanaRecibos
             rpt.DataDefinition.FormulaFields("SumaRActual").Text = "'" & txtSumaRActual.Text & "'"
 
             'Llenamos el CR
+            If TypeOf crv.ReportSource Is crTPApliTarifaPlanaFacturas Then
+                CType(crv.ReportSource, crTPApliTarifaPlanaFacturas).Close()
+                CType(crv.ReportSource, crTPApliTarifaPlanaFacturas).Dispose()
+            End If
             crv.ReportSource = rpt
             crv.Visible = True
             crv.BringToFront()
