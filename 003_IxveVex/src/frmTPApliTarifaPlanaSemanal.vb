@@ -35,6 +35,8 @@ Public Class frmTPApliTarifaPlanaSemanal
     ''' box from code does not start a new search or reload.
     ''' </summary>
     Dim limpieza As Boolean = False
+    Dim DesdeConsulta As String = ""
+    Dim HastaConsulta As String = ""
 
     Private Sub frmAplitarifaPlanaFacturas_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
@@ -65,6 +67,7 @@ Public Class frmTPApliTarifaPlanaSemanal
     Private Sub Siguiente_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Siguiente.Click
         On Error GoTo err_siguiente
         If dtBuscar.Rows.Count = 0 Then Exit Sub
+        If CodCli = 0 Then FilaSeleccionada = -1
         If FilaSeleccionada = dtBuscar.Rows.Count - 1 Then
             MessageBox.Show("No hay mas registros")
             Exit Sub
@@ -298,6 +301,8 @@ err_primero:
         ' the two must stay in step or the command fails.
         If IsDate(TxtDesde.Text) Then sql += " AND Fecha>=@FechaInicial"
         If IsDate(TxtHasta.Text) Then sql += " AND Fecha<=@FechaFinal"
+        DesdeConsulta = If(IsDate(TxtDesde.Text), TxtDesde.Text, "")
+        HastaConsulta = If(IsDate(TxtHasta.Text), TxtHasta.Text, "")
         If CodCli <> 0 Then sql += " AND CodAbonado=@CodigoCliente"
         If rbFecha.Checked = True Then
             sql = sql & " ORDER BY Fecha ASC, NumFactura ASC"
@@ -323,9 +328,11 @@ err_primero:
         dtTaPla = New DataTable
         ' For each invoice, sums the pending 'SR' advance amounts of that client dated on or
         ' before the invoice, where FacturaRecibo is NULL or 0. Example: a receipt of 120.00 with
-        ' pending entries of 30.00 and 25.00 gives DeduccionTarifaPlana 55.00 and RActual 65.00. A
-        ' client with several listed invoices gets every earlier pending entry counted again in
-        ' each later one.
+        ' pending entries of 30.00 and 25.00 gives DeduccionTarifaPlana 55.00 and RActual 65.00.
+        ' Guardar gives each entry to the first row of the client dated on or after it, so a later
+        ' row of the same client counts only the entries after the latest date counted before it.
+        Dim fechaContada As New Dictionary(Of Integer, Date)
+        Dim importeContado As New Dictionary(Of Integer, Double)
         For Each item In dtDatos.Rows
             cmd = New SqlClient.SqlCommand("Select sum(ImporteReciboOrigen) as Importe " &
                                        "from TarifaPlanaFacturas where Empresa=@Empresa and Cliente=@Cliente and Aplicacion=@Aplicacion and FechaFactura<=@FechaFactura " &
@@ -340,9 +347,17 @@ err_primero:
             da.Fill(dt)
             ' SUM over no rows returns one row holding NULL, so the DBNull test, not the row
             ' count, decides whether there is a deduction.
-            If dt.Rows.Count > 0 AndAlso Not IsDBNull(dt.Rows(0).Item("Importe")) Then
-                item.Item("DeduccionTarifaPlana") = dt.Rows(0).Item("Importe")
-                item.Item("RActual") = item.Item("Recibo") - dt.Rows(0).Item("Importe")
+            Dim cliente As Integer = ParseBD(item.Item("CodAbonado"))
+            If fechaContada.ContainsKey(cliente) AndAlso Date.Parse(item.Item("Fecha")) <= fechaContada(cliente) Then
+                item.Item("DeduccionTarifaPlana") = DBNull.Value
+                item.Item("RActual") = item.Item("Recibo")
+            ElseIf dt.Rows.Count > 0 AndAlso Not IsDBNull(dt.Rows(0).Item("Importe")) Then
+                Dim yaContado As Double = 0
+                importeContado.TryGetValue(cliente, yaContado)
+                item.Item("DeduccionTarifaPlana") = dt.Rows(0).Item("Importe") - yaContado
+                item.Item("RActual") = item.Item("Recibo") - item.Item("DeduccionTarifaPlana")
+                fechaContada(cliente) = Date.Parse(item.Item("Fecha"))
+                importeContado(cliente) = dt.Rows(0).Item("Importe")
             Else
                 item.Item("DeduccionTarifaPlana") = DBNull.Value
                 item.Item("RActual") = item.Item("Recibo")
@@ -375,10 +390,8 @@ err_primero:
         txtSumaFac.Text = CType(IIf(SumaFac <> 0, SumaFac.ToString("N"), ""), String)
         txtSumaIVA.Text = CType(IIf(sumaIVA <> 0, sumaIVA.ToString("N"), ""), String)
         txtTotal.Text = CType(IIf(sumaTotal <> 0, sumaTotal.ToString("N"), ""), String)
-        ' Unlike the other totals, these two are not formatted with "N" and show the raw Double
-        ' text.
-        txtSumaRecibo.Text = CType(IIf(sumaRec <> 0, sumaRec, ""), String)
-        txtSumaRActual.Text = CType(IIf(sumaActual <> 0, sumaActual, ""), String)
+        txtSumaRecibo.Text = CType(IIf(sumaRec <> 0, sumaRec.ToString("N"), ""), String)
+        txtSumaRActual.Text = CType(IIf(sumaActual <> 0, sumaActual.ToString("N"), ""), String)
 
     End Sub
 
@@ -529,8 +542,10 @@ err_primero:
             If e.KeyCode <> Keys.Down And e.KeyCode <> Keys.Up Then Exit Sub
             If txtCod.Text.Trim <> "" Then
                 ' Codes are matched as text containing the typed digits, so typing 12 also matches
-                ' 112 and 1205. Integer.Parse drops leading zeros, so "007" searches for 7.
-                Dim strFiltro As String = "CONVERT(CodAbonado, System.String)  LIKE '*" & Integer.Parse(txtCod.Text) & "*'"
+                ' 112 and 1205. The integer parse drops leading zeros, so "007" searches for 7.
+                Dim codigoBuscado As Integer
+                If Not Integer.TryParse(txtCod.Text, codigoBuscado) Then Exit Sub
+                Dim strFiltro As String = "CONVERT(CodAbonado, System.String)  LIKE '*" & codigoBuscado & "*'"
                 Dim rows() As DataRow = dtBuscar.Select(strFiltro)
                 Dim dt As New DataTable
                 dt = dtBuscar.Clone()
@@ -761,8 +776,8 @@ err_primero:
             Else
                 Documento.DataDefinition.FormulaFields("Cliente").Text = "'Todos'"
             End If
-            Documento.DataDefinition.FormulaFields("FDesde").Text = "'" & TxtDesde.Text & "'"
-            Documento.DataDefinition.FormulaFields("FHasta").Text = "'" & TxtHasta.Text & "'"
+            Documento.DataDefinition.FormulaFields("FDesde").Text = "'" & DesdeConsulta & "'"
+            Documento.DataDefinition.FormulaFields("FHasta").Text = "'" & HastaConsulta & "'"
             Documento.DataDefinition.FormulaFields("SumaBase").Text = "'" & txtSumaBase.Text & "'"
             Documento.DataDefinition.FormulaFields("SumaDed").Text = "'" & txtSumaDed.Text & "'"
             Documento.DataDefinition.FormulaFields("SumaFac").Text = "'" & txtSumaFac.Text & "'"
@@ -770,6 +785,10 @@ err_primero:
             Documento.DataDefinition.FormulaFields("Total").Text = "'" & txtTotal.Text & "'"
             Documento.DataDefinition.FormulaFields("SumaRecibo").Text = "'" & txtSumaRecibo.Text & "'"
             Documento.DataDefinition.FormulaFields("SumaRActual").Text = "'" & txtSumaRActual.Text & "'"
+            If TypeOf crv.ReportSource Is crTPApliTarifaPlanaFacturas Then
+                CType(crv.ReportSource, crTPApliTarifaPlanaFacturas).Close()
+                CType(crv.ReportSource, crTPApliTarifaPlanaFacturas).Dispose()
+            End If
             crv.ReportSource = Documento
             crv.Visible = True
             crv.BringToFront()
