@@ -17,8 +17,8 @@ Public Class frmTPApliTarifaPlanaFacturas
     Dim dtDatos As DataTable
     Dim dtTaPla As DataTable
     ''' <summary>
-    ''' Index into dtBuscar for the navigation buttons. It starts at 0, so the first Siguiente goes
-    ''' to the second client.
+    ''' Index into dtBuscar for the navigation buttons. With no client chosen, Siguiente starts from
+    ''' row 0.
     ''' </summary>
     Dim FilaSeleccionada As Integer
     Dim sql As String
@@ -31,6 +31,8 @@ Public Class frmTPApliTarifaPlanaFacturas
     ''' boxes from code does not refilter the lookup grid or reload.
     ''' </summary>
     Dim limpieza As Boolean = False
+    Dim DesdeConsulta As String = ""
+    Dim HastaConsulta As String = ""
     Private Sub frmAplitarifaPlanaFacturas_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Try
             'INICIALIZACIONES
@@ -62,6 +64,7 @@ Public Class frmTPApliTarifaPlanaFacturas
     Private Sub Siguiente_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Siguiente.Click
         On Error GoTo Err_Renamed
         If dtBuscar.Rows.Count = 0 Then Exit Sub
+        If CodCli = 0 Then FilaSeleccionada = -1
         If FilaSeleccionada = dtBuscar.Rows.Count - 1 Then
             MessageBox.Show("No hay mas registros")
             Exit Sub
@@ -288,6 +291,8 @@ Err_Renamed:
             If IsDate(TxtHasta.Text) Then
                 sql += " AND Fecha<=@FechaFinal"
             End If
+            DesdeConsulta = If(IsDate(TxtDesde.Text), TxtDesde.Text, "")
+            HastaConsulta = If(IsDate(TxtHasta.Text), TxtHasta.Text, "")
             If CodCli <> 0 Then
                 sql += " AND CodAbonado=@CodigoCliente"
             End If
@@ -397,9 +402,8 @@ Err_Renamed:
             txtSumaFac.Text = IIf(SumFac <> 0, SumFac.ToString("N"), "")
             txtSumaIVA.Text = IIf(SumIVA <> 0, SumIVA.ToString("N"), "")
             txtTotal.Text = IIf(SumTotal <> 0, SumTotal.ToString("N"), "")
-            ' These two totals use default number formatting instead of "N".
-            txtSumaRecibo.Text = IIf(SumRecibo <> 0, SumRecibo, "")
-            txtSumaRActual.Text = IIf(SumRActual <> 0, SumRActual, "")
+            txtSumaRecibo.Text = IIf(SumRecibo <> 0, SumRecibo.ToString("N"), "")
+            txtSumaRActual.Text = IIf(SumRActual <> 0, SumRActual.ToString("N"), "")
 
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Welnerio")
@@ -541,8 +545,10 @@ Err_Renamed:
         Else
             If e.KeyCode = System.Windows.Forms.Keys.Down Or e.KeyCode = System.Windows.Forms.Keys.Up Then
                 If Not txtCod.Text.Trim = "" Then
-                    ' Integer.Parse drops leading zeros, so "007" matches any code containing 7.
-                    Dim val As String = "CONVERT(CodAbonado, System.String)  LIKE '*" & Integer.Parse(txtCod.Text) & "*'"
+                    ' The integer parse drops leading zeros, so "007" matches any code containing 7.
+                    Dim codigoBuscado As Integer
+                    If Not Integer.TryParse(txtCod.Text, codigoBuscado) Then Exit Sub
+                    Dim val As String = "CONVERT(CodAbonado, System.String)  LIKE '*" & codigoBuscado & "*'"
                     Dim foundrows() As DataRow = dtBuscar.Select(val)
                     Dim dtNuevo As New DataTable
                     dtNuevo = dtBuscar.Clone
@@ -763,7 +769,8 @@ Err_Renamed:
 
     ''' <summary>
     ''' The report is bound to dtDatos with its computed columns. Header and totals come from the
-    ''' text boxes, wrapped in single quotes so Crystal reads them as string literals.
+    ''' text boxes, the dates from the last listing, wrapped in single quotes so Crystal reads them
+    ''' as string literals.
     ''' </summary>
     Private Sub Imprimir_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Imprimir.Click
         Try
@@ -786,8 +793,8 @@ Err_Renamed:
             Else
                 rpt.DataDefinition.FormulaFields("Cliente").Text = "'Todos'"
             End If
-            rpt.DataDefinition.FormulaFields("FDesde").Text = "'" & TxtDesde.Text & "'"
-            rpt.DataDefinition.FormulaFields("FHasta").Text = "'" & TxtHasta.Text & "'"
+            rpt.DataDefinition.FormulaFields("FDesde").Text = "'" & DesdeConsulta & "'"
+            rpt.DataDefinition.FormulaFields("FHasta").Text = "'" & HastaConsulta & "'"
             rpt.DataDefinition.FormulaFields("SumaBase").Text = "'" & txtSumaBase.Text & "'"
             rpt.DataDefinition.FormulaFields("SumaDed").Text = "'" & txtSumaDed.Text & "'"
             rpt.DataDefinition.FormulaFields("SumaFac").Text = "'" & txtSumaFac.Text & "'"
@@ -795,6 +802,10 @@ Err_Renamed:
             rpt.DataDefinition.FormulaFields("Total").Text = "'" & txtTotal.Text & "'"
             rpt.DataDefinition.FormulaFields("SumaRecibo").Text = "'" & txtSumaRecibo.Text & "'"
             rpt.DataDefinition.FormulaFields("SumaRActual").Text = "'" & txtSumaRActual.Text & "'"
+            If TypeOf crv.ReportSource Is crTPApliTarifaPlanaFacturas Then
+                CType(crv.ReportSource, crTPApliTarifaPlanaFacturas).Close()
+                CType(crv.ReportSource, crTPApliTarifaPlanaFacturas).Dispose()
+            End If
             crv.ReportSource = rpt
             crv.Visible = True
             crv.BringToFront()
