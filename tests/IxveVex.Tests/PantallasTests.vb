@@ -548,4 +548,22 @@ Public Class PantallasTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub TPApliTarifaPlana_UnaFlechaConUnCodigoNoEnteroNoRompeLaPantalla()
+        Dim clientes As New DataTable
+        clientes.Columns.Add("CodAbonado", GetType(Integer))
+        clientes.Columns.Add("NombreAbonado", GetType(String))
+        clientes.Rows.Add(17, "Luis")
+        For Each tipo In {GetType(IxveVex.frmTPApliTarifaPlanaFacturas), GetType(IxveVex.frmTPApliTarifaPlanaFacturasControl),
+                          GetType(IxveVex.frmTPApliTarifaPlanaSemanal), GetType(IxveVex.frmTPApliTarifaPlanaRecibos)}
+            Using f As Form = Activator.CreateInstance(tipo)
+                Dim codigo As TextBox = tipo.GetProperty("txtCod", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)
+                Campo(f, "dtBuscar", clientes)
+                ' "." passes the code box's key filter; the arrow key then searches the list.
+                Mensajes(Sub() codigo.Text = "1.")
+                Mensajes(Sub() Lanzar(codigo, "KeyDown", New KeyEventArgs(Keys.Down)))
+            End Using
+        Next
+    End Sub
+
 End Class
