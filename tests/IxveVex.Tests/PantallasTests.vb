@@ -566,4 +566,20 @@ Public Class PantallasTests
         Next
     End Sub
 
+    <Fact>
+    Public Sub TPApliTarifaPlana_RetrocesoEnElNombreVacioQuitaCodigoYCliente()
+        For Each tipo In {GetType(IxveVex.frmTPApliTarifaPlanaRecibos), GetType(IxveVex.frmTPApliTarifaPlanaFacturasControl)}
+            Using f As Form = Activator.CreateInstance(tipo)
+                Dim parte = Function(nombre As String) tipo.GetProperty(nombre, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)
+                Campo(f, "limpieza", True)
+                parte("txtCod").Text = "17"
+                Campo(f, "CodCli", 17)
+                Campo(f, "limpieza", False)
+                Lanzar(parte("TxtNombre"), "KeyPress", New KeyPressEventArgs(ChrW(8)))
+                Assert.Equal("", parte("txtCod").Text)
+                Assert.Equal(0, tipo.GetField("CodCli", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f))
+            End Using
+        Next
+    End Sub
+
 End Class
