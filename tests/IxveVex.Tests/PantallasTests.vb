@@ -582,4 +582,23 @@ Public Class PantallasTests
         Next
     End Sub
 
+    <Fact>
+    Public Sub TPApliTarifaPlanaFacturasControl_AnteriorPoneLasFechasDelPlanDelCliente()
+        Using f As New IxveVex.frmTPApliTarifaPlanaFacturasControl
+            Dim clientes As New DataTable
+            clientes.Columns.Add("CodAbonado", GetType(Integer))
+            clientes.Columns.Add("NombreAbonado", GetType(String))
+            clientes.Columns.Add("FechaInicio", GetType(Date))
+            clientes.Columns.Add("FechaFinal", GetType(Date))
+            clientes.Rows.Add(17, "Luis", #1/1/2024#, #6/30/2024#)
+            clientes.Rows.Add(27, "Marta", #7/1/2024#, #12/31/2024#)
+            Campo(f, "dtBuscar", clientes)
+            Mensajes(Sub() Lanzar(f.Ultimo, "Click", EventArgs.Empty))
+            Mensajes(Sub() Lanzar(f.Anterior, "Click", EventArgs.Empty))
+            Assert.Equal("17", f.txtCod.Text)
+            Assert.Equal(Format(#1/1/2024#, "dd/MM/yyyy"), f.TxtDesde.Text)
+            Assert.Equal(Format(#6/30/2024#, "dd/MM/yyyy"), f.TxtHasta.Text)
+        End Using
+    End Sub
+
 End Class
