@@ -601,4 +601,30 @@ Public Class PantallasTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub TPApliTarifaPlanaRecibos_ElClienteElegidoEsSuFilaEnLosDatosQueRecorrenLosBotones()
+        Using f As New IxveVex.frmTPApliTarifaPlanaRecibos
+            Dim clientes As New DataTable
+            clientes.Columns.Add("CodAbonado", GetType(Integer))
+            clientes.Columns.Add("NombreAbonado", GetType(String))
+            clientes.Rows.Add(7, "Ana")
+            clientes.Rows.Add(17, "Luis")
+            clientes.Rows.Add(27, "Marta")
+            ' The listing holds only the customers with a plan, so its rows are not the list's rows.
+            Dim datos As New DataTable
+            datos.Columns.Add("CodAbonado", GetType(Integer))
+            datos.Rows.Add(17)
+            datos.Rows.Add(27)
+            Campo(f, "dtBuscar", clientes)
+            Campo(f, "dtDatos", datos)
+            Dim fila = GetType(IxveVex.frmTPApliTarifaPlanaRecibos).GetField("FilaSeleccionada", BindingFlags.NonPublic Or BindingFlags.Instance)
+            Mensajes(Sub() f.TxtNombre.Text = "Marta")
+            Assert.Equal(1, fila.GetValue(f))
+            f.GridBuscar.SetDataBinding(clientes, "", True)
+            f.GridBuscar.Row = 1
+            Mensajes(Sub() Lanzar(f.GridBuscar, "DoubleClick", EventArgs.Empty))
+            Assert.Equal(0, fila.GetValue(f))
+        End Using
+    End Sub
+
 End Class
