@@ -73,4 +73,31 @@ Public Class TareasTests
         End Try
     End Sub
 
+    ''' <summary>frmVisuLogCurvas: leaving the upper date filters the log at once, and that day's last second stays in.</summary>
+    <Fact>
+    Public Sub VisuLogCurvas_LaFechaHastaFiltraAlSalirYAbarcaTodoSuDia()
+        Dim cultura = Threading.Thread.CurrentThread.CurrentCulture
+        Dim empresa As String = IxveVex.Datos.CodigoEmpresa
+        Try
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("es-ES")
+            IxveVex.Datos.CodigoEmpresa = "1"
+            Using f As New IxveVex.frmVisuLogCurvas
+                Dim log As New DataTable
+                log.Columns.Add("Empresa", GetType(Integer))
+                log.Columns.Add("Fecha", GetType(Date))
+                For Each fecha In {New Date(2024, 12, 31, 10, 0, 0), New Date(2024, 12, 31, 23, 59, 30), New Date(2024, 12, 31, 23, 59, 59, 500), New Date(2025, 1, 1)}
+                    log.Rows.Add(1, fecha)
+                Next
+                Dim vista As New DataView(log)
+                Campo(f, "dvDatos", vista)
+                f.txtFechaHasta.Text = "31/12/2024"
+                Assert.Empty(Mensajes(Sub() f.txtFechaHasta.GetType().GetMethod("OnLostFocus", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.txtFechaHasta, {EventArgs.Empty})))
+                Assert.Equal({New Date(2024, 12, 31, 10, 0, 0), New Date(2024, 12, 31, 23, 59, 30), New Date(2024, 12, 31, 23, 59, 59, 500)}, vista.Cast(Of DataRowView)().Select(Function(r) CDate(r("Fecha"))))
+            End Using
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = cultura
+            IxveVex.Datos.CodigoEmpresa = empresa
+        End Try
+    End Sub
+
 End Class
