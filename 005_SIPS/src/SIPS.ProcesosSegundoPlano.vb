@@ -272,8 +272,8 @@ Partial Public Class SIPS
                 For Each dr In dtCupsExcel.Rows
                     ' Only values of at least 20 characters are looked up, and only their first 20
                     ' characters. Anything after character 20 is ignored when matching.
-                    If dr(0).length >= 20 Then
-                        lstCups20.Add(dr(0).Substring(0, 20))
+                    If dr(0).ToString.Length >= 20 Then
+                        lstCups20.Add(dr(0).ToString.Substring(0, 20))
                     End If
 
                 Next
@@ -297,7 +297,7 @@ Partial Public Class SIPS
 
                 spec.KeysOnly = True
 
-                Dim tScan As ITableScanner = table.CreateScanner(spec)
+                Using tScan As ITableScanner = table.CreateScanner(spec)
 
                 toddo = New Todo
                 toddo.Paginas = New List(Of Pagina)
@@ -344,6 +344,7 @@ Partial Public Class SIPS
                     lstCups.Add(segundoCups)
                     toddo.Paginas(toddo.Paginas.Count - 1).Abonados.Add(nuevoAbonado)
                 Loop
+                End Using
 
                 ImportarExcelBG.ReportProgress(0, "            ...Cargando datos...")
                 cargarTodasPaginas()
@@ -392,7 +393,7 @@ Partial Public Class SIPS
                         notDefined = False
                         For Each RowNot In dtSinCoincidencia.Rows
 
-                            If Row(0).ToString.Substring(0, 20) = RowNot(0).ToString.Substring(0, 20) Then
+                            If Row(0).ToString.Length >= 20 AndAlso Row(0).ToString.Substring(0, 20) = RowNot(0).ToString.Substring(0, 20) Then
                                 notDefined = True
                                 Exit For
                             End If
@@ -413,6 +414,7 @@ Partial Public Class SIPS
             Else
                 dtCupsExcel = Nothing
                 cupsDesdeExcel = False
+                NoEncontrados = ""
             End If
 
         Catch ex As Exception
