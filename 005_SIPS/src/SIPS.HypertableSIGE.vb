@@ -25,7 +25,7 @@ Partial Public Class SIPS
             porCups(GetType(T).GetProperty("CUPS").GetValue(ficha, Nothing)) = ficha
         Next
         If porCups.Count = 0 Then Exit Sub
-        Dim scanner As ITableScanner = tabla.CreateScanner(New ScanSpec().AddRow(porCups.Keys))
+        Using scanner As ITableScanner = tabla.CreateScanner(New ScanSpec().AddRow(porCups.Keys))
         Dim celda As New Cell
         While scanner.Next(celda)
             If celda.Value Is Nothing OrElse Not porCups.ContainsKey(celda.Key.Row) Then Continue While
@@ -39,6 +39,7 @@ Partial Public Class SIPS
                 propiedad.SetValue(porCups(celda.Key.Row), numero, Nothing)
             End If
         End While
+        End Using
     End Sub
 
     ''' <summary>
@@ -137,7 +138,7 @@ Partial Public Class SIPS
             conectarHT()
             Dim scanSpec As New ScanSpec()
             scanSpec.AddColumn("nombreEmpresaDistribuidora")
-            Dim s As ITableScanner = Client.OpenNamespace(Datos.nombreBD).OpenTable("Datos").CreateScanner(scanSpec)
+            Using s As ITableScanner = Client.OpenNamespace(Datos.nombreBD).OpenTable("Datos").CreateScanner(scanSpec)
             Dim nombres As New SortedSet(Of String)
             Dim cell As New Cell()
             While s.Next(cell)
@@ -147,6 +148,7 @@ Partial Public Class SIPS
                 cmbFiltroDistribuidora.Items.Add(nombre)
                 cmbFiltroDistribuidoraV1.Items.Add(nombre)
             Next
+            End Using
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Welnerio")
         End Try
