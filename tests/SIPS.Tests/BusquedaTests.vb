@@ -269,4 +269,54 @@ Public Class BusquedaTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub LaBusquedaLopdPorNombreAplicaTambienLosDemasFiltros()
+        Using f = Formulario()
+            Dim buscar = Function(dis As String, cp As String, ciudad As String)
+                             f.txtFiltroNombreV1.Text = "garcia"
+                             f.txtDisV1.Text = dis
+                             f.txtFiltroCPV1.Text = cp
+                             f.txtFiltroCiudadV1.Text = ciudad
+                             Llamar(f, "cargarDatosV1")
+                             Return f.toddoV1.Paginas(0).Abonados.Select(Function(a) a.CUPS).ToArray()
+                         End Function
+            Assert.Equal({Cups1}, buscar("", "46001", ""))
+            Assert.Empty(buscar("", "28001", "MADRID"))
+            Assert.Empty(buscar("DISTRIBUIDORA B", "", ""))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LaBusquedaLopdPorTarifaSeDetieneAlCancelar()
+        Using f = Formulario()
+            f.CargarGridBGV1.CancelAsync()
+            f.txtTarifaV1.Text = "2.0TD"
+            Llamar(f, "cargarDatosV1")
+            Assert.Null(f.toddoV1.Paginas)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SiLaHojaExcelNoSePuedeLeerNoSeMuestraLaBusquedaAnterior()
+        Using f = Formulario()
+            f.txtFiltroCP.Text = "46001"
+            Llamar(f, "cargarDatos")
+            Assert.Single(Mensajes(Sub() Llamar(f, "BuscarExcelBG_DoWork", Nothing, Nothing)))
+            Mensajes(Sub() Llamar(f, "BuscarExcelBG_RunWorkerCompleted", Nothing, Nothing))
+            Assert.Equal("0 coincidencias", f.lblTotal.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ElDetalleAvisaSiNoPuedeLeerLosConsumos()
+        Using f = Formulario()
+            f.txtFiltroCUPS.Text = Cups1
+            Llamar(f, "cargarDatos")
+            Llamar(f, "cargarPagina", f.toddo, 0, False)
+            f.gridDatos.Bookmark = 0
+            File.Delete(Path.Combine(almacen, "SIPS", "Consumos.tsv"))
+            Assert.Contains("Consumos", Assert.Single(Mensajes(Sub() Llamar(f, "gridDatos_DoubleClick", Nothing, Nothing))))
+        End Using
+    End Sub
+
 End Class
