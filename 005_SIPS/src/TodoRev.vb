@@ -17,9 +17,7 @@ Public Class PaginaRev
 
     Public Function GetPropertiesValues() As Object()
         Dim oProps As Reflection.PropertyInfo() = Me.GetProperties()
-        ' VB sizes arrays by upper bound, so this has one more slot than there are properties, and
-        ' the last slot stays Nothing.
-        Dim oValues(oProps.Length) As Object
+        Dim oValues(oProps.Length - 1) As Object
         For L As Integer = 0 To oProps.GetUpperBound(0)
             oValues(L) = Me.GetType().GetProperty(oProps(L).Name).GetValue(Me, Nothing)
         Next
