@@ -47,9 +47,7 @@ Public Class Curva
 
     Public Function GetPropertiesValues() As Object()
         Dim oProps As Reflection.PropertyInfo() = Me.GetProperties()
-        ' Sized by upper bound: with the 30 properties here it holds 31 slots, and slot 30 stays
-        ' Nothing.
-        Dim oValues(oProps.Length) As Object
+        Dim oValues(oProps.Length - 1) As Object
         For L As Integer = 0 To oProps.GetUpperBound(0)
             ' An empty p value comes back as Nothing rather than a boxed Double.
             oValues(L) = Me.GetType().GetProperty(oProps(L).Name).GetValue(Me, Nothing)
