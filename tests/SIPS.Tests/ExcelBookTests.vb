@@ -61,4 +61,48 @@ Public Class ExcelBookTests
         End Try
     End Sub
 
+    ''' <summary>The LOPD tab's listing exports that tab's pages (toddoV1) while the search tab shows its
+    ''' second page (paginaMostrada = 1, beyond the LOPD tab's only page).</summary>
+    <Fact>
+    Public Sub ListadoMunicipiosExportaConLaBusquedaEnOtraPagina()
+        Dim store As String = Path.Combine(Path.GetTempPath(), "sips-xl-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Path.Combine(store, "sips"))
+        For Each tabla In {"Datos", "LOPD", "Consumos"}
+            File.WriteAllText(Path.Combine(store, "sips", tabla & ".tsv"), "")
+        Next
+        Dim datos As Type = GetType(Global.SIPS.SIPS).Assembly.GetType("SIPS.Datos")
+        datos.GetField("nombreBD").SetValue(Nothing, "sips")
+        Dim carpeta As String = datos.GetMethod("AppPath").Invoke(Nothing, New Object() {True}) & "ExportacionesListadoTarifa"
+        Dim form As New Global.SIPS.SIPS()
+        form.Client = Hypertable.Context.Create(store).CreateClient()
+        form.toddoV1 = New Global.SIPS.SIPS.Todo With {.Paginas = New List(Of Global.SIPS.SIPS.Pagina) From {
+            New Global.SIPS.SIPS.Pagina With {.nPagina = 1, .Abonados = New List(Of Global.SIPS.SIPS.Abonado) From {New Global.SIPS.SIPS.Abonado With {.CUPS = "ES0021000000000001AB"}}}}}
+        form.paginaMostrada = 1
+        Dim flags As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
+        CType(GetType(Global.SIPS.SIPS).GetProperty("ListaMunicipiosBG", flags).GetValue(form), ComponentModel.BackgroundWorker).WorkerReportsProgress = True
+        Dim cp As Integer = New Random().Next(100000, 999999)
+        GetType(Global.SIPS.SIPS).GetField("CP_desde", flags).SetValue(form, cp)
+        Dim mensajes As New List(Of String)
+        Using cierre As New Timer With {.Interval = 200}
+            AddHandler cierre.Tick, Sub()
+                                        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                            If f IsNot form Then mensajes.Add(f.Text) : f.Close()
+                                        Next
+                                    End Sub
+            cierre.Start()
+            GetType(Global.SIPS.SIPS).GetMethod("ExportarInfoExcelListadoMunicipios", flags).Invoke(form, Nothing)
+        End Using
+        Try
+            Assert.Empty(mensajes)
+            Dim fichero As String = Directory.GetFiles(carpeta, "SIPS - " & cp & "*.xlsx").Single()
+            Using libro As New XLWorkbook(fichero)
+                Assert.Contains("ES0021000000000001AB", libro.Worksheet(1).Row(2).CellsUsed().Select(Function(c) c.GetString()))
+            End Using
+            File.Delete(fichero)
+        Finally
+            Directory.Delete(store, True)
+            form.Dispose()
+        End Try
+    End Sub
+
 End Class
