@@ -43,4 +43,21 @@ Public Class ExcelInteropTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ExportarAExcelDevuelveLaCulturaDelSistema()
+        Dim log As New DataTable
+        log.Columns.Add("CUPS") : log.Columns.Add("RESULTADO")
+        log.Rows.Add("ES0021000000000001AB", "OK")
+        Dim cultura = Threading.Thread.CurrentThread.CurrentCulture
+        Try
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+            Using f As New Global.SIPS.SIPS
+                GetType(Global.SIPS.SIPS).GetMethod("ExportarAExcel", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {log})
+            End Using
+            Assert.Equal("en-US", Threading.Thread.CurrentThread.CurrentCulture.Name)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = cultura
+        End Try
+    End Sub
+
 End Class
