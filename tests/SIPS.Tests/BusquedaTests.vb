@@ -319,4 +319,24 @@ Public Class BusquedaTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub UnNumeroDeResultadosFueraDeRangoSeRechaza()
+        Using f As New FormSIPS
+            f.txtNResultados.Text = "3000000000"
+            Assert.Equal({"El parámetro no es correcto"}, Mensajes(Sub() Llamar(f, "btnGuardarConfigurar_Click", Nothing, EventArgs.Empty)))
+            Assert.Equal(10000, f.NResultados)
+        End Using
+    End Sub
+
+    ''' <summary>A failed listing leaves no pages (its worker shows the error itself); the tab is unlocked all the same.</summary>
+    <Fact>
+    Public Sub ElListadoSinPaginasDesbloqueaLaPestana()
+        Using f As New FormSIPS
+            Llamar(f, "bloquearTabTraspasoV1", True)
+            Mensajes(Sub() Llamar(f, "ListaMunicipiosBG_RunWorkerCompleted", Nothing, New System.ComponentModel.RunWorkerCompletedEventArgs(Nothing, Nothing, False)))
+            Assert.True(f.BuscarV1.Enabled)
+            Assert.True(f.btnSiguienteV1.Enabled)
+        End Using
+    End Sub
+
 End Class
