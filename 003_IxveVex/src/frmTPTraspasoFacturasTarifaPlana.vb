@@ -110,8 +110,8 @@ Public Class frmTPTraspasoFacturasTarifaPlana
 
 
     ''' <summary>
-    ''' Any exception raised during the transfer ends the loop at the current invoice and is shown
-    ''' as a message.
+    ''' Any exception raised during the transfer ends the loop at the current invoice, whose writes
+    ''' are rolled back, and is shown as a message.
     ''' </summary>
     Private Sub Guardar_Click(sender As Object, e As EventArgs) Handles Guardar.Click
         Try
@@ -135,7 +135,7 @@ Public Class frmTPTraspasoFacturasTarifaPlana
             ' left out, so running the same range again does not pick them up. Each invoice takes
             ' one plan row of its client, preferring the one in force on the invoice date. DISTINCT
             ' only collapses identical rows, so an invoice still yields one row for each distinct
-            ' receipt amount.
+            ' receipt amount; the loop below transfers only the first of them.
             sql = "SELECT DISTINCT RG.Fecha, RG.NumFactura, RG.CodAbonado, RG.NombreAbonado, " & _
                   " RG.NIF, RG.CUPS, TPC.TIPO, TPC.Aplicacion, RG.BaseImponible, " & _
                   " RG.BaseImponible AS BaseImponibleFacturada, RG.ImporteIVA, RG.Importe, " & _
@@ -172,8 +172,11 @@ Public Class frmTPTraspasoFacturasTarifaPlana
 
             Dim dtConsulta As DataTable
             Dim Linea As Integer
+            Dim procesadas As New HashSet(Of String)
 
             For Each Registro In dtDatos.Rows
+                pbr.Value += 1
+                If Not procesadas.Add(ParseBD(Registro("CodAbonado")) & "|" & ParseBD(Registro("NumFactura"))) Then Continue For
                 sql = "SELECT * FROM ReciboGrafico WHERE Empresa=@Empresa AND CodAbonado=@CodAbonado AND NumFactura=@NumFactura"
                 cmd = New SqlClient.SqlCommand(sql, db)
                 cmd.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa
@@ -210,6 +213,8 @@ Public Class frmTPTraspasoFacturasTarifaPlana
                 End If
 
                 Dim dlinbiblio As DataRow = dtConsulta.Rows(0)
+                Dim tx As SqlClient.SqlTransaction = db.BeginTransaction()
+                Try
 
 
                 ' Only invoices with Aplicacion "BI" get their ReciboGrafico amounts rewritten and
@@ -221,6 +226,7 @@ Public Class frmTPTraspasoFacturasTarifaPlana
                           " NumFactura=@NumFactura"
 
                     cmd = New SqlClient.SqlCommand(sql, db)
+                    cmd.Transaction = tx
                     cmd.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa
                     cmd.Parameters.Add("@CodAbonado", SqlDbType.Int).Value = ParseBD(Registro("CodAbonado"))
                     cmd.Parameters.Add("@NumFactura", SqlDbType.Int).Value = ParseBD(Registro("NumFactura"))
@@ -237,6 +243,7 @@ Public Class frmTPTraspasoFacturasTarifaPlana
                           "AñoAFacturar=@AñoAFacturar AND MesAFacturar=@MesAFacturar"
 
                     cmd = New SqlClient.SqlCommand(sql, db)
+                    cmd.Transaction = tx
                     cmd.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa
                     cmd.Parameters.Add("@Cliente", SqlDbType.Int).Value = ParseBD(Registro("CodAbonado"))
                     cmd.Parameters.Add("@AñoAFacturar", SqlDbType.Int).Value = ParseBD(drampliacion("AñoLectura"))
@@ -254,6 +261,7 @@ Public Class frmTPTraspasoFacturasTarifaPlana
                           "@FacturaIncluida)"
 
                     cmd = New SqlClient.SqlCommand(sql, db)
+                    cmd.Transaction = tx
                     cmd.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa
                     cmd.Parameters.Add("@Cliente", SqlDbType.Int).Value = ParseBD(Registro("CodAbonado"))
                     cmd.Parameters.Add("@AñoAFacturar", SqlDbType.Int).Value = ParseBD(drampliacion("AñoLectura"))
@@ -275,6 +283,7 @@ Public Class frmTPTraspasoFacturasTarifaPlana
                 sql = "SELECT COUNT(*) FROM TarifaPlanaFacturas WHERE Empresa=@Empresa AND Factura=@Factura AND FechaFactura = @FechaFactura AND Cliente=@Cliente"
                 ' Existence is checked on company, invoice, date and client together.
                 cmd = New SqlClient.SqlCommand(sql, db)
+                cmd.Transaction = tx
                 cmd.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa
                 cmd.Parameters.Add("@Factura", SqlDbType.NVarChar).Value = ParseBD(Registro("NumFactura"))
                 cmd.Parameters.Add("@FechaFactura", SqlDbType.DateTime).Value = Date.Parse(Registro("Fecha"))
@@ -307,6 +316,7 @@ Public Class frmTPTraspasoFacturasTarifaPlana
                 End If
 
                 cmd = New SqlClient.SqlCommand(sql, db)
+                cmd.Transaction = tx
                 cmd.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa
                 cmd.Parameters.Add("@Factura", SqlDbType.NVarChar).Value = ParseBD(Registro("NumFactura"))
                 cmd.Parameters.Add("@FechaFactura", SqlDbType.DateTime).Value = Date.Parse(Registro("Fecha"))
@@ -346,14 +356,21 @@ Public Class frmTPTraspasoFacturasTarifaPlana
 
                 ' IMPORTE and IMPORTE_EUROS both receive the same amount.
                 cmd = New SqlClient.SqlCommand(sql, db)
+                cmd.Transaction = tx
                 cmd.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa
                 cmd.Parameters.Add("@Cliente", SqlDbType.Int).Value = ParseBD(Registro("CodAbonado"))
                 cmd.Parameters.Add("@Factura", SqlDbType.Int).Value = ParseBD(Registro("NumFactura"))
                 cmd.Parameters.Add("@Importe", SqlDbType.Float).Value = ParseBD(Registro("RActual"), 0.1)
                 cmd.ExecuteNonQuery()
+                tx.Commit()
+                Catch
+                    tx.Rollback()
+                    Throw
+                End Try
 
             Next
 
+            pbr.Visible = False
             MessageBox.Show("Proceso terminado", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End If
     End Sub
