@@ -9,6 +9,8 @@ Public Class frmTPConsulFacturaBaseILiqui
     Dim sql As String
     Dim CodCli As Integer
     Dim limpieza As Boolean = False
+    Dim DesdeConsulta As String = ""
+    Dim HastaConsulta As String = ""
     Private Sub frmConsulFacturaBaseILiqui_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' DISTINCT leaves one row per customer with 'BI' settlements, since a customer can have
         ' many settlement rows. This list feeds both the search grid and the navigation buttons.
@@ -34,7 +36,8 @@ Public Class frmTPConsulFacturaBaseILiqui
     Private Sub Siguiente_Click(sender As Object, e As EventArgs) Handles Siguiente.Click
         On Error GoTo ERR
         If dtBuscar.Rows.Count = 0 Then Exit Sub
-        ' FilaSeleccionada indexes dtBuscar, and these checks keep it within 0 to Count - 1.
+        ' FilaSeleccionada indexes dtBuscar. With no customer chosen, Next starts from row 0.
+        If CodCli = 0 Then FilaSeleccionada = -1
         If FilaSeleccionada = dtBuscar.Rows.Count - 1 Then
             MessageBox.Show("No hay mas registros")
             Exit Sub
@@ -235,6 +238,8 @@ ERR:    MessageBox.Show(Err.Description, "Welnerio")
         If IsDate(TxtHasta.Text) Then
             sql += " AND L.FechaOriginal<=@FechaFinal"
         End If
+        DesdeConsulta = If(IsDate(TxtDesde.Text), TxtDesde.Text, "")
+        HastaConsulta = If(IsDate(TxtHasta.Text), TxtHasta.Text, "")
         ' A CodCli of 0 means no customer filter, so every customer of the company is listed.
         If CodCli <> 0 Then
             sql += " AND L.Cliente=@CodigoCliente"
@@ -441,7 +446,9 @@ ERR:    MessageBox.Show(Err.Description, "Welnerio")
             If txtCod.Text.Trim <> "" Then
                 ' The code is matched as text anywhere in CodAbonado, so 12 also finds 112 and
                 ' 1203.
-                Dim NuevoFiltro As String = "CONVERT(CodAbonado, System.String)  LIKE '*" & Integer.Parse(txtCod.Text) & "*'"
+                Dim CodigoBuscado As Integer
+                If Not Integer.TryParse(txtCod.Text, CodigoBuscado) Then Exit Sub
+                Dim NuevoFiltro As String = "CONVERT(CodAbonado, System.String)  LIKE '*" & CodigoBuscado & "*'"
                 Dim FilasConsultadas As DataRow() = dtBuscar.Select(NuevoFiltro)
                 Dim TablaAuxiliar As New DataTable
                 TablaAuxiliar = dtBuscar.Clone
@@ -661,13 +668,17 @@ ERR:    MessageBox.Show(Err.Description, "Welnerio")
             ' string literal. Totals go in as the formatted text shown on the form.
             IMPRINFORME.DataDefinition.FormulaFields("Empresa").Text = "'" & NombreEmpresa & "'"
             IMPRINFORME.DataDefinition.FormulaFields("Cliente").Text = "'" & txtCod.Text & " - " & TxtNombre.Text.Replace("'", "''") & "'"
-            IMPRINFORME.DataDefinition.FormulaFields("FDesde").Text = "'" & TxtDesde.Text & "'"
-            IMPRINFORME.DataDefinition.FormulaFields("FHasta").Text = "'" & TxtHasta.Text & "'"
+            IMPRINFORME.DataDefinition.FormulaFields("FDesde").Text = "'" & DesdeConsulta & "'"
+            IMPRINFORME.DataDefinition.FormulaFields("FHasta").Text = "'" & HastaConsulta & "'"
             IMPRINFORME.DataDefinition.FormulaFields("TotalBaseOriginal").Text = "'" & txtSumaBaseOriginal.Text & "'"
             IMPRINFORME.DataDefinition.FormulaFields("TotalBaseFacturada").Text = "'" & txtSumaBaseFacturada.Text & "'"
             IMPRINFORME.DataDefinition.FormulaFields("TotalDesvios").Text = "'" & txtSumaDesvios.Text & "'"
             IMPRINFORME.DataDefinition.FormulaFields("TotalImporte").Text = "'" & txtSumaImporte.Text & "'"
 
+            If TypeOf crv.ReportSource Is crTPConsulFacturaBaseILiqui Then
+                CType(crv.ReportSource, crTPConsulFacturaBaseILiqui).Close()
+                CType(crv.ReportSource, crTPConsulFacturaBaseILiqui).Dispose()
+            End If
             crv.ReportSource = IMPRINFORME
             crv.Visible = True
             crv.BringToFront()
