@@ -17,6 +17,8 @@ Public Class frmTPConsulReciboLiqui
     ''' txtCod and TxtNombre so they do not re-run the search or reload the grid.
     ''' </summary>
     Dim limpieza As Boolean = False
+    Dim DesdeConsulta As String = ""
+    Dim HastaConsulta As String = ""
     Private Sub frmConsulFacturaBaseILiqui_Load(sender As Object, e As EventArgs) Handles Me.Load
 
         ' Only customers that have 'RE' settlements appear in the lookup list and in the step
@@ -41,7 +43,8 @@ Public Class frmTPConsulReciboLiqui
     Private Sub Siguiente_Click(sender As Object, e As EventArgs) Handles Siguiente.Click
         On Error GoTo ERR
         If dtBuscar.Rows.Count = 0 Then Exit Sub
-        ' FilaSeleccionada indexes dtBuscar, so it must stay between 0 and Rows.Count - 1.
+        ' FilaSeleccionada indexes dtBuscar. With no customer chosen, Next starts from row 0.
+        If CodCli = 0 Then FilaSeleccionada = -1
         If FilaSeleccionada = dtBuscar.Rows.Count - 1 Then
             MessageBox.Show("No hay mas registros")
             Exit Sub
@@ -270,6 +273,8 @@ ERR:
         If IsDate(TxtHasta.Text) Then
             sql = sql & " AND L.FechaOriginal<=@FechaFinal"
         End If
+        DesdeConsulta = If(IsDate(TxtDesde.Text), TxtDesde.Text, "")
+        HastaConsulta = If(IsDate(TxtHasta.Text), TxtHasta.Text, "")
        
         ' CodCli = 0 means no customer is chosen, so the rows of every customer of the company are
         ' listed.
@@ -493,11 +498,12 @@ ERR:
         Else
 
             ' With the list hidden, any key opens it, filtered by the typed code, or with every
-            ' customer when the box is empty.
-            If txtCod.Text.Trim <> "" Then
+            ' customer when the box is empty or does not hold a whole number.
+            Dim CodTecleado As Integer
+            If txtCod.Text.Trim <> "" AndAlso Integer.TryParse(txtCod.Text, CodTecleado) Then
 
 
-                Dim Propiedad As String = "CONVERT(CodAbonado, System.String)  LIKE '*" & Integer.Parse(txtCod.Text) & "*'"
+                Dim Propiedad As String = "CONVERT(CodAbonado, System.String)  LIKE '*" & CodTecleado & "*'"
 
 
                 Dim Lista() As DataRow = dtBuscar.Select(Propiedad)
@@ -748,8 +754,8 @@ ERR:
             report.DataDefinition.FormulaFields("Empresa").Text = "'" & NombreEmpresa & "'"
 
             report.DataDefinition.FormulaFields("Cliente").Text = "'" & txtCod.Text & " - " & TxtNombre.Text.Replace("'", "''") & "'"
-            report.DataDefinition.FormulaFields("FDesde").Text = "'" & TxtDesde.Text & "'"
-            report.DataDefinition.FormulaFields("FHasta").Text = "'" & TxtHasta.Text & "'"
+            report.DataDefinition.FormulaFields("FDesde").Text = "'" & DesdeConsulta & "'"
+            report.DataDefinition.FormulaFields("FHasta").Text = "'" & HastaConsulta & "'"
 
             ' The totals are taken from the text boxes, so the report shows the figures last
             ' computed on screen.
@@ -757,6 +763,10 @@ ERR:
             report.DataDefinition.FormulaFields("TotalREmitido").Text = "'" & txtSumaREmitido.Text & "'"
             report.DataDefinition.FormulaFields("TotalDesvio").Text = "'" & txtSumaDesvio.Text & "'"
             report.DataDefinition.FormulaFields("TotalImporte").Text = "'" & txtSumaImporte.Text & "'"
+            If TypeOf crv.ReportSource Is crTPConsulRecibosLiqui Then
+                CType(crv.ReportSource, crTPConsulRecibosLiqui).Close()
+                CType(crv.ReportSource, crTPConsulRecibosLiqui).Dispose()
+            End If
             crv.ReportSource = report
             ' The viewer is docked over the whole form and brought to the front, covering the list
             ' until Salir hides it.
