@@ -380,4 +380,33 @@ Public Class EventosTests
         End Try
     End Sub
 
+    ''' <summary>A settlement consult screen with its customer list as Load leaves it: codes 17 and 7.</summary>
+    Private Shared Function ConsultaLiquidaciones(tipo As Type) As Form
+        Dim clientes As New DataTable
+        clientes.Columns.Add("CodAbonado", GetType(Integer))
+        clientes.Columns.Add("NombreAbonado", GetType(String))
+        clientes.Rows.Add(17, "Luis")
+        clientes.Rows.Add(7, "Ana")
+        Dim f As Form = Activator.CreateInstance(tipo)
+        Campo(f, "dtBuscar", clientes)
+        Return f
+    End Function
+
+    Private Shared Function Parte(f As Form, nombre As String) As Object
+        Return f.GetType().GetProperty(nombre, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)
+    End Function
+
+    <Fact>
+    Public Sub TPConsulLiquidaciones_SiguienteSinClienteEmpiezaPorElPrimero()
+        For Each tipo In {GetType(IxveVex.frmTPConsulFacturaBaseILiqui), GetType(IxveVex.frmTPConsulReciboLiqui)}
+            Using f = ConsultaLiquidaciones(tipo)
+                ' Each step reloads the list, which ends in a message box here (no database).
+                Mensajes(Sub() Lanzar(Parte(f, "Siguiente"), "Click", EventArgs.Empty))
+                Assert.Equal("17", Parte(f, "txtCod").Text)
+                Mensajes(Sub() Lanzar(Parte(f, "Siguiente"), "Click", EventArgs.Empty))
+                Assert.Equal("7", Parte(f, "txtCod").Text)
+            End Using
+        Next
+    End Sub
+
 End Class
