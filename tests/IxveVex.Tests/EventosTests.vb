@@ -409,4 +409,15 @@ Public Class EventosTests
         Next
     End Sub
 
+    <Fact>
+    Public Sub TPConsulLiquidaciones_UnaTeclaConLetrasEnElCodigoNoFalla()
+        For Each tipo In {GetType(IxveVex.frmTPConsulFacturaBaseILiqui), GetType(IxveVex.frmTPConsulReciboLiqui)}
+            Using f = ConsultaLiquidaciones(tipo)
+                ' A code that is not a number drops the customer and reloads (a message box here).
+                Mensajes(Sub() Parte(f, "txtCod").Text = "12a")
+                Assert.Empty(Mensajes(Sub() Lanzar(Parte(f, "txtCod"), "KeyDown", New KeyEventArgs(Keys.B))))
+            End Using
+        Next
+    End Sub
+
 End Class
