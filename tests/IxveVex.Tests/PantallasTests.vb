@@ -627,4 +627,27 @@ Public Class PantallasTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub TPApliTarifaPlana_SiguienteSinClienteEmpiezaPorElPrimero()
+        Dim clientes As New DataTable
+        clientes.Columns.Add("CodAbonado", GetType(Integer))
+        clientes.Columns.Add("NombreAbonado", GetType(String))
+        clientes.Columns.Add("FechaInicio", GetType(Date))
+        clientes.Columns.Add("FechaFinal", GetType(Date))
+        clientes.Rows.Add(17, "Luis")
+        clientes.Rows.Add(7, "Ana")
+        For Each tipo In {GetType(IxveVex.frmTPApliTarifaPlanaFacturas), GetType(IxveVex.frmTPApliTarifaPlanaFacturasControl),
+                          GetType(IxveVex.frmTPApliTarifaPlanaSemanal)}
+            Using f As Form = Activator.CreateInstance(tipo)
+                Dim parte = Function(nombre As String) tipo.GetProperty(nombre, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)
+                Campo(f, "dtBuscar", clientes)
+                ' Each step reloads the invoices, which ends in a message box here (no database).
+                Mensajes(Sub() Lanzar(parte("Siguiente"), "Click", EventArgs.Empty))
+                Assert.Equal("17", parte("txtCod").Text)
+                Mensajes(Sub() Lanzar(parte("Siguiente"), "Click", EventArgs.Empty))
+                Assert.Equal("7", parte("txtCod").Text)
+            End Using
+        Next
+    End Sub
+
 End Class
