@@ -939,8 +939,8 @@ Public Class FacturaEGas
             XMLW.WriteString(totalimporteBruto.ToString("F").Replace(",", "."))
             XMLW.WriteEndElement()
 
-            Dim GapsAndDeeds As Boolean = False
-            If GapsAndDeeds Then
+            Dim GeneralDiscounts As Boolean = False
+            If GeneralDiscounts Then
                 XMLW.WriteStartElement("GeneralDiscounts")
                 XMLW.WriteStartElement("Discount")
                 XMLW.WriteStartElement("DiscountReason")
