@@ -71,8 +71,8 @@ Partial Public Class FacturaE
                         ' ImporteBruto 95.
                         If Datos.CoD.ToUpper <> "D" AndAlso Not IsDBNull(dtAux(0)("TextoDtoPotP" & potencia)) AndAlso dtAux(0)("TextoDtoPotP" & potencia) <> "" Then
                             dr("DtoText") = dtAux(0)("TextoDtoPotP" & potencia)
-                            dr("DtoImp") = Math.Abs(Double.Parse(CObj(IIf(dtAux(0)("ImporteDtoPotP" & potencia) Is DBNull.Value, 0, dtAux(0)("ImporteDtoPotP" & potencia)))))
-                            importeBrutoAcumulado = Double.Parse(CObj(dr("Total"))) - Double.Parse(CObj(dr("DtoImp")))
+                            dr("DtoImp") = Math.Abs(Double.Parse(IIf(dtAux(0)("ImporteDtoPotP" & potencia) Is DBNull.Value, 0, dtAux(0)("ImporteDtoPotP" & potencia))))
+                            importeBrutoAcumulado = Double.Parse(dr("Total")) - Double.Parse(dr("DtoImp"))
                             dr("ImporteBruto") = importeBrutoAcumulado
                         Else
                             dr("DtoText") = DBNull.Value
@@ -118,7 +118,7 @@ Partial Public Class FacturaE
                 ' The quantity is fixed at 1, so the price equals the summed amount of the six
                 ' periods.
                 potFact = 1
-                importeLinea = Convert.ToDouble(Decimal.Round(CDec(Double.Parse(CObj(IIf(dtAux(0)("ImportePotInfAñoP1") Is DBNull.Value, 0, dtAux(0)("ImportePotInfAñoP1")))) + Double.Parse(CObj(IIf(dtAux(0)("ImportePotInfAñoP2") Is DBNull.Value, 0, dtAux(0)("ImportePotInfAñoP2")))) + Double.Parse(CObj(IIf(dtAux(0)("ImportePotInfAñoP3") Is DBNull.Value, 0, dtAux(0)("ImportePotInfAñoP3")))) + Double.Parse(CObj(IIf(dtAux(0)("ImportePotInfAñoP4") Is DBNull.Value, 0, dtAux(0)("ImportePotInfAñoP4")))) + Double.Parse(CObj(IIf(dtAux(0)("ImportePotInfAñoP5") Is DBNull.Value, 0, dtAux(0)("ImportePotInfAñoP5")))) + Double.Parse(CObj(IIf(dtAux(0)("ImportePotInfAñoP6") Is DBNull.Value, 0, dtAux(0)("ImportePotInfAñoP6"))))), 6, MidpointRounding.AwayFromZero))
+                importeLinea = Convert.ToDouble(Decimal.Round(CDec(Double.Parse(IIf(dtAux(0)("ImportePotInfAñoP1") Is DBNull.Value, 0, dtAux(0)("ImportePotInfAñoP1"))) + Double.Parse(IIf(dtAux(0)("ImportePotInfAñoP2") Is DBNull.Value, 0, dtAux(0)("ImportePotInfAñoP2"))) + Double.Parse(IIf(dtAux(0)("ImportePotInfAñoP3") Is DBNull.Value, 0, dtAux(0)("ImportePotInfAñoP3"))) + Double.Parse(IIf(dtAux(0)("ImportePotInfAñoP4") Is DBNull.Value, 0, dtAux(0)("ImportePotInfAñoP4"))) + Double.Parse(IIf(dtAux(0)("ImportePotInfAñoP5") Is DBNull.Value, 0, dtAux(0)("ImportePotInfAñoP5"))) + Double.Parse(IIf(dtAux(0)("ImportePotInfAñoP6") Is DBNull.Value, 0, dtAux(0)("ImportePotInfAñoP6")))), 6, MidpointRounding.AwayFromZero))
                 precioPotenciaLinea = importeLinea / potFact
                 ' A surcharge that sums to zero produces no row even though its fields are
                 ' present.
@@ -141,7 +141,7 @@ Partial Public Class FacturaE
             'INTRODUCIMOS EN IMPORTE REGULADOR
             If Not IsDBNull(dtAux(0)("ImportePotInfAñoRegulaP1")) Or Not IsDBNull(dtAux(0)("ImportePotInfAñoRegulaP2")) Or Not IsDBNull(dtAux(0)("ImportePotInfAñoRegulaP3")) Or Not IsDBNull(dtAux(0)("ImportePotInfAñoRegulaP4")) Or Not IsDBNull(dtAux(0)("ImportePotInfAñoRegulaP5")) Or Not IsDBNull(dtAux(0)("ImportePotInfAñoRegulaP6")) Then
                 potFact = 1
-                importeLinea = Convert.ToDouble(Decimal.Round(CDec(Double.Parse(CObj(IIf(dtAux(0)("ImportePotInfAñoRegulaP1") Is DBNull.Value, 0, dtAux(0)("ImportePotInfAñoRegulaP1")))) + Double.Parse(CObj(IIf(dtAux(0)("ImportePotInfAñoRegulaP2") Is DBNull.Value, 0, dtAux(0)("ImportePotInfAñoRegulaP2")))) + Double.Parse(CObj(IIf(dtAux(0)("ImportePotInfAñoRegulaP3") Is DBNull.Value, 0, dtAux(0)("ImportePotInfAñoRegulaP3")))) + Double.Parse(CObj(IIf(dtAux(0)("ImportePotInfAñoRegulaP4") Is DBNull.Value, 0, dtAux(0)("ImportePotInfAñoRegulaP4")))) + Double.Parse(CObj(IIf(dtAux(0)("ImportePotInfAñoRegulaP5") Is DBNull.Value, 0, dtAux(0)("ImportePotInfAñoRegulaP5")))) + Double.Parse(CObj(IIf(dtAux(0)("ImportePotInfAñoRegulaP6") Is DBNull.Value, 0, dtAux(0)("ImportePotInfAñoRegulaP6"))))), 6, MidpointRounding.AwayFromZero))
+                importeLinea = Convert.ToDouble(Decimal.Round(CDec(Double.Parse(IIf(dtAux(0)("ImportePotInfAñoRegulaP1") Is DBNull.Value, 0, dtAux(0)("ImportePotInfAñoRegulaP1"))) + Double.Parse(IIf(dtAux(0)("ImportePotInfAñoRegulaP2") Is DBNull.Value, 0, dtAux(0)("ImportePotInfAñoRegulaP2"))) + Double.Parse(IIf(dtAux(0)("ImportePotInfAñoRegulaP3") Is DBNull.Value, 0, dtAux(0)("ImportePotInfAñoRegulaP3"))) + Double.Parse(IIf(dtAux(0)("ImportePotInfAñoRegulaP4") Is DBNull.Value, 0, dtAux(0)("ImportePotInfAñoRegulaP4"))) + Double.Parse(IIf(dtAux(0)("ImportePotInfAñoRegulaP5") Is DBNull.Value, 0, dtAux(0)("ImportePotInfAñoRegulaP5"))) + Double.Parse(IIf(dtAux(0)("ImportePotInfAñoRegulaP6") Is DBNull.Value, 0, dtAux(0)("ImportePotInfAñoRegulaP6")))), 6, MidpointRounding.AwayFromZero))
                 precioPotenciaLinea = importeLinea / potFact
                 If importeLinea <> 0 Then 'No generamos fila si el importe de la línea es 0
                     precioPotenciaLinea = Convert.ToDouble(Decimal.Round(CDec(precioPotenciaLinea), 6, MidpointRounding.AwayFromZero))
@@ -172,7 +172,7 @@ Partial Public Class FacturaE
                 For potencia = 1 To 6
                     If Not IsDBNull(dtAux(0)("TextoEnerAccesoP" & potencia)) Then
                         If dtAux(0)("TextoEnerAccesoP" & potencia) <> "" Then
-                            totalConsumo = Double.Parse(CObj(dtAux(0)("TotConsumoP" & potencia)))
+                            totalConsumo = Double.Parse(dtAux(0)("TotConsumoP" & potencia))
                             importeCalculo = Convert.ToDouble(Decimal.Round(CDec(Double.Parse(dtAux(0)("ImporteEnerAccesoP" & potencia))), 6, MidpointRounding.AwayFromZero))
                             precioLinea = importeCalculo / totalConsumo
                             If totalConsumo = 0 Then precioLinea = Double.Parse(dtAux(0)("PrecioEnerAccesoP" & potencia))
@@ -194,8 +194,8 @@ Partial Public Class FacturaE
                             ' still takes the discount branch and stores an empty DtoText.
                             If Datos.CoD.ToUpper <> "D" AndAlso Not IsDBNull(dtAux(0)("TextoDtoEnerP" & potencia)) Then
                                 dr("DtoText") = dtAux(0)("TextoDtoEnerP" & potencia)
-                                dr("DtoImp") = Math.Abs(Double.Parse(CObj(IIf(dtAux(0)("ImporteDtoEnerP" & potencia) Is DBNull.Value, 0, dtAux(0)("ImporteDtoEnerP" & potencia)))))
-                                importeBrutoAcumulado = Double.Parse(CObj(dr("Total"))) - Double.Parse(CObj(dr("DtoImp")))
+                                dr("DtoImp") = Math.Abs(Double.Parse(IIf(dtAux(0)("ImporteDtoEnerP" & potencia) Is DBNull.Value, 0, dtAux(0)("ImporteDtoEnerP" & potencia))))
+                                importeBrutoAcumulado = Double.Parse(dr("Total")) - Double.Parse(dr("DtoImp"))
                                 dr("ImporteBruto") = importeBrutoAcumulado
                             Else
                                 dr("DtoText") = DBNull.Value
@@ -231,10 +231,10 @@ Partial Public Class FacturaE
                             ' With discriminator "3" only three periods are printed, and each one
                             ' merges period n with period n+3. For example, TotConsumoP1 120 and
                             ' TotConsumoP4 30 give a quantity of 150.
-                            totalConsumo = Double.Parse(CObj(dtAux(0)("TotConsumoP" & potencia) + dtAux(0)("TotConsumoP" & potencia + 3)))
+                            totalConsumo = Double.Parse(dtAux(0)("TotConsumoP" & potencia) + dtAux(0)("TotConsumoP" & potencia + 3))
                             ' In this three-period branch the amount is used unrounded, while the
                             ' six-period branch rounds it to six places first.
-                            importeLinea = Double.Parse(CObj(dtAux(0)("ImporteEnerP" & potencia)))
+                            importeLinea = Double.Parse(dtAux(0)("ImporteEnerP" & potencia))
                             precioLinea = importeLinea / totalConsumo
                             If totalConsumo = 0 Then precioLinea = Double.Parse(dtAux(0)("PrecioEnerP" & potencia))
                             precioLinea = Convert.ToDouble(Decimal.Round(CDec(precioLinea), 6, MidpointRounding.AwayFromZero))
@@ -254,8 +254,8 @@ Partial Public Class FacturaE
                             dr("Total") = importeLinea
                             If Datos.CoD.ToUpper <> "D" AndAlso Not IsDBNull(dtAux(0)("TextoDtoEnerP" & potencia)) AndAlso dtAux(0)("TextoDtoEnerP" & potencia) <> "" Then
                                 dr("DtoText") = dtAux(0)("TextoDtoEnerP" & potencia)
-                                dr("DtoImp") = Math.Abs(Double.Parse(CObj(IIf(dtAux(0)("ImporteDtoEnerP" & potencia) Is DBNull.Value, 0, dtAux(0)("ImporteDtoEnerP" & potencia)))))
-                                importeBrutoAcumulado = Double.Parse(CObj(dr("Total"))) - Double.Parse(CObj(dr("DtoImp")))
+                                dr("DtoImp") = Math.Abs(Double.Parse(IIf(dtAux(0)("ImporteDtoEnerP" & potencia) Is DBNull.Value, 0, dtAux(0)("ImporteDtoEnerP" & potencia))))
+                                importeBrutoAcumulado = Double.Parse(dr("Total")) - Double.Parse(dr("DtoImp"))
                                 dr("ImporteBruto") = importeBrutoAcumulado
                             Else
                                 dr("DtoText") = DBNull.Value
@@ -272,8 +272,8 @@ Partial Public Class FacturaE
                 For potencia = 1 To 3
                     If Not IsDBNull(dtAux(0)("TextoCargoEnerP" & potencia)) Then
                         If dtAux(0)("TextoCargoEnerP" & potencia) <> "" Then
-                            totalConsumo = Double.Parse(CObj(dtAux(0)("TotConsumoP" & potencia) + dtAux(0)("TotConsumoP" & potencia + 3)))
-                            importeLinea = Double.Parse(CObj(dtAux(0)("ImporteCargoEnerP" & potencia)))
+                            totalConsumo = Double.Parse(dtAux(0)("TotConsumoP" & potencia) + dtAux(0)("TotConsumoP" & potencia + 3))
+                            importeLinea = Double.Parse(dtAux(0)("ImporteCargoEnerP" & potencia))
                             precioLinea = importeLinea / totalConsumo
                             If totalConsumo = 0 Then precioLinea = Double.Parse(dtAux(0)("PrecioCargoEnerP" & potencia))
                             precioLinea = Convert.ToDouble(Decimal.Round(CDec(precioLinea), 6, MidpointRounding.AwayFromZero))
@@ -300,7 +300,7 @@ Partial Public Class FacturaE
                 For potencia = 1 To 6
                     If Not IsDBNull(dtAux(0)("TextoEnerP" & potencia)) Then
                         If dtAux(0)("TextoEnerP" & potencia) <> "" Then
-                            totalConsumo = Double.Parse(CObj(dtAux(0)("TotConsumoP" & potencia)))
+                            totalConsumo = Double.Parse(dtAux(0)("TotConsumoP" & potencia))
                             importeCalculo = Convert.ToDouble(Decimal.Round(CDec(Double.Parse(dtAux(0)("ImporteEnerP" & potencia))), 6, MidpointRounding.AwayFromZero))
 
                             precioLinea = importeCalculo / totalConsumo
@@ -321,8 +321,8 @@ Partial Public Class FacturaE
                             dr("Total") = importeCalculo
                             If Datos.CoD.ToUpper <> "D" AndAlso Not IsDBNull(dtAux(0)("TextoDtoEnerP" & potencia)) AndAlso dtAux(0)("TextoDtoEnerP" & potencia) <> "" Then
                                 dr("DtoText") = dtAux(0)("TextoDtoEnerP" & potencia)
-                                dr("DtoImp") = Math.Abs(Double.Parse(CObj(IIf(dtAux(0)("ImporteDtoEnerP" & potencia) Is DBNull.Value, 0, dtAux(0)("ImporteDtoEnerP" & potencia)))))
-                                importeBrutoAcumulado = Double.Parse(CObj(dr("Total"))) - Double.Parse(CObj(dr("DtoImp")))
+                                dr("DtoImp") = Math.Abs(Double.Parse(IIf(dtAux(0)("ImporteDtoEnerP" & potencia) Is DBNull.Value, 0, dtAux(0)("ImporteDtoEnerP" & potencia))))
+                                importeBrutoAcumulado = Double.Parse(dr("Total")) - Double.Parse(dr("DtoImp"))
                                 dr("ImporteBruto") = importeBrutoAcumulado
                             Else
                                 dr("DtoText") = DBNull.Value
@@ -339,7 +339,7 @@ Partial Public Class FacturaE
                 For potencia = 1 To 6
                     If Not IsDBNull(dtAux(0)("TextoCargoEnerP" & potencia)) Then
                         If dtAux(0)("TextoCargoEnerP" & potencia) <> "" Then
-                            totalConsumo = Double.Parse(CObj(dtAux(0)("TotConsumoP" & potencia)))
+                            totalConsumo = Double.Parse(dtAux(0)("TotConsumoP" & potencia))
                             importeLinea = Convert.ToDouble(Decimal.Round(CDec(Double.Parse(dtAux(0)("ImporteCargoEnerP" & potencia))), 6, MidpointRounding.AwayFromZero))
                             precioLinea = importeLinea / totalConsumo
                             If totalConsumo = 0 Then precioLinea = Double.Parse(dtAux(0)("PrecioCargoEnerP" & potencia))
