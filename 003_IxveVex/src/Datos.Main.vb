@@ -425,8 +425,8 @@ Partial Module Datos
                 Dim temp() As String = Strings.Split(param(4), ";")
                 Reclamacion = CLng(temp(0))
                 ClienteReclamacion = CLng(temp(1))
-                NombreClienteReclamacion = CStr(temp(2))
-                FechaReclamacion = CStr(temp(3))
+                NombreClienteReclamacion = temp(2)
+                FechaReclamacion = temp(3)
                 bgReclamacion = New BackgroundWorker
                 bgReclamacion.RunWorkerAsync()
             Case Is = 100
