@@ -1592,7 +1592,7 @@ Public Class FacturaEGas
 
             If dtDist.Rows.Count <> 0 Then
                 XMLW.WriteStartElement("Distribuidora")
-                Dim nombreDistribuidora As String = CStr(dtDist(0)("Nombre").ToString)
+                Dim nombreDistribuidora As String = dtDist(0)("Nombre").ToString
                 ' The distributor name is cut to 30 characters and the tariff name to 10, e.g. a
                 ' 14-character tariff name keeps its first 10.
                 If nombreDistribuidora.Length > 30 Then
@@ -1604,7 +1604,7 @@ Public Class FacturaEGas
 
             XMLW.WriteStartElement("Tarifa")
             XMLW.WriteStartElement("CodigoTarifa")
-            Dim nombretarifa As String = CStr(dtFact(0)("NombreTarifa").ToString)
+            Dim nombretarifa As String = dtFact(0)("NombreTarifa").ToString
             If nombretarifa.Length > 10 Then
                 nombretarifa = nombretarifa.Substring(0, 10)
             End If
