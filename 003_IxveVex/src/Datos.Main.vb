@@ -351,10 +351,9 @@ Partial Module Datos
                 Dim ada As New SqlDataAdapter(cmd)
                 ada.Fill(dt)
                 For Each row In dt.Rows
-                    ' Declaring the row as Object makes Y("Cliente") resolve through late binding
-                    ' to the DataRow default indexer.
-                    Dim Y As Object = row
-                    Dim kk As New DatosF5D(Y("Cliente"), Y("FechaFactura"), Y("NumeroFactura"), Y("Comercializadora"))
+                    ' row is an Object here, so row("Cliente") resolves through late binding to the
+                    ' DataRow default indexer.
+                    Dim kk As New DatosF5D(row("Cliente"), row("FechaFactura"), row("NumeroFactura"), row("Comercializadora"))
                     listadoClientes.Add(kk)
                 Next
                 activo = True
@@ -533,9 +532,8 @@ Partial Module Datos
                     CMDAseme.Parameters.Add("@Mensaje", SqlDbType.NVarChar).Value = ""
                     CMDAseme.Parameters.Add("@RespuestaGuid", SqlDbType.NVarChar).Value = RESPUESTAS.guid
                     CMDAseme.Parameters.Add("@RespuestaTime", SqlDbType.NVarChar).Value = RESPUESTAS.timestamp
-                    ' State 1 is ConnectionState.Open. The connection is opened only if it is not
-                    ' already open.
-                    If db.State <> 1 Then db.Open()
+                    ' The connection is opened only if it is not already open.
+                    If db.State <> ConnectionState.Open Then db.Open()
 
                     CMDAseme.ExecuteNonQuery()
                 End If
@@ -579,7 +577,7 @@ Partial Module Datos
 
                 TextoHuellaVeriFactu = temp(0)
 
-                If Not db.State = 1 Then db.Open()
+                If Not db.State = ConnectionState.Open Then db.Open()
 
                 ' Convertir la cadena en bytes usando UTF-8
                 Dim inputBytes As Byte() = System.Text.Encoding.UTF8.GetBytes(TextoHuellaVeriFactu)
@@ -591,7 +589,7 @@ Partial Module Datos
                 Dim CMDAseme As New SqlCommand("update empresa set hast=@hast where codigoempresa=@codigoempresa", db)
                 CMDAseme.Parameters.Add("@hast", SqlDbType.NVarChar).Value = hashCadena
                 CMDAseme.Parameters.Add("@codigoempresa", SqlDbType.Int).Value = CodigoEmpresa
-                If Not db.State = 1 Then db.Open()
+                If Not db.State = ConnectionState.Open Then db.Open()
 
                 CMDAseme.ExecuteNonQuery()
 
