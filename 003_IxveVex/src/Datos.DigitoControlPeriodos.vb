@@ -15,7 +15,6 @@ Partial Module Datos
 
         On Error GoTo Error1
 
-        Dim aux As String = ""
         Dim totl As String
 
         Dim contador As Int16
@@ -79,8 +78,7 @@ Partial Module Datos
         Else
             CtlEntOfi = Str(11 - (resultado Mod 11)).Trim
         End If
-        aux = totl & CtlEntOfi
-        Return aux
+        Return totl & CtlEntOfi
 ' This point is reached only through On Error, because the normal path returns earlier.
 Error1:
         MessageBox.Show(Err.Description, "Welnerio")
