@@ -207,7 +207,6 @@ Public Class FacturaML
         On Error GoTo L52
 
         Dim s1 As String
-        Dim s2 As String = ""
         Dim s3 As String
         Dim DH As String
         Dim Inst As String
@@ -332,8 +331,6 @@ Public Class FacturaML
 
         s3 = Inst & s1 & DH & NivelTensionC & Tarifa & Tarifa2 & Modelo
         ObtenerAgregacionREE = s3
-        s2 = s3
-        ObtenerAgregacionREE = s2
         Return ObtenerAgregacionREE
 
 L52:    MessageBox.Show(Err.Description, "Welnerio")
