@@ -940,7 +940,7 @@ L0:
     End Sub
     ''' <summary>
     ''' Uploads the two request CSVs by showing frmFTP twice for each file, first with TipoOperacion
-    ''' 2 and then with 1. No arguments are passed to frmFTP. Only the globals set just before each
+    ''' Borrar and then with Subir. No arguments are passed to frmFTP. Only the globals set just before each
     ''' ShowDialog change between the calls, so each assignment must come before its call.
     ''' </summary>
     Private Sub SubirCSV(ByVal ServidorFtp As String)
@@ -952,22 +952,22 @@ L0:
 
             RutaRemota = "/actualizardatos/ficheros/" & Dir(RutaCSVStep)
             RutaLocal = RutaCSVStep
-            ' SubirCSV leaves the shared globals changed. TipoOperacion ends as 1, UrlFTP holds
+            ' SubirCSV leaves the shared globals changed. TipoOperacion ends as Subir, UrlFTP holds
             ' the SFTP server address, and RutaRemota and RutaLocal point at the last CSV.
             ' Anything that reads them after this call sees these values, not the ones the batch
             ' started with.
-            TipoOperacion = 2
+            TipoOperacion = TiposOperacion.Borrar
             UrlFTP = ServidorFtp
             Dim Pdf As String = ""
             frmFTP.ShowDialog()
-            TipoOperacion = 1
+            TipoOperacion = TiposOperacion.Subir
             frmFTP.ShowDialog()
 
             RutaRemota = "/actualizardatos/ficheros/" & Dir(RutaCSV)
             RutaLocal = RutaCSV
-            TipoOperacion = 2
+            TipoOperacion = TiposOperacion.Borrar
             frmFTP.ShowDialog()
-            TipoOperacion = 1
+            TipoOperacion = TiposOperacion.Subir
             frmFTP.ShowDialog()
 
 
