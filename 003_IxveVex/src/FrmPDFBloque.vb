@@ -150,14 +150,13 @@ Public Class FrmPDFBloque
                         .UserName = UsuarioFTP
                         .Password = PasswordFTP
                     End With
-                    Dim SessionOptions As WinSCP.SessionOptions = Opt
 
 
                     sesionSFTP = New Session()
                     ' Each WinSCP operation may run for up to ten minutes before it is abandoned.
                     sesionSFTP.Timeout = New TimeSpan(0, 10, 0)
                     sesionSFTP.DisableVersionCheck = True
-                    sesionSFTP.Open(SessionOptions)
+                    sesionSFTP.Open(Opt)
                     Dim RutaLocal As String
                     Dim RutaPdf As String
 
@@ -345,11 +344,10 @@ Public Class FrmPDFBloque
                 Else
                     UrlFTP = ""
                 End If
-                Dim Path As String = UrlFTP
                 Dim Request As System.Net.HttpWebRequest
                 'Pasar control a PHP
                 Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Tls12
-                Request = HttpWebRequest.Create(Path)
+                Request = HttpWebRequest.Create(UrlFTP)
                 ' The timeout is in milliseconds, so 80,000,000 ms is about 22 hours. GetResponse
                 ' blocks this worker until the script answers. An error status throws and ends in
                 ' the Catch below.
@@ -395,13 +393,12 @@ Public Class FrmPDFBloque
                 .UserName = UsuarioFTP
                 .Password = PasswordFTP
             End With
-            Dim SessionOptions As WinSCP.SessionOptions = Opt
 
 
             sesionSFTP = New Session()
 
             sesionSFTP.DisableVersionCheck = True
-            sesionSFTP.Open(SessionOptions)
+            sesionSFTP.Open(Opt)
 
             recibirFichero(UrlFTP, RutaRemota, RutaLocal, UsuarioFTP, PasswordFTP, 0, RutaCopias)
             sesionSFTP.Dispose()
@@ -422,11 +419,9 @@ Public Class FrmPDFBloque
 
         Try
 
-            Dim remotePath As String = rutaRemota
-            Dim localPath As String = rutaLocal
             Dim resultadoTransf As TransferOperationResult
 
-            resultadoTransf = sesionSFTP.GetFiles(remotePath, localPath)
+            resultadoTransf = sesionSFTP.GetFiles(rutaRemota, rutaLocal)
 
             resultado = resultadoTransf.IsSuccess
             If resultado Then
@@ -448,14 +443,12 @@ Public Class FrmPDFBloque
 
         Try
 
-            Dim remotePath As String = rutaRemota
-            Dim localPath As String = rutaLocal
             Dim resultadoTransf As TransferOperationResult
 
 
-            ' When remotePath does not end in a slash, WinSCP uses its last part as the target
+            ' When rutaRemota does not end in a slash, WinSCP uses its last part as the target
             ' file name, which is how the GUID name is applied.
-            resultadoTransf = sesionSFTP.PutFiles(localPath, remotePath)
+            resultadoTransf = sesionSFTP.PutFiles(rutaLocal, rutaRemota)
 
             'devolvemos el resultado de la subida
             resultado = resultadoTransf.IsSuccess
@@ -530,13 +523,12 @@ Public Class FrmPDFBloque
                 .UserName = UsuarioFTP
                 .Password = PasswordFTP
             End With
-            Dim SessionOptions As WinSCP.SessionOptions = Opt
 
 
             sesionSFTP = New Session()
 
             sesionSFTP.DisableVersionCheck = True
-            sesionSFTP.Open(SessionOptions)
+            sesionSFTP.Open(Opt)
 
             EliminarFichero(UrlFTP, RutaRemota, RutaLocal, UsuarioFTP, PasswordFTP, 0)
             sesionSFTP.Dispose()
@@ -551,9 +543,7 @@ Public Class FrmPDFBloque
 
         Try
 
-            Dim remotePath As String = rutaRemota
-
-            resultado = sesionSFTP.RemoveFiles(remotePath).IsSuccess
+            resultado = sesionSFTP.RemoveFiles(rutaRemota).IsSuccess
         Catch ex As Exception
             resultado = False
         End Try
@@ -749,9 +739,7 @@ Public Class FrmPDFBloque
             ' The log is overwritten on each run. It holds one line per failed statement, so one
             ' invoice can appear several times.
             Dim nficherolog As New StreamWriter(AppPath(True) & "logExportacionPDF.txt")
-            Dim Linea As String = ContError
-
-            nficherolog.WriteLine(Linea)
+            nficherolog.WriteLine(ContError)
             nficherolog.Flush()
             nficherolog.Close()
             MessageBox.Show("Se produjo algún error durante el proceso, puede consultar el log en: " & AppPath(True) & "logExportacionPDF.txt" & "", "Welnerio")
@@ -918,9 +906,7 @@ L0:
         BorrarVista("impfacturas")
         If ConErrores = True Then
             Dim nficherolog As New StreamWriter(AppPath(True) & "logExportacionPDF.txt")
-            Dim Linea As String = ContError
-
-            nficherolog.WriteLine(Linea)
+            nficherolog.WriteLine(ContError)
             nficherolog.Flush()
             nficherolog.Close()
             MessageBox.Show("Se produjo algún error durante el proceso, puede consultar el log en: " & AppPath(True) & "logExportacionPDF.txt" & "", "Welnerio")
