@@ -477,9 +477,7 @@ Partial Public Class FacturasXmlTD
             ' Any exception that reaches here stops the whole batch. Files after the failing one
             ' are not processed, the total is not shown and the grid is not reloaded. Rows already
             ' inserted stay, because no transaction wraps the loop.
-            Dim TuError As Exception
-            TuError = ex
-            MessageBox.Show(TuError.Message, "Welnerio")
+            MessageBox.Show(ex.Message, "Welnerio")
         End Try
     End Sub
 
