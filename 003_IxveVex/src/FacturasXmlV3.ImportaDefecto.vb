@@ -30,13 +30,12 @@ Partial Public Class FacturasXmlV3
 
             Datos.conectar()
 
-            Dim carpeta As String = carpetaXML
             Dim listado As New ListBox
             listado.Items.Clear()
 
 
             ' Only files directly in the folder are read; subfolders are ignored.
-            For Each foundFile As String In My.Computer.FileSystem.GetFiles(carpeta, Microsoft.VisualBasic.FileIO.SearchOption.SearchTopLevelOnly, "*.xml")
+            For Each foundFile As String In My.Computer.FileSystem.GetFiles(carpetaXML, Microsoft.VisualBasic.FileIO.SearchOption.SearchTopLevelOnly, "*.xml")
                 listado.Items.Add(foundFile)
             Next
 
@@ -129,14 +128,14 @@ Partial Public Class FacturasXmlV3
 
                         If ya Is Nothing Then
 
-                            Dim esDepuracion As Boolean
+                            Dim EsOtros As Boolean
 
                             If Mensaje.Facturas.FacturaATR IsNot Nothing Then
-                                esDepuracion = False
+                                EsOtros = False
                                 MotivoFact = Mensaje.Facturas.FacturaATR(0).DatosGeneralesFacturaATR.DatosGeneralesFactura.MotivoFacturacion
                                 fechaFactura = Mensaje.Facturas.FacturaATR(0).DatosGeneralesFacturaATR.DatosGeneralesFactura.FechaFactura
                             Else
-                                esDepuracion = True
+                                EsOtros = True
                                 MotivoFact = Mensaje.Facturas.OtrasFacturas(0).DatosGeneralesOtrasFacturas.DatosGeneralesFactura.MotivoFacturacion
                                 fechaFactura = Mensaje.Facturas.OtrasFacturas(0).DatosGeneralesOtrasFacturas.DatosGeneralesFactura.FechaFactura
                             End If
