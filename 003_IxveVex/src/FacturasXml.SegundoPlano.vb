@@ -105,28 +105,28 @@ Err_:
         Dim dt As New DataTable
         da.Fill(dt)
 
-        Dim ndoNavegacion As DataRow
-        ndoNavegacion = dt.NewRow()
-        ndoNavegacion("Empresa") = CodigoEmpresa
-        ndoNavegacion("codabonado") = dtDatos(0)("CodAbonado")
+        Dim filaLectura As DataRow
+        filaLectura = dt.NewRow()
+        filaLectura("Empresa") = CodigoEmpresa
+        filaLectura("codabonado") = dtDatos(0)("CodAbonado")
         If dtDatos(0)("FechaLecturaAnt") IsNot Nothing Then
-            ndoNavegacion("FechaLectura") = dtDatos(0)("FechaLecturaAnt")
+            filaLectura("FechaLectura") = dtDatos(0)("FechaLecturaAnt")
         End If
 
         ' All six periods start at 0, so a period with no previous reading is stored as 0.
         ' Maximeter values are never copied from dtDatos and always stay 0.
         For j As Long = 1 To 6
-            ndoNavegacion("ActivaP" & j) = 0
-            ndoNavegacion("ReactivaP" & j) = 0
-            ndoNavegacion("MaximetroP" & j) = 0
+            filaLectura("ActivaP" & j) = 0
+            filaLectura("ReactivaP" & j) = 0
+            filaLectura("MaximetroP" & j) = 0
         Next
 
         For j As Long = 1 To 6
-            If dtDatos(0)("P" & j & "ActivaAnterior") IsNot Nothing Then ndoNavegacion("ActivaP" & j) = dtDatos(0)("P" & j & "ActivaAnterior")
-            If dtDatos(0)("P" & j & "ReactivaAnterior") IsNot Nothing Then ndoNavegacion("ReactivaP" & j) = dtDatos(0)("P" & j & "ReactivaAnterior")
+            If dtDatos(0)("P" & j & "ActivaAnterior") IsNot Nothing Then filaLectura("ActivaP" & j) = dtDatos(0)("P" & j & "ActivaAnterior")
+            If dtDatos(0)("P" & j & "ReactivaAnterior") IsNot Nothing Then filaLectura("ReactivaP" & j) = dtDatos(0)("P" & j & "ReactivaAnterior")
         Next
 
-        dt.Rows.Add(ndoNavegacion)
+        dt.Rows.Add(filaLectura)
         da.Update(dt)
 
         Exit Sub
