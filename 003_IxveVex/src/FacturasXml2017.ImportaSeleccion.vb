@@ -77,18 +77,17 @@ Partial Public Class FacturasXml2017
                     If insertaBD = True Then
                         Dim tipoFactura As New Facturacion2017.MotivoFacturacion
                         fileName = fi.Name
-                        Dim fechaFact As String
+                        Dim NumeroFacturaNuevo As String
                         ' Only the first FacturaATR or OtrasFacturas element is read. When
                         ' FacturaATR is Nothing, OtrasFacturas is assumed to have at least one
-                        ' element. fechaFact holds CodigoFiscalFactura, which is stored and
+                        ' element. NumeroFacturaNuevo holds CodigoFiscalFactura, which is stored and
                         ' compared as NumFactura.
                         If objetoDeserializado.Facturas.FacturaATR IsNot Nothing Then
-                            fechaFact = objetoDeserializado.Facturas.FacturaATR(0).DatosGeneralesFacturaATR.DatosGeneralesFactura.CodigoFiscalFactura
+                            NumeroFacturaNuevo = objetoDeserializado.Facturas.FacturaATR(0).DatosGeneralesFacturaATR.DatosGeneralesFactura.CodigoFiscalFactura
                         Else
-                            fechaFact = objetoDeserializado.Facturas.OtrasFacturas(0).DatosGeneralesOtrasFacturas.DatosGeneralesFactura.CodigoFiscalFactura
+                            NumeroFacturaNuevo = objetoDeserializado.Facturas.OtrasFacturas(0).DatosGeneralesOtrasFacturas.DatosGeneralesFactura.CodigoFiscalFactura
                         End If
                         Dim CodEmisoraNuevo = objetoDeserializado.Cabecera.CodigoREEEmpresaEmisora
-                        Dim NumeroFacturaNuevo = fechaFact
                         cups = objetoDeserializado.Cabecera.CUPS
                         Dim selectContratoFactura As New SqlCommand("Select * from FacturasXML where Empresa=@empresa and NumFactura = @numFac and codEmisora=@codEmisora", db)
                         selectContratoFactura.Parameters.Add("@numFac", SqlDbType.NVarChar).Value = NumeroFacturaNuevo
