@@ -26,13 +26,12 @@ Partial Public Class FacturasXml
 
             Datos.conectar()
 
-            Dim carpeta As String = carpetaXML
             Dim listaArchivos As New ListBox
 
             listaArchivos.Items.Clear()
 
             For Each foundFile As String In My.Computer.FileSystem.GetFiles(
-                carpeta, Microsoft.VisualBasic.FileIO.SearchOption.SearchTopLevelOnly, "*.xml")
+                carpetaXML, Microsoft.VisualBasic.FileIO.SearchOption.SearchTopLevelOnly, "*.xml")
 
                 listaArchivos.Items.Add(foundFile)
             Next

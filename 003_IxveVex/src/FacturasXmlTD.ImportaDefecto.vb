@@ -22,11 +22,10 @@ Partial Public Class FacturasXmlTD
             erroresImportacion = False
             Datos.conectar()
 
-            Dim Fichero As String = carpetaXML
             Dim ficheros As ListBox
             ficheros = New ListBox
             ficheros.Items.Clear()
-            For Each foundFile As String In My.Computer.FileSystem.GetFiles(Fichero, FileIO.SearchOption.SearchTopLevelOnly, "*.xml")
+            For Each foundFile As String In My.Computer.FileSystem.GetFiles(carpetaXML, FileIO.SearchOption.SearchTopLevelOnly, "*.xml")
                 ficheros.Items.Add(foundFile)
             Next
             Dim NumDesdeXML As Integer

@@ -131,14 +131,13 @@ Partial Public Class FacturasXml_2017_GAS
             Datos.conectar()
 
 
-            Dim RutaOrigen As String = carpetaXML
 
             ' The ListBox is used only as a list of paths and is never shown.
             Dim Listado As New ListBox
             Listado.Items.Clear()
 
             For Each foundFile As String In My.Computer.FileSystem.GetFiles _
-                (RutaOrigen, FileIO.SearchOption.SearchTopLevelOnly, "*.xml")
+                (carpetaXML, FileIO.SearchOption.SearchTopLevelOnly, "*.xml")
                 Listado.Items.Add(foundFile)
             Next
 

@@ -117,11 +117,10 @@ Partial Public Class FacturasXml_GAS
         Try
             conectar()
 
-            Dim NombreDirectorio As String = carpetaXML
             Dim ficheros As New ListBox
 
             ficheros.Items.Clear()
-            For Each foundFile As String In My.Computer.FileSystem.GetFiles(NombreDirectorio, FileIO.SearchOption.SearchTopLevelOnly, "*.xml")
+            For Each foundFile As String In My.Computer.FileSystem.GetFiles(carpetaXML, FileIO.SearchOption.SearchTopLevelOnly, "*.xml")
                 ficheros.Items.Add(foundFile)
             Next
 
