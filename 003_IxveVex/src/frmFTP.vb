@@ -238,9 +238,9 @@ Public Class frmFTP
             ' Any value other than 0 to 3 does nothing, and the window just closes.
             If Datos.TipoOperacion = 0 Then
                 DescargarFicheros()
-            ElseIf Datos.TipoOperacion = 1 Then
+            ElseIf Datos.TipoOperacion = TiposOperacion.Subir Then
                 SubirFicheros()
-            ElseIf Datos.TipoOperacion = 2 Then
+            ElseIf Datos.TipoOperacion = TiposOperacion.Borrar Then
                 SesionEliminar()
             ElseIf Datos.TipoOperacion = 3 Then
                 SubirFicherosCodif()
