@@ -194,10 +194,9 @@ Public Class frmFTP
 
         Try
 
-            Dim remoto As String = rutaRemota
             Dim destino As String = rutaRemota.Substring(0, rutaRemota.LastIndexOf("/"c) + 1) & "tratados/"
 
-            sesionSFTP.MoveFile(remoto, destino)
+            sesionSFTP.MoveFile(rutaRemota, destino)
             resultado = True
 
         Catch ex As Exception
@@ -214,11 +213,9 @@ Public Class frmFTP
 
         Try
 
-            Dim remoto As String = rutaRemota
-            Dim local As String = rutaLocal
             ' Upload files
             Dim uploadResult As TransferOperationResult =
-            sesionSFTP.PutFiles(local, remoto, False, Nothing)
+            sesionSFTP.PutFiles(rutaLocal, rutaRemota, False, Nothing)
 
             resultado = uploadResult.IsSuccess
             If Not resultado Then
@@ -295,9 +292,8 @@ Public Class frmFTP
         Dim resultado As Boolean = False
 
         Try
-            Dim remoto As String = rutaRemota
             ' rutaRemota may be a file mask, and every remote file that matches it is removed.
-            Dim removeResult As RemovalOperationResult = sesionSFTP.RemoveFiles(remoto)
+            Dim removeResult As RemovalOperationResult = sesionSFTP.RemoveFiles(rutaRemota)
             resultado = removeResult.IsSuccess
 
         Catch ex As Exception
