@@ -103,14 +103,12 @@ Public Class frmFTPBloque
 
                 If Url <> "" Then
                     Dim request As System.Net.HttpWebRequest
-                    Dim textoURL As String
-                    textoURL = Url
 
                     ' This setting is process-wide and affects every later web request.
                     System.Net.ServicePointManager.SecurityProtocol =
                    System.Net.SecurityProtocolType.Tls12
 
-                    request = DirectCast(System.Net.WebRequest.Create(textoURL), System.Net.HttpWebRequest)
+                    request = DirectCast(System.Net.WebRequest.Create(Url), System.Net.HttpWebRequest)
                     ' Milliseconds: 80,000,000 ms is about 22.2 hours.
                     request.Timeout = 80000000
                     ' The call only triggers the script; the response content is not read.
@@ -176,9 +174,7 @@ Public Class frmFTPBloque
         recibirFichero = False
         Try
 
-            Dim remotePath As String = rutaRemota
-            Dim localPath As String = rutaLocal
-            Dim resultadoDescarga As WinSCP.TransferOperationResult = sesionSFTP.GetFiles(remotePath, localPath)
+            Dim resultadoDescarga As WinSCP.TransferOperationResult = sesionSFTP.GetFiles(rutaRemota, rutaLocal)
             recibirFichero = resultadoDescarga.IsSuccess
 
             If recibirFichero Then
@@ -196,10 +192,8 @@ Public Class frmFTPBloque
         enviarFichero = False
         Try
 
-            Dim remotePath As String = rutaRemota
-            Dim localPath As String = rutaLocal
             ' A failed transfer or an exception shows a message.
-            Dim resultadoSubida As WinSCP.TransferOperationResult = sesionSFTP.PutFiles(localPath, remotePath)
+            Dim resultadoSubida As WinSCP.TransferOperationResult = sesionSFTP.PutFiles(rutaLocal, rutaRemota)
 
             enviarFichero = resultadoSubida.IsSuccess
 
@@ -266,10 +260,8 @@ Public Class frmFTPBloque
 
         Dim Resultado As Boolean
         Try
-            Dim remotePath As String = rutaRemota
-
             ' Any exception shows a message and returns False.
-            Resultado = sesionSFTP.RemoveFiles(remotePath).IsSuccess
+            Resultado = sesionSFTP.RemoveFiles(rutaRemota).IsSuccess
 
 
         Catch ex As Exception
