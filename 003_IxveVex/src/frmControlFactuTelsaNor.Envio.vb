@@ -230,8 +230,7 @@ L0:
         ' The StreamWriter constructor overwrites logEnvio.txt on each run, so the file only holds
         ' the last batch.
         Dim logEnvio As StreamWriter = New IO.StreamWriter(AppPath(True) & "logEnvio.txt")
-        Dim CadenaEscritura As String = strError
-        logEnvio.WriteLine(CadenaEscritura)
+        logEnvio.WriteLine(strError)
         logEnvio.Flush()
 
         MostrarDatos()

@@ -462,8 +462,7 @@ DatosError:
 
                 ' The StreamWriter overwrites the log, so it holds only this run's errors.
                 Dim oArchivo As StreamWriter = New StreamWriter(AppPath(1) & "logExportacionPDF.txt")
-                Dim LinEsc As String = strError
-                oArchivo.WriteLine(LinEsc)
+                oArchivo.WriteLine(strError)
                 oArchivo.Flush()
                 oArchivo.Close()
                 MessageBox.Show("Se produjo algún error durante el proceso, puede consultar el log en: " & AppPath(1) & "logExportacionPDF.txt" & "", "Welnerio")

@@ -529,9 +529,8 @@ Partial Public Class frmControlFactuWeb
         ' and it is then opened with the default program for .txt files.
         If ErrorGeneral = True Then
             Dim FicheroLog As New StreamWriter(AppPath(True) & "logExportacionPDF.txt")
-            Dim Texto As String = CadenaError
 
-            FicheroLog.WriteLine(Texto)
+            FicheroLog.WriteLine(CadenaError)
 
 
             FicheroLog.Flush()

@@ -460,8 +460,7 @@ Partial Public Class frmControlFactuWeb
             ' This StreamWriter constructor overwrites the file, so the log only holds this run's
             ' errors, one line per error with client, invoice and message.
             Dim sw As StreamWriter = New StreamWriter(AppPath(True) & "logExportacionPDF.txt")
-            Dim rr As String = DetErrores
-            sw.WriteLine(rr)
+            sw.WriteLine(DetErrores)
             sw.Flush()
             sw.Close()
             MessageBox.Show("Se produjo algún error durante el proceso, puede consultar el log en: " & AppPath(True) & "logExportacionPDF.txt" & "", "Welnerio")

@@ -400,9 +400,8 @@ Partial Public Class frmControlFactuWeb
         ' This constructor overwrites the file, so it holds only this run's log. It is written
         ' even when every row succeeded.
         Dim historico As New System.IO.StreamWriter(Datos.AppPath(True) & "logEnvio.txt")
-        Dim Texto As String = Log
 
-        historico.WriteLine(Texto)
+        historico.WriteLine(Log)
         historico.Flush()
 
         MostrarDatos()

@@ -243,10 +243,9 @@ Partial Public Class frmControlFactuWebVarios
 
             ' The log file is overwritten on each run and holds only this batch's errors.
             Dim sw As New StreamWriter(AppPath(True) & "logExportacionPDF.txt")
-            Dim Writer As System.IO.StreamWriter = sw
-            Writer.WriteLine(msgerr)
-            Writer.Flush()
-            Writer.Close()
+            sw.WriteLine(msgerr)
+            sw.Flush()
+            sw.Close()
 
             MessageBox.Show("Se produjo algún error durante el proceso, puede consultar el log en: " & AppPath(True) & "logExportacionPDF.txt", "Welnerio")
             Process.Start(AppPath(True) & "logExportacionPDF.txt")
