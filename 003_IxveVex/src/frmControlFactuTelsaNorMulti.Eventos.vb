@@ -464,7 +464,7 @@ Termina:
 
 
     Private Sub btnFacturaE_Click(sender As Object, e As EventArgs) Handles btnFacturaE.Click
-        Dim CodFac As Integer, BandFact As Boolean, Puesto As Integer
+        Dim CodFac As Integer, BandFact As Boolean, UTF8 As Integer
 
         ' Errors are reported and Resume Next continues, so the remaining selected invoices are
         ' still processed.
@@ -473,10 +473,10 @@ Termina:
             MessageBox.Show("No tiene seleccionada ninguna Factura", "Welnerio")
             Exit Sub
         End If
-        Puesto = 0
-        ' Puesto is 1 when the UTF-8 option is checked and 0 otherwise, and is passed on to
+        UTF8 = 0
+        ' UTF8 is 1 when the UTF-8 option is checked and 0 otherwise, and is passed on to
         ' FacturaEGas.
-        If rbUTF8.Checked Then Puesto = 1
+        If rbUTF8.Checked Then UTF8 = 1
         Dim cont As Integer = 0
         ' The loop counts from 1 and reads index i - 1. Three selected rows read positions 0, 1
         ' and 2.
@@ -485,7 +485,7 @@ Termina:
             CodFac = 0
             CodFac = dtDatos.Rows(gridDatos.SelectedRows(i - 1)).Item("Factura")
             If CodFac <> 0 Then
-                Dim Fac As New FacturaEGas(CodFac, BandFact, Puesto)
+                Dim Fac As New FacturaEGas(CodFac, BandFact, UTF8)
             End If
             ' Only invoices for which BandFact is True after construction are counted in the final
             ' message.
