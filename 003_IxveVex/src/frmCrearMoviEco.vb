@@ -1,5 +1,4 @@
-' Only this form's name survives: Sub Main opens it (see README), but the first commit holds no
-' source for it, so it opens empty with the title its name gives.
+' Option 25 of Sub Main opens this form. It has no controls and shows only its title.
 Public Class frmCrearMoviEco
 
 End Class
