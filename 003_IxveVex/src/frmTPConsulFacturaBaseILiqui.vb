@@ -352,10 +352,10 @@ ERR:    MessageBox.Show(Err.Description, "Welnerio")
     ''' means no quarter qualifies, which includes a FechaI in a later year than fechaF.
     ''' </summary>
     Private Function Checktrimestre(FechaI As Date, fechaF As Date) As String
-        Dim TMuestra As Boolean = False
-        Dim SMuestra As Boolean = False
-        Dim Ter1M As Boolean = False
-        Dim Cuarm As Boolean = False
+        Dim primeroT As Boolean = False
+        Dim segundoT As Boolean = False
+        Dim tercerT As Boolean = False
+        Dim cuartoT As Boolean = False
         If FechaI.Year < fechaF.Year Then
             ' When the range spans more than one year boundary, every quarter is included.
             ' Otherwise the start month decides which quarters of the first year are reached, and
@@ -363,73 +363,73 @@ ERR:    MessageBox.Show(Err.Description, "Welnerio")
             ' February of one year to July of the next gives 2T, 3T, 4T and then 1T, 2T, so all
             ' four.
             If fechaF.Year - FechaI.Year > 1 Then
-                TMuestra = True
-                SMuestra = True
-                Ter1M = True
-                Cuarm = True
+                primeroT = True
+                segundoT = True
+                tercerT = True
+                cuartoT = True
             End If
             Select Case FechaI.Month
                 Case 1
-                    TMuestra = True
-                    SMuestra = True
-                    Ter1M = True
-                    Cuarm = True
+                    primeroT = True
+                    segundoT = True
+                    tercerT = True
+                    cuartoT = True
                 Case 2, 3, 4
-                    SMuestra = True
-                    Ter1M = True
-                    Cuarm = True
+                    segundoT = True
+                    tercerT = True
+                    cuartoT = True
                 Case 5, 6, 7
-                    Ter1M = True
-                    Cuarm = True
+                    tercerT = True
+                    cuartoT = True
                 Case 8, 9, 10
-                    Cuarm = True
+                    cuartoT = True
             End Select
             Select Case fechaF.Month
                 Case 12
-                    TMuestra = True
-                    SMuestra = True
-                    Ter1M = True
-                    Cuarm = True
+                    primeroT = True
+                    segundoT = True
+                    tercerT = True
+                    cuartoT = True
                 Case 9, 10, 11
-                    TMuestra = True
-                    SMuestra = True
-                    Ter1M = True
+                    primeroT = True
+                    segundoT = True
+                    tercerT = True
                 Case 6, 7, 8
-                    TMuestra = True
-                    SMuestra = True
+                    primeroT = True
+                    segundoT = True
                 Case 3, 4, 5
-                    TMuestra = True
+                    primeroT = True
             End Select
         ElseIf FechaI.Year = fechaF.Year Then
             ' Within one year, a quarter counts when the range starts no later than its first
             ' month and ends no earlier than its last.
             If FechaI.Month = 1 Then
-                If fechaF.Month >= 3 Then TMuestra = True
+                If fechaF.Month >= 3 Then primeroT = True
             End If
             If FechaI.Month <= 4 Then
-                If fechaF.Month >= 6 Then SMuestra = True
+                If fechaF.Month >= 6 Then segundoT = True
             End If
             If FechaI.Month <= 7 Then
-                If fechaF.Month >= 9 Then Ter1M = True
+                If fechaF.Month >= 9 Then tercerT = True
             End If
             If FechaI.Month <= 10 Then
-                If fechaF.Month = 12 Then Cuarm = True
+                If fechaF.Month = 12 Then cuartoT = True
             End If
         End If
-        Dim ChVar As String = ""
-        If TMuestra Then
-            ChVar = ChVar & " OR Periodo = '1T'"
+        Dim sTrimestres As String = ""
+        If primeroT Then
+            sTrimestres = sTrimestres & " OR Periodo = '1T'"
         End If
-        If SMuestra Then
-            ChVar = ChVar & " OR Periodo = '2T'"
+        If segundoT Then
+            sTrimestres = sTrimestres & " OR Periodo = '2T'"
         End If
-        If Ter1M Then
-            ChVar = ChVar & " OR Periodo = '3T'"
+        If tercerT Then
+            sTrimestres = sTrimestres & " OR Periodo = '3T'"
         End If
-        If Cuarm Then
-            ChVar = ChVar & " OR Periodo = '4T'"
+        If cuartoT Then
+            sTrimestres = sTrimestres & " OR Periodo = '4T'"
         End If
-        Return ChVar
+        Return sTrimestres
     End Function
 
     Private Sub txtCod_KeyDown(sender As Object, e As KeyEventArgs) Handles txtCod.KeyDown
