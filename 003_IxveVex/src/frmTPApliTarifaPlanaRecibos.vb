@@ -301,68 +301,68 @@ Public Class frmTPApliTarifaPlanaRecibos
     ''' when no quarter is covered, so the caller must put it after a condition of its own.
     ''' </summary>
     Private Function Checktrimestre(ByVal FechaI As Date, ByVal fechaF As Date) As String
-        Dim E1 As Boolean = False
-        Dim E2 As Boolean = False
-        Dim E3 As Boolean = False
-        Dim E4 As Boolean = False
+        Dim T1 As Boolean = False
+        Dim T2 As Boolean = False
+        Dim T3 As Boolean = False
+        Dim T4 As Boolean = False
         ' Across years, the quarters from the start month to the end of its year are counted, plus
         ' those from January up to the end month. A gap of more than one year sets all four
         ' quarters.
         If FechaI.Year < fechaF.Year Then
             If fechaF.Year - FechaI.Year > 1 Then
-                E1 = True
-                E2 = True
-                E3 = True
-                E4 = True
+                T1 = True
+                T2 = True
+                T3 = True
+                T4 = True
             End If
             Select Case FechaI.Month
                 Case 1
-                    E1 = True
-                    E2 = True
-                    E3 = True
-                    E4 = True
+                    T1 = True
+                    T2 = True
+                    T3 = True
+                    T4 = True
                 Case 2, 3, 4
-                    E2 = True
-                    E3 = True
-                    E4 = True
+                    T2 = True
+                    T3 = True
+                    T4 = True
                 Case 5, 6, 7
-                    E3 = True
-                    E4 = True
+                    T3 = True
+                    T4 = True
                 Case 8, 9, 10
-                    E4 = True
+                    T4 = True
             End Select
             Select Case fechaF.Month
                 Case 12
-                    E1 = True
-                    E2 = True
-                    E3 = True
-                    E4 = True
+                    T1 = True
+                    T2 = True
+                    T3 = True
+                    T4 = True
                 Case 9, 10, 11
-                    E1 = True
-                    E2 = True
-                    E3 = True
+                    T1 = True
+                    T2 = True
+                    T3 = True
                 Case 6, 7, 8
-                    E1 = True
-                    E2 = True
+                    T1 = True
+                    T2 = True
                 Case 3, 4, 5
-                    E1 = True
+                    T1 = True
             End Select
         ElseIf FechaI.Year = fechaF.Year Then
             ' Within one year, a quarter counts only if the range starts on or before its first
             ' month and ends in or after its last month. For example, January to June gives 1T and
             ' 2T, and February to June gives only 2T.
-            If FechaI.Month = 1 AndAlso fechaF.Month >= 3 Then E1 = True
-            If FechaI.Month <= 4 AndAlso fechaF.Month >= 6 Then E2 = True
-            If FechaI.Month <= 7 AndAlso fechaF.Month >= 9 Then E3 = True
-            If FechaI.Month <= 10 AndAlso fechaF.Month = 12 Then E4 = True
+            If FechaI.Month = 1 AndAlso fechaF.Month >= 3 Then T1 = True
+            If FechaI.Month <= 4 AndAlso fechaF.Month >= 6 Then T2 = True
+            If FechaI.Month <= 7 AndAlso fechaF.Month >= 9 Then T3 = True
+            If FechaI.Month <= 10 AndAlso fechaF.Month = 12 Then T4 = True
         End If
 
         Dim sql As String = ""
 
-        If E1 = True Then sql += " OR Periodo = '1T'"
-        If E2 = True Then sql += " OR Periodo = '2T'"
-        If E3 = True Then sql += " OR Periodo = '3T'"
-        If E4 = True Then sql += " OR Periodo = '4T'"
+        If T1 = True Then sql += " OR Periodo = '1T'"
+        If T2 = True Then sql += " OR Periodo = '2T'"
+        If T3 = True Then sql += " OR Periodo = '3T'"
+        If T4 = True Then sql += " OR Periodo = '4T'"
 
         Return sql
 
