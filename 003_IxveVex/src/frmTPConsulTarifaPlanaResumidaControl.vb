@@ -240,7 +240,7 @@ Public Class frmTPConsulTarifaPlanaResumidaControl
       Dim totalbasef As Double = 0
       Dim totaliva As Double = 0
       Dim totalfac As Double = 0
-      Dim drivacero As Double = 0
+      Dim totaldesviotp As Double = 0
       Dim totalrecorig As Double = 0
       Dim totalreca As Double = 0
       Dim totaltotfac As Double = 0
@@ -283,7 +283,7 @@ Public Class frmTPConsulTarifaPlanaResumidaControl
         totalbasef += ParseBD(dr("BaseImponibleFacturada"), 0.1)
         totaliva += ParseBD(dr("ImporteIVA"), 0.1)
         totalfac += ParseBD(dr("ImporteFactura"), 0.1)
-        drivacero += ParseBD(dr("DesvioTP"), 0.1)
+        totaldesviotp += ParseBD(dr("DesvioTP"), 0.1)
         totalrecorig += ParseBD(dr("ImporteReciboOrigen"), 0.1)
         totalreca += ParseBD(dr("ImporteReciboActual"), 0.1)
         totaltotfac += ParseBD(dr("DesvioRecibo"), 0.1)
@@ -301,7 +301,7 @@ Public Class frmTPConsulTarifaPlanaResumidaControl
       txtSumaBaseTP.Text = IIf(totalbasef <> 0, totalbasef.ToString("N"), " ")
       txtSumaIVATP.Text = IIf(totaliva <> 0, totaliva.ToString("N"), " ")
       txtTotalTP.Text = IIf(totalfac <> 0, totalfac.ToString("N"), " ")
-      txtSumaDesvioTP.Text = IIf(drivacero <> 0, drivacero.ToString("N"), " ")
+      txtSumaDesvioTP.Text = IIf(totaldesviotp <> 0, totaldesviotp.ToString("N"), " ")
 
       txtContFac.Text = IIf(totalcont <> 0, totalcont.ToString("N0"), " ")
 
