@@ -193,7 +193,7 @@ Public Class frmTPTraspasoFacturasTarifaPlana
                     MessageBox.Show("Ha ocurrido un error con la factura (" + " " & ParseBD(Registro("NumFactura")) & " ) se omitirá en el proceso")
                     Continue For
                 End If
-                Dim drampliacion As DataRow = dtConsulta.Rows(0)
+                Dim drReciboGrafico As DataRow = dtConsulta.Rows(0)
 
                 'Comprobamos que existe la tabla de facturas
                 sql = "SELECT * FROM FacturaPeaje WHERE Empresa=@Empresa AND CodAbonado=@CodAbonado AND NumFactura=@NumFactura"
@@ -212,7 +212,7 @@ Public Class frmTPTraspasoFacturasTarifaPlana
                     Continue For
                 End If
 
-                Dim dlinbiblio As DataRow = dtConsulta.Rows(0)
+                Dim drFacturaPeaje As DataRow = dtConsulta.Rows(0)
                 Dim tx As SqlClient.SqlTransaction = db.BeginTransaction()
                 Try
 
@@ -246,8 +246,8 @@ Public Class frmTPTraspasoFacturasTarifaPlana
                     cmd.Transaction = tx
                     cmd.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa
                     cmd.Parameters.Add("@Cliente", SqlDbType.Int).Value = ParseBD(Registro("CodAbonado"))
-                    cmd.Parameters.Add("@AñoAFacturar", SqlDbType.Int).Value = ParseBD(drampliacion("AñoLectura"))
-                    cmd.Parameters.Add("@MesAFacturar", SqlDbType.Int).Value = ParseBD(drampliacion("BimLectura"))
+                    cmd.Parameters.Add("@AñoAFacturar", SqlDbType.Int).Value = ParseBD(drReciboGrafico("AñoLectura"))
+                    cmd.Parameters.Add("@MesAFacturar", SqlDbType.Int).Value = ParseBD(drReciboGrafico("BimLectura"))
 
                     Linea = ParseBD(cmd.ExecuteScalar)
                     Linea = Linea + 1
@@ -264,8 +264,8 @@ Public Class frmTPTraspasoFacturasTarifaPlana
                     cmd.Transaction = tx
                     cmd.Parameters.Add("@Empresa", SqlDbType.Int).Value = CodigoEmpresa
                     cmd.Parameters.Add("@Cliente", SqlDbType.Int).Value = ParseBD(Registro("CodAbonado"))
-                    cmd.Parameters.Add("@AñoAFacturar", SqlDbType.Int).Value = ParseBD(drampliacion("AñoLectura"))
-                    cmd.Parameters.Add("@MesAFacturar", SqlDbType.Int).Value = ParseBD(drampliacion("BimLectura"))
+                    cmd.Parameters.Add("@AñoAFacturar", SqlDbType.Int).Value = ParseBD(drReciboGrafico("AñoLectura"))
+                    cmd.Parameters.Add("@MesAFacturar", SqlDbType.Int).Value = ParseBD(drReciboGrafico("BimLectura"))
                     cmd.Parameters.Add("@Linea", SqlDbType.Int).Value = Linea
                     cmd.Parameters.Add("@CodigoBiblioteca", SqlDbType.Int).Value = 500
                     cmd.Parameters.Add("@Descripcion", SqlDbType.NVarChar).Value = "Aplicacion de Tarifa Plana"
@@ -322,19 +322,19 @@ Public Class frmTPTraspasoFacturasTarifaPlana
                 cmd.Parameters.Add("@FechaFactura", SqlDbType.DateTime).Value = Date.Parse(Registro("Fecha"))
                 cmd.Parameters.Add("@Cliente", SqlDbType.Int).Value = ParseBD(Registro("CodAbonado"))
                 cmd.Parameters.Add("@NombreCliente", SqlDbType.NVarChar).Value = ParseBD(Registro("NombreAbonado"), "")
-                cmd.Parameters.Add("@DNI", SqlDbType.NVarChar).Value = ParseBD(drampliacion("NIF"), "")
-                cmd.Parameters.Add("@CUPS", SqlDbType.NVarChar).Value = ParseBD(drampliacion("CUPS"), "")
+                cmd.Parameters.Add("@DNI", SqlDbType.NVarChar).Value = ParseBD(drReciboGrafico("NIF"), "")
+                cmd.Parameters.Add("@CUPS", SqlDbType.NVarChar).Value = ParseBD(drReciboGrafico("CUPS"), "")
                 cmd.Parameters.Add("@Tipo", SqlDbType.NVarChar).Value = ParseBD(Registro("Tipo"), "")
                 cmd.Parameters.Add("@Aplicacion", SqlDbType.NVarChar).Value = ParseBD(Registro("Aplicacion"), "")
                 cmd.Parameters.Add("@BaseImponibleReal", SqlDbType.Float).Value = ParseBD(Registro("BaseImponible"), 0.1)
-                cmd.Parameters.Add("@PorcIVAOrigen", SqlDbType.Float).Value = ParseBD(drampliacion("IVA1"), 0.1)
-                cmd.Parameters.Add("@ImporteIVAOrigen", SqlDbType.Float).Value = ParseBD(drampliacion("ImporteIVA"), 0.1)
+                cmd.Parameters.Add("@PorcIVAOrigen", SqlDbType.Float).Value = ParseBD(drReciboGrafico("IVA1"), 0.1)
+                cmd.Parameters.Add("@ImporteIVAOrigen", SqlDbType.Float).Value = ParseBD(drReciboGrafico("ImporteIVA"), 0.1)
                 cmd.Parameters.Add("@DeduccionTarifaPlana", SqlDbType.Float).Value = ParseBD(Registro("DeduccionTarifaPlana"), 0.1)
                 ' Invoices that are not BI store NULL for the billed base, the IVA percentage and
                 ' the IVA amount.
                 If Registro("Aplicacion") = "BI" Then
                     cmd.Parameters.Add("@BaseImponibleFacturada", SqlDbType.Float).Value = ParseBD(Registro("BaseImponibleFacturada"), 0.1)
-                    cmd.Parameters.Add("@PorcIVA", SqlDbType.Float).Value = ParseBD(drampliacion("IVA1"), 0.1)
+                    cmd.Parameters.Add("@PorcIVA", SqlDbType.Float).Value = ParseBD(drReciboGrafico("IVA1"), 0.1)
                     cmd.Parameters.Add("@ImporteIVA", SqlDbType.Float).Value = ParseBD(Registro("ImporteIVA"), 0.1)
                 Else
                     cmd.Parameters.Add("@BaseImponibleFacturada", SqlDbType.Float).Value = DBNull.Value
@@ -346,7 +346,7 @@ Public Class frmTPTraspasoFacturasTarifaPlana
                 cmd.Parameters.Add("@ImporteReciboActual", SqlDbType.Float).Value = ParseBD(Registro("RActual"), 0.1)
                 ' Consumption is the sum of the six period totals, with each null counted as 0. P1
                 ' = 120 and P2 = 80 with the rest null gives 200.
-                cmd.Parameters.Add("@kWhConsumido", SqlDbType.Float).Value = ParseBD(dlinbiblio("TotConsumoP1"), 0.1) + ParseBD(dlinbiblio("TotConsumoP2"), 0.1) + ParseBD(dlinbiblio("TotConsumoP3"), 0.1) + ParseBD(dlinbiblio("TotConsumoP4"), 0.1) + ParseBD(dlinbiblio("TotConsumoP5"), 0.1) + ParseBD(dlinbiblio("TotConsumoP6"), 0.1)
+                cmd.Parameters.Add("@kWhConsumido", SqlDbType.Float).Value = ParseBD(drFacturaPeaje("TotConsumoP1"), 0.1) + ParseBD(drFacturaPeaje("TotConsumoP2"), 0.1) + ParseBD(drFacturaPeaje("TotConsumoP3"), 0.1) + ParseBD(drFacturaPeaje("TotConsumoP4"), 0.1) + ParseBD(drFacturaPeaje("TotConsumoP5"), 0.1) + ParseBD(drFacturaPeaje("TotConsumoP6"), 0.1)
                 cmd.ExecuteNonQuery()
 
                 'Actualizamos la tabla RECIBOS
