@@ -503,19 +503,19 @@ ERR:
             If txtCod.Text.Trim <> "" AndAlso Integer.TryParse(txtCod.Text, CodTecleado) Then
 
 
-                Dim Propiedad As String = "CONVERT(CodAbonado, System.String)  LIKE '*" & CodTecleado & "*'"
+                Dim Filtro As String = "CONVERT(CodAbonado, System.String)  LIKE '*" & CodTecleado & "*'"
 
 
-                Dim Lista() As DataRow = dtBuscar.Select(Propiedad)
+                Dim Lista() As DataRow = dtBuscar.Select(Filtro)
 
-                Dim UnColor As DataTable = New DataTable
-                UnColor = dtBuscar.Clone()
+                Dim dtNuevo As DataTable = New DataTable
+                dtNuevo = dtBuscar.Clone()
 
                 For Each fil As DataRow In Lista
-                    UnColor.ImportRow(fil)
+                    dtNuevo.ImportRow(fil)
                 Next
-                If UnColor.Rows.Count > 1 Then
-                    GridBuscar.DataSource = UnColor
+                If dtNuevo.Rows.Count > 1 Then
+                    GridBuscar.DataSource = dtNuevo
                     GridBuscar.Refresh()
                     GridBuscar.Visible = True
                 End If
@@ -562,31 +562,31 @@ ERR:
 
                 ' The code is matched as text anywhere in CodAbonado. Typing 12 lists 12, 112 and
                 ' 1203. Integer.Parse drops leading zeros.
-                Dim Propiedad As String = "CONVERT(CodAbonado, System.String)  LIKE '*" & Integer.Parse(txtCod.Text) & "*'"
+                Dim Filtro As String = "CONVERT(CodAbonado, System.String)  LIKE '*" & Integer.Parse(txtCod.Text) & "*'"
 
 
-                Dim Lista() As DataRow = dtBuscar.Select(Propiedad)
+                Dim Lista() As DataRow = dtBuscar.Select(Filtro)
 
-                Dim UnColor As DataTable = New DataTable
-                UnColor = dtBuscar.Clone()
+                Dim dtNuevo As DataTable = New DataTable
+                dtNuevo = dtBuscar.Clone()
 
                 For Each fil As DataRow In Lista
-                    UnColor.ImportRow(fil)
+                    dtNuevo.ImportRow(fil)
                 Next
-                If UnColor.Rows.Count > 1 Then
-                    GridBuscar.DataSource = UnColor
+                If dtNuevo.Rows.Count > 1 Then
+                    GridBuscar.DataSource = dtNuevo
                     GridBuscar.Refresh()
                     GridBuscar.Visible = True
-                ElseIf UnColor.Rows.Count = 0 Then
+                ElseIf dtNuevo.Rows.Count = 0 Then
                     Exit Sub
                 Else
                     ' With a single match that both boxes already show, the list is hidden.
                     ' Otherwise it stays open so the match is confirmed with Enter or a double
                     ' click.
-                    If txtCod.Text = UnColor.Rows(0)("CodAbonado") AndAlso TxtNombre.Text = UnColor.Rows(0)("NombreAbonado") Then
+                    If txtCod.Text = dtNuevo.Rows(0)("CodAbonado") AndAlso TxtNombre.Text = dtNuevo.Rows(0)("NombreAbonado") Then
                         GridBuscar.Visible = False
                     Else
-                        GridBuscar.DataSource = UnColor
+                        GridBuscar.DataSource = dtNuevo
                         GridBuscar.Refresh()
                         GridBuscar.Visible = True
                     End If
@@ -620,17 +620,17 @@ ERR:
             End If
         Else
             If TxtNombre.Text.Trim <> "" Then
-                Dim Propiedad As String = "NombreAbonado LIKE '*" & TxtNombre.Text.Replace("'", "''") & "*'"
-                Dim Lista() As DataRow = dtBuscar.Select(Propiedad)
+                Dim Filtro As String = "NombreAbonado LIKE '*" & TxtNombre.Text.Replace("'", "''") & "*'"
+                Dim Lista() As DataRow = dtBuscar.Select(Filtro)
 
-                Dim UnColor As DataTable = New DataTable
-                UnColor = dtBuscar.Clone()
+                Dim dtNuevo As DataTable = New DataTable
+                dtNuevo = dtBuscar.Clone()
 
                 For Each fil As DataRow In Lista
-                    UnColor.ImportRow(fil)
+                    dtNuevo.ImportRow(fil)
                 Next
-                If UnColor.Rows.Count > 1 Then
-                    GridBuscar.DataSource = UnColor
+                If dtNuevo.Rows.Count > 1 Then
+                    GridBuscar.DataSource = dtNuevo
                     GridBuscar.Refresh()
                     GridBuscar.Visible = True
                 End If
@@ -672,27 +672,27 @@ ERR:
 
                 ' Single quotes are doubled so a name containing an apostrophe stays a valid
                 ' filter literal.
-                Dim Propiedad As String = "NombreAbonado LIKE '*" & TxtNombre.Text.Replace("'", "''") & "*'"
-                Dim Lista() As DataRow = dtBuscar.Select(Propiedad)
+                Dim Filtro As String = "NombreAbonado LIKE '*" & TxtNombre.Text.Replace("'", "''") & "*'"
+                Dim Lista() As DataRow = dtBuscar.Select(Filtro)
 
-                Dim UnColor As DataTable = New DataTable
-                UnColor = dtBuscar.Clone()
+                Dim dtNuevo As DataTable = New DataTable
+                dtNuevo = dtBuscar.Clone()
 
                 For Each fil As DataRow In Lista
-                    UnColor.ImportRow(fil)
+                    dtNuevo.ImportRow(fil)
                 Next
-                If UnColor.Rows.Count > 1 Then
-                    GridBuscar.DataSource = UnColor
+                If dtNuevo.Rows.Count > 1 Then
+                    GridBuscar.DataSource = dtNuevo
                     GridBuscar.Refresh()
                     GridBuscar.Visible = True
-                ElseIf UnColor.Rows.Count = 0 Then
+                ElseIf dtNuevo.Rows.Count = 0 Then
                     Exit Sub
                 Else
 
-                    If TxtNombre.Text = UnColor.Rows(0)("NombreAbonado") AndAlso txtCod.Text <> "" AndAlso txtCod.Text = UnColor.Rows(0)("CodAbonado") Then
+                    If TxtNombre.Text = dtNuevo.Rows(0)("NombreAbonado") AndAlso txtCod.Text <> "" AndAlso txtCod.Text = dtNuevo.Rows(0)("CodAbonado") Then
                         GridBuscar.Visible = False
                     Else
-                        GridBuscar.DataSource = UnColor
+                        GridBuscar.DataSource = dtNuevo
                         GridBuscar.Refresh()
                         GridBuscar.Visible = True
                     End If
