@@ -107,13 +107,12 @@ Partial Public Class frmImportarCierres
             ' that GetFiles returns.
             If Path.GetFileName(sFichero).Contains("S04") Then
                 Dim rutaImportarKWH1 As String = rutaImportarManual
-                Dim archivou As String = sFichero
 
                 ' Percent is always 0. Only the file name travels as UserState, and
                 ' ProgressChanged shows it on the form's thread.
                 BGImportarManualCierres.ReportProgress(0, Path.GetFileName(sFichero))
 
-                ProcesarS04(archivou)
+                ProcesarS04(sFichero)
 
             End If
         Next
