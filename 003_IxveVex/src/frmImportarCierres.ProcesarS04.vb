@@ -38,12 +38,11 @@ Partial Public Class frmImportarCierres
 
         Dim CierresConError As Integer = 0
         Dim ArchivoError As Boolean = False
-        Dim FicheroCorrecto As String = Fichero
 
-        If FicheroCorrecto <> "" Then
+        If Fichero <> "" Then
 
             Dim dsFichero As New DataSet
-            dsFichero.ReadXml(FicheroCorrecto)
+            dsFichero.ReadXml(Fichero)
 
             If Not ArchivoError Then
 
@@ -381,7 +380,7 @@ Partial Public Class frmImportarCierres
             End If
 
             If ArchivoError Then
-                Dim NombreFichero() As String = FicheroCorrecto.Split("\")
+                Dim NombreFichero() As String = Fichero.Split("\")
                 Dim ruta As String = NombreFichero(NombreFichero.Count - 1)
 
                 If Not Directory.Exists(AppPath(True) & "FicherosS04\Procesados\Error\") Then
