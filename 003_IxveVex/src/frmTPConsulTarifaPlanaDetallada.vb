@@ -2,8 +2,8 @@ Imports System.Data.SqlClient
 
 ''' <summary>
 ''' Invoice-by-invoice twin of frmTPConsulTarifaPlanaResumida (option 52): the TarifaPlanaFacturas
-''' rows the summary adds up, with the same date and client filters. Its report (crTPDetallada) is
-''' not in the first commit, so the screen shows the rows only.
+''' rows the summary adds up, with the same date and client filters. The screen shows the
+''' rows only; it prints no report (crTPDetallada is not used here).
 ''' </summary>
 Public Class frmTPConsulTarifaPlanaDetallada
 

@@ -1,7 +1,7 @@
 ''' <summary>
 ''' Invoice-by-invoice twin of frmTPConsulTarifaPlanaResumidaControl (option 93): the flat-rate
-''' invoices of the clients whose plan type has kwhControl set. Its report (crTPDetalladaControl)
-''' is not in the first commit, so the screen shows the rows only.
+''' invoices of the clients whose plan type has kwhControl set. The screen shows the
+''' rows only; it prints no report (crTPDetalladaControl is not used here).
 ''' </summary>
 Public Class frmTPConsulTarifaPlanaDetalladaControl
 
