@@ -15,19 +15,19 @@ Partial Public Class frmGrafica
             curva = "CCH_FACT"
         End If
         Dim Abonado As Integer = CInt(txtAbonado.Text)
-        Dim cofsql As SqlClient.SqlCommand
+        Dim cmdsql As SqlClient.SqlCommand
         ' A table name cannot be a parameter, so it is joined into the text. curva is only ever
         ' one of the two literal names set above. Both readings are divided by 1000, and reactive
         ' is the sum of its two columns.
-        cofsql = New SqlClient.SqlCommand("select (activaeinc/1000) as activaeinc, fechamed, (Reactiva1inc + Reactiva2inc)/1000 as Reactiva from " & curva & " where Cliente = @Cliente and Empresa = @Empresa and fechamed > @Desde and fechamed <= @Hasta order by Fechamed", Datos.dbTM)
-        cofsql.Parameters.AddWithValue("@Cliente", Abonado)
-        cofsql.Parameters.AddWithValue("@Empresa", Datos.CodigoEmpresa)
+        cmdsql = New SqlClient.SqlCommand("select (activaeinc/1000) as activaeinc, fechamed, (Reactiva1inc + Reactiva2inc)/1000 as Reactiva from " & curva & " where Cliente = @Cliente and Empresa = @Empresa and fechamed > @Desde and fechamed <= @Hasta order by Fechamed", Datos.dbTM)
+        cmdsql.Parameters.AddWithValue("@Cliente", Abonado)
+        cmdsql.Parameters.AddWithValue("@Empresa", Datos.CodigoEmpresa)
         ' The window excludes Desde midnight and includes midnight after Hasta, so a range runs
         ' from 01:00 on Desde through 00:00 of the day after Hasta.
-        cofsql.Parameters.AddWithValue("@Desde", Desde.Date)
-        cofsql.Parameters.AddWithValue("@Hasta", Hasta.AddDays(1).Date)
+        cmdsql.Parameters.AddWithValue("@Desde", Desde.Date)
+        cmdsql.Parameters.AddWithValue("@Hasta", Hasta.AddDays(1).Date)
 
-        Dim dasql As New SqlClient.SqlDataAdapter(cofsql)
+        Dim dasql As New SqlClient.SqlDataAdapter(cmdsql)
         Dim dtsql As New DataTable()
         dtsql.Clear()
         dasql.Fill(dtsql)
