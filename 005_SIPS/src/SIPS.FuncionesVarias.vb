@@ -261,9 +261,7 @@ Partial Public Class SIPS
         ' A timeout of 0 lets the command wait with no time limit.
         SQL.CommandTimeout = 0
 
-        Dim slqinster As String
-        slqinster = "INSERT into SIPSTraspasados values(@cups)"
-        SQL.CommandText = slqinster
+        SQL.CommandText = "INSERT into SIPSTraspasados values(@cups)"
         ' A null CUPS is stored as an empty string.
         SQL.Parameters.AddWithValue("@cups", If(cups, ""))
         Dim ret As Integer
