@@ -319,7 +319,7 @@ Partial Public Class SIPS
         datos = archivoLectura.ReadLine.Split(Separador)
 
         For i = 0 To datos.Length - 1
-            dataTablaInfo.Columns.Add(New DataColumn(datos(i).ToString))
+            dataTablaInfo.Columns.Add(New DataColumn(datos(i)))
         Next
 
         ' A blank line still becomes a row, holding an empty string in its first column.
@@ -328,7 +328,7 @@ Partial Public Class SIPS
             fila = dataTablaInfo.NewRow
 
             For i = 0 To datos.Length - 1
-                fila(i) = datos(i).ToString
+                fila(i) = datos(i)
             Next
 
             dataTablaInfo.Rows.Add(fila)
