@@ -100,12 +100,12 @@ Partial Public Class SIPS
             ' so "0031" becomes "31" and "0000" becomes "".
             If abonadoXML.codigoEmpresaDistribuidora.ToString.Count > 4 Then 'El valor del campo del XML está bien informado, buscamos la empresa distribuidora con el mismo valor
                 Dim Cmd9 As New SqlCommand("select Codigo from EmpresasDistribuidoras where empresa = " & CodigoEmpresa & " and Entidad = @entidad", dbSIGE)
-                Cmd9.Parameters.AddWithValue("@entidad", abonadoXML.codigoEmpresaDistribuidora.ToString)
+                Cmd9.Parameters.AddWithValue("@entidad", abonadoXML.codigoEmpresaDistribuidora)
                 ' ExecuteScalar gives Nothing when no row matches. In VB, Nothing compares equal
                 ' to "", so that case stores EmpPeaje 0.
                 w_empresaPeaje = Cmd9.ExecuteScalar
             Else 'El código de empresa tiene algún error (longitud, 0 al principio, sólo 0's...)
-                w_empresaPeaje = abonadoXML.codigoEmpresaDistribuidora.ToString.TrimStart("0")
+                w_empresaPeaje = abonadoXML.codigoEmpresaDistribuidora.TrimStart("0")
             End If
             If w_empresaPeaje = "" Then
                 Fila2("EmpPeaje") = 0
@@ -163,8 +163,8 @@ Partial Public Class SIPS
                 ' If no tariff matches, the tariff, group and voltage columns keep their previous
                 ' values.
                 If w_tarifaPeaje <> "" Then
-                    Fila2("TarifaPeaje") = w_tarifaPeaje.ToString
-                    Fila2("TarifaCualificado") = w_tarifaPeaje.ToString
+                    Fila2("TarifaPeaje") = w_tarifaPeaje
+                    Fila2("TarifaCualificado") = w_tarifaPeaje
                     Fila2("GrupoML") = "1"
                     Fila2("Altatension") = w_Altatension
                     Fila2("bajatension") = w_Bajatension
@@ -246,7 +246,7 @@ Partial Public Class SIPS
                 Fila2("VencimientoContrato") = w_fDate.AddYears(1)
             End If
             If Not abonadoXML.fechaLimiteDerechosReconocidos Is Nothing Then
-                If Date.TryParse(abonadoXML.fechaLimiteDerechosReconocidos.ToString, f_dFrecuencia) Then
+                If Date.TryParse(abonadoXML.fechaLimiteDerechosReconocidos, f_dFrecuencia) Then
                     Dim w_fDate As Date = Date.Parse(abonadoXML.fechaLimiteDerechosReconocidos)
                     ' Dates in year 9999 are not stored, and the column keeps its previous value.
                     If w_fDate.Year <> 9999 Then
@@ -266,7 +266,7 @@ Partial Public Class SIPS
                 Dt2 = New DataTable
                 Cmd2.CommandText = "SELECT * FROM TablaProvincias WHERE [prov-emp] = " & CodigoEmpresa & " and [prov-nom] = @provincia"
                 Cmd2.Parameters.Clear()
-                Cmd2.Parameters.AddWithValue("@provincia", abonadoXML.codigoProvinciaPS.ToString.Trim.Replace("'", ""))
+                Cmd2.Parameters.AddWithValue("@provincia", abonadoXML.codigoProvinciaPS.Trim.Replace("'", ""))
                 Ad2 = New SqlDataAdapter
                 Ad2.SelectCommand = Cmd2
                 Cb2.DataAdapter = Ad2
@@ -283,7 +283,7 @@ Partial Public Class SIPS
                     Dim Fila5 As DataRow = Dt2.NewRow
                     Fila5("prov-emp") = CodigoEmpresa
                     Fila5("prov-cod") = w_Codprovincia
-                    Fila5("prov-nom") = abonadoXML.codigoProvinciaPS.ToString.Trim.Replace("'", "")
+                    Fila5("prov-nom") = abonadoXML.codigoProvinciaPS.Trim.Replace("'", "")
                     Dt2.Rows.Add(Fila5)
                     ' The province row is saved right away, before the customer row. It stays even
                     ' if a later step fails.
@@ -296,7 +296,7 @@ Partial Public Class SIPS
                     ' Apostrophes are removed and only the text before the first "/" and then the
                     ' first "-" is kept, so "X/Y-Z" becomes "X". The lookup and both inserts use
                     ' this same form.
-                    Cmd2.Parameters.AddWithValue("@ciudad", abonadoXML.municipioPS.ToString.Trim.Replace("'", "").Split("/")(0).Split("-")(0))
+                    Cmd2.Parameters.AddWithValue("@ciudad", abonadoXML.municipioPS.Trim.Replace("'", "").Split("/")(0).Split("-")(0))
                     Ad2 = New SqlDataAdapter
                     Ad2.SelectCommand = Cmd2
                     Cb2.DataAdapter = Ad2
@@ -319,12 +319,12 @@ Partial Public Class SIPS
                                 ' There is no column list, so the values must follow the table's
                                 ' column order: company, code, town, postal code, province.
                                 Dim Cmd6 As SqlCommand = New SqlCommand("Insert into CiudadesSuministros values(" & CodigoEmpresa & ", " & w_Codciudad & ", @ciudad, @codigoPostal," & w_Codprovincia & ")", dbSIGE)
-                                Cmd6.Parameters.AddWithValue("@ciudad", abonadoXML.municipioPS.ToString.Trim.Replace("'", "").Split("/")(0).Split("-")(0))
-                                Cmd6.Parameters.AddWithValue("@codigoPostal", abonadoXML.codigoPostalPS.ToString.Trim)
+                                Cmd6.Parameters.AddWithValue("@ciudad", abonadoXML.municipioPS.Trim.Replace("'", "").Split("/")(0).Split("-")(0))
+                                Cmd6.Parameters.AddWithValue("@codigoPostal", abonadoXML.codigoPostalPS.Trim)
                                 Cmd6.ExecuteNonQuery()
                             Else
                                 Dim Cmd6 As SqlCommand = New SqlCommand("Insert into CiudadesSuministros values(" & CodigoEmpresa & ", " & w_Codciudad & ", @ciudad,''," & w_Codprovincia & ")", dbSIGE)
-                                Cmd6.Parameters.AddWithValue("@ciudad", abonadoXML.municipioPS.ToString.Trim.Replace("'", "").Split("/")(0).Split("-")(0))
+                                Cmd6.Parameters.AddWithValue("@ciudad", abonadoXML.municipioPS.Trim.Replace("'", "").Split("/")(0).Split("-")(0))
                                 Cmd6.ExecuteNonQuery()
                             End If
                         Catch ex As Exception
@@ -332,8 +332,8 @@ Partial Public Class SIPS
                         Dim Fila6 As DataRow = Dt2.NewRow
                         Fila6("empresa") = CodigoEmpresa
                         Fila6("codigo") = w_Codciudad
-                        Fila6("texto-ciudad") = abonadoXML.municipioPS.ToString.Trim.Replace("'", "").Split("/")(0).Split("-")(0)
-                        If Not abonadoXML.codigoPostalPS Is Nothing Then Fila6("codigo-postal") = abonadoXML.codigoPostalPS.ToString.Trim
+                        Fila6("texto-ciudad") = abonadoXML.municipioPS.Trim.Replace("'", "").Split("/")(0).Split("-")(0)
+                        If Not abonadoXML.codigoPostalPS Is Nothing Then Fila6("codigo-postal") = abonadoXML.codigoPostalPS.Trim
                         Fila6("provincia") = w_Codprovincia
                         Dt2.Rows.Add(Fila6)
                         Ad2.Update(Dt2)
@@ -355,14 +355,14 @@ Partial Public Class SIPS
                 Fila2("Ciudad") = w_Codciudad
             End If
             If Not abonadoXML.codigoPostalPS Is Nothing Then
-                Fila2("DistriPostal") = abonadoXML.codigoPostalPS.ToString
+                Fila2("DistriPostal") = abonadoXML.codigoPostalPS
             End If
             If w_Codprovincia.ToString <> "" Then
                 Fila2("ProvinciaSum") = w_Codprovincia
             End If
             If abonadoXML.codigoTensionV.ToString <> "" Then
                 Dim Cmd7 As SqlCommand = New SqlCommand("select CODIGO from TENSIONSUMINISTRO where empresa = " & CodigoEmpresa & " and DESCRIPCION = @descripcion", dbSIGE)
-                Cmd7.Parameters.AddWithValue("@descripcion", abonadoXML.codigoTensionV.ToString.Trim)
+                Cmd7.Parameters.AddWithValue("@descripcion", abonadoXML.codigoTensionV.Trim)
                 ' ExecuteScalar gives Nothing when the description is unknown. A new voltage code
                 ' is then made as the highest code plus 1, or 1 when there are none.
                 Dim w_Tensión As Object = Cmd7.ExecuteScalar
@@ -376,7 +376,7 @@ Partial Public Class SIPS
                         w_Tensión = w_Cod + 1
                     End If
                     Cmd7 = New SqlCommand("Insert into TENSIONSUMINISTRO (Empresa,Codigo,descripcion) values(" & CodigoEmpresa & ", " & w_Tensión & ", @descripcion)", dbSIGE)
-                    Cmd7.Parameters.AddWithValue("@descripcion", abonadoXML.codigoTensionV.ToString.Trim)
+                    Cmd7.Parameters.AddWithValue("@descripcion", abonadoXML.codigoTensionV.Trim)
                     Cmd7.ExecuteNonQuery()
                     Fila2("Tensión") = w_Tensión
                 End If
