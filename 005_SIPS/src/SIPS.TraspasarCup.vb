@@ -404,8 +404,8 @@ Partial Public Class SIPS
                 Cmd8.ExecuteNonQuery()
                 TraspasarConsumos(cup, w_codigoAbonado, w_tarifaAtrXML, esCNMC(w_empresaPeaje))
             ElseIf w_Consumos > 0 And reemplazarExistentes = 2 Then
-                ' The customer row was already saved at 330, but the existing consumptions are
-                ' kept and this CUPS is not counted.
+                ' The customer row was already saved by Ad.Update above, but the existing
+                ' consumptions are kept and this CUPS is not counted.
                 Exit Sub
             Else
                 TraspasarConsumos(cup, w_codigoAbonado, w_tarifaAtrXML, esCNMC(w_empresaPeaje))
