@@ -78,7 +78,7 @@ Partial Public Class SIPS
         ' Each row is compared with the one before it, so the loop starts at the second row. The
         ' first row's start date is never recorded, so only repeats among later rows are detected.
         If dtCR.Rows.Count > 1 Then
-            Dim ficheros As New List(Of Date)
+            Dim fechasInicio As New List(Of Date)
             For i = 1 To dtCR.Rows.Count - 1
                 If Not IsDBNull(dtCR.Rows(i)("fechaInicio")) Then
                     ' A start date is replaced by the previous row's end date when it already
@@ -86,15 +86,15 @@ Partial Public Class SIPS
                     ' date. DateDiff counts calendar month boundaries, so the last day of month 1
                     ' to the first day of month 4 counts 3 and is adjusted, even though it is just
                     ' over two months.
-                    If ficheros.Contains(CDate(dtCR.Rows(i)("fechaInicio"))) Or DateDiff(DateInterval.Month, CDate(dtCR.Rows(i)("fechaInicio")), CDate(dtCR.Rows(i)("fechaFin"))) > 2 Then
+                    If fechasInicio.Contains(CDate(dtCR.Rows(i)("fechaInicio"))) Or DateDiff(DateInterval.Month, CDate(dtCR.Rows(i)("fechaInicio")), CDate(dtCR.Rows(i)("fechaFin"))) > 2 Then
                         ' If the previous end date is null, the row keeps its start date and that
                         ' date is not recorded.
                         If Not IsDBNull(dtCR.Rows(i - 1)("fechaFin")) Then
                             dtCR.Rows(i)("fechaInicio") = dtCR.Rows(i - 1)("fechaFin")
-                            ficheros.Add(CDate(dtCR.Rows(i)("fechaInicio")))
+                            fechasInicio.Add(CDate(dtCR.Rows(i)("fechaInicio")))
                         End If
                     Else
-                        ficheros.Add(CDate(dtCR.Rows(i)("fechaInicio")))
+                        fechasInicio.Add(CDate(dtCR.Rows(i)("fechaInicio")))
                     End If
                 End If
             Next
