@@ -228,7 +228,7 @@ errormanager:
                     ' The previous group's qualifier becomes a provisional start date, but only
                     ' when it parses and comes before this end date. A fechaInicio cell read later
                     ' for the same reading replaces it.
-                    If q.fechaFin Is Nothing = False AndAlso q.fechaFin.ToString <> "" Then
+                    If q.fechaFin Is Nothing = False AndAlso q.fechaFin <> "" Then
                         Dim fechaInicio As Date
                         If DateTime.TryParse(Datos.strToDate(fecha), fechaInicio) Then
                             If DateTime.Parse(Datos.strToDate(fecha)) < DateTime.Parse(q.fechaFin) Then
