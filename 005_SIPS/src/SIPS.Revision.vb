@@ -245,7 +245,7 @@ Partial Public Class SIPS
                 For x As Integer = 0 To tablaRev2.Rows.Count - 1
                     Dim encontrado As Boolean = False
                     For Each abo In conAbo
-                        If tablaRev2.Rows(x).Item("cup").ToString.Substring(0, 20) = abo.ToString.Substring(0, 20) Then
+                        If tablaRev2.Rows(x).Item("cup").ToString.Substring(0, 20) = abo.Substring(0, 20) Then
                             encontrado = True
                             Exit For
                         End If
