@@ -193,13 +193,13 @@ Partial Public Class SIPS
 
     Private Sub TraspasarBG_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles TraspasarBG.DoWork
         Try
-            Dim asb As Boolean = e.Argument
+            Dim seleccionados As Boolean = e.Argument
 
             ' Exceptions from Traspasar are caught here, so e.Error stays empty and the completed
             ' handler still shows the count.
             Try
 
-               Traspasar(asb)
+               Traspasar(seleccionados)
                
             Catch ex As Exception
             End Try
@@ -211,11 +211,11 @@ Partial Public Class SIPS
 
     Private Sub TraspasarBGV1_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles TraspasarBGV1.DoWork
         Try
-            Dim asb As Boolean = e.Argument
+            Dim seleccionados As Boolean = e.Argument
 
             Try
 
-                TraspasarV1(asb)
+                TraspasarV1(seleccionados)
 
             Catch ex As Exception
             End Try
