@@ -87,15 +87,15 @@ Partial Public Class SIPS
             ' The name is made of the year, the day of the year (1–366) and HHmmss. For example,
             ' day 37 at 14:25:30 gives "Consumos - <year>_37_142530.xlsx". Two exports in the same
             ' second get the same name.
-            Dim NombreCarpeta As String = String.Format("{0}{1}_{2}_{3:HHmmss}.xlsx",
+            Dim nombreFichero As String = String.Format("{0}{1}_{2}_{3:HHmmss}.xlsx",
                                                     nombre,
                                                     DateTime.Now.Year,
                                                     DateTime.Now.DayOfYear,
                                                     DateTime.Now)
-            Dim rutaWebCarpeta As String = System.IO.Path.Combine(carpeta, NombreCarpeta)
-            libro.Save(rutaWebCarpeta)
+            Dim rutaFichero As String = System.IO.Path.Combine(carpeta, nombreFichero)
+            libro.Save(rutaFichero)
             ' Opens the saved file with the program associated with .xlsx.
-            Process.Start(rutaWebCarpeta)
+            Process.Start(rutaFichero)
 
             MessageBox.Show("Proceso completado", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
 
@@ -173,14 +173,14 @@ Partial Public Class SIPS
                 System.IO.Directory.CreateDirectory(Datos.AppPath(True) & "ExportacionesSIPS")
             End If
             Dim carpeta As String = Datos.AppPath(True) & "ExportacionesSIPS"
-            Dim NombreCarpeta As String = String.Format("{0}{1}_{2}_{3:HHmmss}.xlsx",
+            Dim nombreFichero As String = String.Format("{0}{1}_{2}_{3:HHmmss}.xlsx",
                                                     nombre,
                                                     DateTime.Now.Year,
                                                     DateTime.Now.DayOfYear,
                                                     DateTime.Now)
-            Dim rutaWebCarpeta As String = System.IO.Path.Combine(carpeta, NombreCarpeta)
-            libro.Save(rutaWebCarpeta)
-            Process.Start(rutaWebCarpeta)
+            Dim rutaFichero As String = System.IO.Path.Combine(carpeta, nombreFichero)
+            libro.Save(rutaFichero)
+            Process.Start(rutaFichero)
 
             MessageBox.Show("Proceso completado", "Welnerio", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
 
