@@ -381,7 +381,7 @@ Partial Public Class SIPS
                      Next
                 Next
 
-                Dim notDefined As Boolean
+                Dim encontrado As Boolean
                 NoEncontrados = ""
 
                 ' Sheet rows are compared with dtSinCoincidencia on their first 20 characters, the
@@ -390,15 +390,15 @@ Partial Public Class SIPS
                 If dtSinCoincidencia.Rows.Count < ds.Tables(0).Rows.Count Then
 
                     For Each Row In ds.Tables(0).Rows
-                        notDefined = False
+                        encontrado = False
                         For Each RowNot In dtSinCoincidencia.Rows
 
                             If Row(0).ToString.Length >= 20 AndAlso Row(0).ToString.Substring(0, 20) = RowNot(0).ToString.Substring(0, 20) Then
-                                notDefined = True
+                                encontrado = True
                                 Exit For
                             End If
                         Next
-                        If notDefined = False Then
+                        If encontrado = False Then
                             If NoEncontrados = "" Then
                                 NoEncontrados = Row(0).ToString()
                             Else
