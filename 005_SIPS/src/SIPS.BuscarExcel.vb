@@ -67,11 +67,11 @@ Partial Public Class SIPS
     ''' </summary>
     Private Function dameTraspasados() As DataTable
         Try
-            Dim cmdNegocioPorEmpresa As New SqlCommand()
-            cmdNegocioPorEmpresa.Connection = dbSIGE
+            Dim cmdTraspasados As New SqlCommand()
+            cmdTraspasados.Connection = dbSIGE
             Dim dataSource As New DataTable()
-            cmdNegocioPorEmpresa.CommandText = "select * from SIPSTraspasados"
-            Dim dataAdapter As New SqlDataAdapter(cmdNegocioPorEmpresa)
+            cmdTraspasados.CommandText = "select * from SIPSTraspasados"
+            Dim dataAdapter As New SqlDataAdapter(cmdTraspasados)
             dataAdapter.Fill(dataSource)
 
 
