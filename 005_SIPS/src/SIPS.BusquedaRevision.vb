@@ -320,8 +320,7 @@ Partial Public Class SIPS
                 Dim anchos() As Integer = {22, 8, 30, 22, 16, 9, 8, 8, 8, 8, 8, 8}
                 lineas.Add(String.Join(" ", columnasRevision.Select(Function(col, c) Strings.Left(col.Replace("potenciasContratadasEnW", ""), anchos(c)).PadRight(anchos(c)))))
                 For Each abo As AbonadoRev In fichas
-                    Dim ficha As AbonadoRev = abo
-                    lineas.Add(String.Join(" ", anchos.Select(Function(ancho, c) Strings.Left(valor(ficha, c), ancho).PadRight(ancho))))
+                    lineas.Add(String.Join(" ", anchos.Select(Function(ancho, c) Strings.Left(valor(abo, c), ancho).PadRight(ancho))))
                 Next
                 escribirPdf(ruta, "Revisión de cambios en clientes", lineas)
         End Select
