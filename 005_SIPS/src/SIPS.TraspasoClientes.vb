@@ -252,8 +252,8 @@ ErrorTraspasoAltas:
         ' field holds only the latest one.
         m_Excel = New Microsoft.Office.Interop.Excel.Application
 
-        Dim diaSistema As System.Globalization.CultureInfo = System.Threading.Thread.CurrentThread.CurrentCulture
-        ' The thread culture is switched to es-ES before any cell is written; diaSistema holds the
+        Dim culturaSistema As System.Globalization.CultureInfo = System.Threading.Thread.CurrentThread.CurrentCulture
+        ' The thread culture is switched to es-ES before any cell is written; culturaSistema holds the
         ' previous one.
         System.Threading.Thread.CurrentThread.CurrentCulture = New System.Globalization.CultureInfo("es-ES")
 
@@ -323,7 +323,7 @@ ErrorTraspasoAltas:
         Hoja.Visible = Microsoft.Office.Interop.Excel.XlSheetVisibility.xlSheetVisible
         Hoja.Activate()
 
-        System.Threading.Thread.CurrentThread.CurrentCulture = diaSistema
+        System.Threading.Thread.CurrentThread.CurrentCulture = culturaSistema
 
         Exit Sub
 
@@ -332,7 +332,7 @@ ErrorLectura:
         MessageBox.Show(Err.Description, "Welnerio")
         If Hoja Is Nothing Then
             Cursor.Current = Cursors.Default
-            If diaSistema IsNot Nothing Then System.Threading.Thread.CurrentThread.CurrentCulture = diaSistema
+            If culturaSistema IsNot Nothing Then System.Threading.Thread.CurrentThread.CurrentCulture = culturaSistema
             Exit Sub
         End If
         ' Resume Next continues after the failing statement. One bad cell shows a message and the
