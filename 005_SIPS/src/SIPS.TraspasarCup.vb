@@ -121,10 +121,10 @@ Partial Public Class SIPS
             Fila2("medidabaja") = "No"
             Fila2("frec") = 1
             Fila2("frecuenciapor") = 5
-            Dim f_dFrecuencia As Date
+            Dim f_dFecha As Date
             ' TryParse guards Parse, so Parse cannot throw here. An unparseable date leaves
             ' FechaAlta unchanged.
-            If Date.TryParse(abonadoXML.fechaAltaSuministro, f_dFrecuencia) Then
+            If Date.TryParse(abonadoXML.fechaAltaSuministro, f_dFecha) Then
                 Fila2("FechaAlta") = Date.Parse(abonadoXML.fechaAltaSuministro)
             End If
             Dim w_tarifaAtrXML As String = ""
@@ -241,12 +241,12 @@ Partial Public Class SIPS
             Fila2("FechaAltaComer") = IIf(abonadoXML.fechaUltimoCambioComercializador Is Nothing Or abonadoXML.fechaUltimoCambioComercializador = "", DBNull.Value, abonadoXML.fechaUltimoCambioComercializador)
             ' DBNull.ToString is "", so an empty change date sets no expiry. Otherwise the expiry
             ' is one year after the last retailer change.
-            If Date.TryParse(Fila2("FechaAltaComer").ToString, f_dFrecuencia) Then
+            If Date.TryParse(Fila2("FechaAltaComer").ToString, f_dFecha) Then
                 Dim w_fDate As Date = Date.Parse(abonadoXML.fechaUltimoCambioComercializador)
                 Fila2("VencimientoContrato") = w_fDate.AddYears(1)
             End If
             If Not abonadoXML.fechaLimiteDerechosReconocidos Is Nothing Then
-                If Date.TryParse(abonadoXML.fechaLimiteDerechosReconocidos, f_dFrecuencia) Then
+                If Date.TryParse(abonadoXML.fechaLimiteDerechosReconocidos, f_dFecha) Then
                     Dim w_fDate As Date = Date.Parse(abonadoXML.fechaLimiteDerechosReconocidos)
                     ' Dates in year 9999 are not stored, and the column keeps its previous value.
                     If w_fDate.Year <> 9999 Then
@@ -255,7 +255,7 @@ Partial Public Class SIPS
                 End If
             End If
             If Not abonadoXML.fechaUltimaLectura Is Nothing Then
-                If Date.TryParse(abonadoXML.fechaUltimaLectura, f_dFrecuencia) Then
+                If Date.TryParse(abonadoXML.fechaUltimaLectura, f_dFecha) Then
                     Dim w_fDate As Date = Date.Parse(abonadoXML.fechaUltimaLectura)
                     If w_fDate.Year <> 9999 Then
                         Fila2("UltimaLectura") = Date.Parse(abonadoXML.fechaUltimaLectura)
