@@ -52,12 +52,10 @@ Partial Public Class SIPS
         Public Property direccionSuministro As String
 
         Public Function GetProperties() As System.Reflection.PropertyInfo()
-            Dim propertyInfos As System.Reflection.PropertyInfo() = Nothing
             Dim myType As Type = Me.GetType()
             ' Me.GetType() takes the runtime type, so a derived record also lists its own public
             ' properties; reflection does not guarantee the order of the properties it returns.
-            propertyInfos = myType.GetProperties(System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.Static Or System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.FlattenHierarchy)
-            Return propertyInfos
+            Return myType.GetProperties(System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.Static Or System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.FlattenHierarchy)
         End Function
 
         Public Function GetPropertiesValues() As Object()
@@ -90,10 +88,8 @@ Partial Public Class SIPS
         Public Property lecturas As List(Of Lectura)
 
         Public Function GetProperties() As System.Reflection.PropertyInfo()
-            Dim propertyInfos As System.Reflection.PropertyInfo() = Nothing
             Dim myType As Type = Me.GetType()
-            propertyInfos = myType.GetProperties(System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.Static Or System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.FlattenHierarchy)
-            Return propertyInfos
+            Return myType.GetProperties(System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.Static Or System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.FlattenHierarchy)
         End Function
 
         Public Function GetPropertiesValues() As Object()
@@ -141,10 +137,8 @@ Partial Public Class SIPS
         Public Property codigoTipoLectura As String
 
         Public Function GetProperties() As System.Reflection.PropertyInfo()
-            Dim propertyInfos As System.Reflection.PropertyInfo() = Nothing
             Dim myType As Type = Me.GetType()
-            propertyInfos = myType.GetProperties(System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.Static Or System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.FlattenHierarchy)
-            Return propertyInfos
+            Return myType.GetProperties(System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.Static Or System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.FlattenHierarchy)
         End Function
 
         Public Function GetPropertiesValues() As Object()
