@@ -10,7 +10,7 @@ Public Class F1ImportTests
         Return File.ReadAllText(Path.Combine(Path.GetDirectoryName(GetType(F1ImportTests).Assembly.Location), "F1", nombre))
     End Function
 
-    ''' <summary>Each electricity screen reads the invoice number it stores in FacturasXML and both IVA rates (incident 7).</summary>
+    ''' <summary>Each electricity screen reads the invoice number it stores in FacturasXML and both IVA rates.</summary>
     <Theory>
     <InlineData("FacturasXml", "F1_2014.xml", "2014-000123")>
     <InlineData("FacturasXml2017", "F1_2017.xml", "FE24-2017-000123")>
