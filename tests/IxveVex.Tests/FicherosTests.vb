@@ -4,9 +4,9 @@ Imports System.Security.Cryptography.X509Certificates
 Imports System.Xml
 
 ''' <summary>
-''' 003's own pieces that were missing: the CSV writer of the export screens and the F1 signing of option 110.
+''' Files 003 writes: the CSV of the export screens, the signed F1 of option 110 and the Facturae invoice body.
 ''' </summary>
-Public Class OwnGapsTests
+Public Class FicherosTests
 
     <Fact>
     Public Sub ElCsvEntrecomillaLosCamposYDoblaLasComillas()
