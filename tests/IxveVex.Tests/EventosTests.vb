@@ -102,8 +102,7 @@ Public Class EventosTests
         Dim f As IxveVex.frmControlFactuWeb = Nothing
         Mensajes(Sub() f = New IxveVex.frmControlFactuWeb)
         Using f
-            Dim textos = Mensajes(Sub() Lanzar(f.Enviar, "Click", EventArgs.Empty))
-            Assert.Equal({"MSG Debe seleccionar algún Registro"}, textos)
+            Assert.Equal({"MSG Debe seleccionar algún Registro"}, Mensajes(Sub() Lanzar(f.Enviar, "Click", EventArgs.Empty)))
         End Using
     End Sub
 
