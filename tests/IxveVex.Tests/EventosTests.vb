@@ -233,8 +233,7 @@ Public Class EventosTests
                 f.txtPotDesde.Text = "1,5"
                 f.txtPotHasta.Text = "10"
                 ' Without a database the search itself ends in its error box, after the power filter is built.
-                Dim textos = Mensajes(Sub() Lanzar(f.Visualizar, "Click", EventArgs.Empty))
-                Assert.DoesNotContain(textos, Function(t) t.Contains("potencia"))
+                Assert.DoesNotContain(Mensajes(Sub() Lanzar(f.Visualizar, "Click", EventArgs.Empty)), Function(t) t.Contains("potencia"))
                 Assert.Equal(" AND A.PCKW_AB >= 1.5 AND A.PCKW_AB <= 10", GetType(IxveVex.frmGenerarD1).GetField("filtropotencia", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f))
                 ' The customer list takes the same kW.
                 Dim clientes As New DataTable
