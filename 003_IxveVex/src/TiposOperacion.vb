@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Operation codes held in Datos.TipoOperacion for the FTP forms, the same codes frmFTP runs:
-''' 1 uploads the files and 2 deletes them (FrmPDFBloque.SubirCSV sets 2 and then 1).
+''' 1 uploads the files and 2 deletes them (FrmPDFBloque.SubirCSV sets Borrar and then Subir).
 ''' </summary>
 Public Enum TiposOperacion
     Subir = 1
