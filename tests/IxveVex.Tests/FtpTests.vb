@@ -75,7 +75,7 @@ Public Class FtpTests
 
     <Fact>
     Public Sub SubirDejaLaCarpetaLocalEnLaRemota()
-        Assert.Empty(Ejecutar(1, "subidas"))
+        Assert.Empty(Ejecutar(IxveVex.TiposOperacion.Subir, "subidas"))
         Assert.Equal({"a.xml=<a/>", "b.txt=bbb"}, EnServidor("subidas"))
     End Sub
 
@@ -91,7 +91,7 @@ Public Class FtpTests
     Public Sub EliminarBorraLosQueCumplenLaMascara()
         File.WriteAllText(Path.Combine(raiz, "srv", "subidas", "x.xml"), "x")
         File.WriteAllText(Path.Combine(raiz, "srv", "subidas", "y.pdf"), "y")
-        Assert.Empty(Ejecutar(2, "subidas/*.xml"))
+        Assert.Empty(Ejecutar(IxveVex.TiposOperacion.Borrar, "subidas/*.xml"))
         Assert.Equal({"y.pdf=y"}, EnServidor("subidas"))
     End Sub
 
@@ -115,7 +115,7 @@ Public Class FtpTests
 
     <Fact>
     Public Sub ClaveIncorrectaMuestraElErrorYNoSubeNada()
-        Assert.Equal({"MSG Error descargando ficheros: Authentication failed."}, Ejecutar(1, "subidas", "mala"))
+        Assert.Equal({"MSG Error descargando ficheros: Authentication failed."}, Ejecutar(IxveVex.TiposOperacion.Subir, "subidas", "mala"))
         Assert.Empty(EnServidor("subidas"))
     End Sub
 
