@@ -60,4 +60,21 @@ Public Class F1ImportTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Option 11: the F1 reader keeps every period of a capacitive energy term, as it does for the
+    ''' other energy terms.
+    ''' </summary>
+    <Theory>
+    <InlineData("FacturacionTD")>
+    <InlineData("FacturacionV3")>
+    Public Sub ElTerminoDeEnergiaCapacitivaGuardaTodosSusPeriodos(espacio As String)
+        Dim xml = "<MensajeFacturacion xmlns=""http://localhost/elegibilidad""><Facturas><FacturaATR><EnergiaCapacitiva><TerminoEnergiaCapacitiva>" &
+            "<Periodo><ValorEnergiaCapacitiva>5</ValorEnergiaCapacitiva></Periodo><Periodo><ValorEnergiaCapacitiva>7</ValorEnergiaCapacitiva></Periodo>" &
+            "</TerminoEnergiaCapacitiva></EnergiaCapacitiva></FacturaATR></Facturas></MensajeFacturacion>"
+        Dim tipo = GetType(IxveVex.Datos).Assembly.GetType("IxveVex." & espacio & ".MensajeFacturacion", True)
+        Dim m = New Global.Utilidades.Cadenas.XmlUtiles.XmlHelper().Deserialize(New Xml.Serialization.XmlSerializer(tipo), xml)
+        Dim periodos As IEnumerable(Of Object) = m.Facturas.FacturaATR(0).EnergiaCapacitiva.TerminoEnergiaCapacitiva(0).Periodo
+        Assert.Equal({5D, 7D}, periodos.Select(Function(p) CDec(p.ValorEnergiaCapacitiva)))
+    End Sub
+
 End Class

@@ -18,10 +18,9 @@ Namespace FacturacionTD
         Private fechaHastaField As Date
 
         ''' <summary>
-        ''' Unlike the other terms, this holds one period, not an array, so at most one Periodo
-        ''' element is written; Nothing omits it.
+        ''' Each item becomes a sibling Periodo element with no wrapper, and Nothing writes none.
         ''' </summary>
-        Private periodoField As FacturasFacturaATREnergiaCapacitivaTerminoEnergiaCapacitivaPeriodo
+        Private periodoField() As FacturasFacturaATREnergiaCapacitivaTerminoEnergiaCapacitivaPeriodo
 
         '''<remarks/>
         <System.Xml.Serialization.XmlElementAttribute(DataType:="date")>
@@ -46,12 +45,13 @@ Namespace FacturacionTD
         End Property
 
         '''<remarks/>
-        Public Property Periodo() As FacturasFacturaATREnergiaCapacitivaTerminoEnergiaCapacitivaPeriodo
+        <System.Xml.Serialization.XmlElementAttribute("Periodo")>
+        Public Property Periodo() As FacturasFacturaATREnergiaCapacitivaTerminoEnergiaCapacitivaPeriodo()
             Get
-                ' Returns the stored object itself, so changes made through it alter this term.
+                ' Returns the stored array itself, so changes made through it alter this term.
                 Return Me.periodoField
             End Get
-            Set(value As FacturasFacturaATREnergiaCapacitivaTerminoEnergiaCapacitivaPeriodo)
+            Set(value As FacturasFacturaATREnergiaCapacitivaTerminoEnergiaCapacitivaPeriodo())
                 Me.periodoField = value
             End Set
         End Property

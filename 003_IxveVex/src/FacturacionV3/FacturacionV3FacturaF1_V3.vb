@@ -85,7 +85,7 @@ Namespace FacturacionV3
 
         Private fechaHastaField As System.DateTime
 
-        Private periodoField As FacturasFacturaATREnergiaCapacitivaTerminoEnergiaCapacitivaPeriodo
+        Private periodoField() As FacturasFacturaATREnergiaCapacitivaTerminoEnergiaCapacitivaPeriodo
 
 
         <System.Xml.Serialization.XmlElementAttribute(DataType:="date")> _
@@ -111,14 +111,14 @@ Namespace FacturacionV3
 
 
         ''' <summary>
-        ''' With no XmlElement attribute the tag comes from the property name, Periodo. Only one
-        ''' such element maps to this property.
+        ''' Each item becomes a sibling Periodo element with no wrapper, and Nothing writes none.
         ''' </summary>
-        Public Property Periodo() As FacturasFacturaATREnergiaCapacitivaTerminoEnergiaCapacitivaPeriodo
+        <System.Xml.Serialization.XmlElementAttribute("Periodo")> _
+        Public Property Periodo() As FacturasFacturaATREnergiaCapacitivaTerminoEnergiaCapacitivaPeriodo()
             Get
                 Return Me.periodoField
             End Get
-            Set(ByVal value As FacturasFacturaATREnergiaCapacitivaTerminoEnergiaCapacitivaPeriodo)
+            Set(ByVal value As FacturasFacturaATREnergiaCapacitivaTerminoEnergiaCapacitivaPeriodo())
                 Me.periodoField = value
             End Set
         End Property
