@@ -124,66 +124,66 @@ Public Class frmCambiosGIS
         dtAbonados.Clear()
         daAbonados.Fill(dtAbonados)
 
-        ' This step and those that follow change only the last row in the table. If the query
-        ' returns no rows, Rows.Count - 1 is -1 and the indexer throws; the caller's Try reports
-        ' that error.
-        If dtAbonados.Rows(dtAbonados.Rows.Count - 1)("X").ToString.Trim = "0" Then
-            dtAbonados.Rows(dtAbonados.Rows.Count - 1)("X") = DBNull.Value
-            dtAbonados.Rows(dtAbonados.Rows.Count - 1)("Y") = DBNull.Value
-        End If
-
-        ' If either coordinate is "0", both X and Y are cleared, so the point never keeps one
-        ' coordinate without the other.
-        If dtAbonados.Rows(dtAbonados.Rows.Count - 1)("Y").ToString.Trim = "0" Then
-            dtAbonados.Rows(dtAbonados.Rows.Count - 1)("X") = DBNull.Value
-            dtAbonados.Rows(dtAbonados.Rows.Count - 1)("Y") = DBNull.Value
-        End If
-
-        dtAbonados.Rows(dtAbonados.Rows.Count - 1)("CENTRO_TRANSFORMACION") = ""
-
-        dtAbonados.Rows(dtAbonados.Rows.Count - 1)("NOMBRE_TITULAR") = dtAbonados.Rows(dtAbonados.Rows.Count - 1)("NOMBRE_TITULAR").ToString.Replace("'", "")
-        dtAbonados.Rows(dtAbonados.Rows.Count - 1)("CALLE") = dtAbonados.Rows(dtAbonados.Rows.Count - 1)("CALLE").ToString.Replace("'", "")
-        dtAbonados.Rows(dtAbonados.Rows.Count - 1)("EXTENSION") = dtAbonados.Rows(dtAbonados.Rows.Count - 1)("EXTENSION").ToString.Replace("'", "")
-        dtAbonados.Rows(dtAbonados.Rows.Count - 1)("ACLARADOR") = dtAbonados.Rows(dtAbonados.Rows.Count - 1)("ACLARADOR").ToString.Replace("'", "")
-        dtAbonados.Rows(dtAbonados.Rows.Count - 1)("CIUDAD") = dtAbonados.Rows(dtAbonados.Rows.Count - 1)("CIUDAD").ToString.Replace("'", "")
-        ' The decimal comma becomes a dot, for example "3,45" becomes "3.45". A value that is
-        ' exactly "0" becomes empty.
-        dtAbonados.Rows(dtAbonados.Rows.Count - 1)("POTENCIA_CONTRATADA_P1") = IIf(dtAbonados.Rows(dtAbonados.Rows.Count - 1)("POTENCIA_CONTRATADA_P1").ToString.Replace(",", ".") <> "0", dtAbonados.Rows(dtAbonados.Rows.Count - 1)("POTENCIA_CONTRATADA_P1").ToString.Replace(",", "."), "")
-        dtAbonados.Rows(dtAbonados.Rows.Count - 1)("POTENCIA_CONTRATADA_P2") = IIf(dtAbonados.Rows(dtAbonados.Rows.Count - 1)("POTENCIA_CONTRATADA_P2").ToString.Replace(",", ".") <> "0", dtAbonados.Rows(dtAbonados.Rows.Count - 1)("POTENCIA_CONTRATADA_P2").ToString.Replace(",", "."), "")
-        dtAbonados.Rows(dtAbonados.Rows.Count - 1)("POTENCIA_CONTRATADA_P3") = IIf(dtAbonados.Rows(dtAbonados.Rows.Count - 1)("POTENCIA_CONTRATADA_P3").ToString.Replace(",", ".") <> "0", dtAbonados.Rows(dtAbonados.Rows.Count - 1)("POTENCIA_CONTRATADA_P3").ToString.Replace(",", "."), "")
-        dtAbonados.Rows(dtAbonados.Rows.Count - 1)("MARCA") = dtAbonados.Rows(dtAbonados.Rows.Count - 1)("MARCA").ToString.Replace("'", "")
-        dtAbonados.Rows(dtAbonados.Rows.Count - 1)("TIPO_CONTADOR") = dtAbonados.Rows(dtAbonados.Rows.Count - 1)("TIPO_CONTADOR").ToString.Replace("'", "")
-
-        ' Cuts SITUACION to its first 6 characters, for example "Instalado" becomes "Instal".
-        If dtAbonados.Rows(dtAbonados.Rows.Count - 1)("SITUACION").ToString.Length > 6 Then
-            dtAbonados.Rows(dtAbonados.Rows.Count - 1)("SITUACION") = dtAbonados.Rows(dtAbonados.Rows.Count - 1)("SITUACION").ToString.Substring(0, 6)
-        End If
-
-        Dim salida As Double
-        ' ICP is kept only when it parses as a number no greater than 99. Text that does not
-        ' parse, and values such as 100, are blanked.
-        If Not Double.TryParse(dtAbonados.Rows(dtAbonados.Rows.Count - 1)("ICP").ToString, salida) Then
-            dtAbonados.Rows(dtAbonados.Rows.Count - 1)("ICP") = ""
-        Else
-            If salida > 99 Then
-                dtAbonados.Rows(dtAbonados.Rows.Count - 1)("ICP") = ""
+        ' Each row of the table is cleaned in turn. With no rows there is nothing to clean.
+        For Each fila As DataRow In dtAbonados.Rows
+            If fila("X").ToString.Trim = "0" Then
+                fila("X") = DBNull.Value
+                fila("Y") = DBNull.Value
             End If
-        End If
 
-        Dim salida2 As Date
-        If DateTime.TryParse(dtAbonados.Rows(dtAbonados.Rows.Count - 1)("FECHA_INSTALACION").ToString, salida2) Then
-            dtAbonados.Rows(dtAbonados.Rows.Count - 1)("FECHA_INSTALACION") = salida2
-        Else
-            dtAbonados.Rows(dtAbonados.Rows.Count - 1)("FECHA_INSTALACION") = DBNull.Value
-        End If
+            ' If either coordinate is "0", both X and Y are cleared, so the point never keeps one
+            ' coordinate without the other.
+            If fila("Y").ToString.Trim = "0" Then
+                fila("X") = DBNull.Value
+                fila("Y") = DBNull.Value
+            End If
 
-        If DateTime.TryParse(dtAbonados.Rows(dtAbonados.Rows.Count - 1)("FECHA_REVISION").ToString, salida2) Then
-            dtAbonados.Rows(dtAbonados.Rows.Count - 1)("FECHA_REVISION") = salida2
-        Else
-            dtAbonados.Rows(dtAbonados.Rows.Count - 1)("FECHA_REVISION") = ""
-        End If
+            fila("CENTRO_TRANSFORMACION") = ""
 
-        dtAbonados.Rows(dtAbonados.Rows.Count - 1)("PROPIEDAD") = dtAbonados.Rows(dtAbonados.Rows.Count - 1)("PROPIEDAD").ToString.Replace("'", "")
+            fila("NOMBRE_TITULAR") = fila("NOMBRE_TITULAR").ToString.Replace("'", "")
+            fila("CALLE") = fila("CALLE").ToString.Replace("'", "")
+            fila("EXTENSION") = fila("EXTENSION").ToString.Replace("'", "")
+            fila("ACLARADOR") = fila("ACLARADOR").ToString.Replace("'", "")
+            fila("CIUDAD") = fila("CIUDAD").ToString.Replace("'", "")
+            ' The decimal comma becomes a dot, for example "3,45" becomes "3.45". A value that is
+            ' exactly "0" becomes empty.
+            fila("POTENCIA_CONTRATADA_P1") = IIf(fila("POTENCIA_CONTRATADA_P1").ToString.Replace(",", ".") <> "0", fila("POTENCIA_CONTRATADA_P1").ToString.Replace(",", "."), "")
+            fila("POTENCIA_CONTRATADA_P2") = IIf(fila("POTENCIA_CONTRATADA_P2").ToString.Replace(",", ".") <> "0", fila("POTENCIA_CONTRATADA_P2").ToString.Replace(",", "."), "")
+            fila("POTENCIA_CONTRATADA_P3") = IIf(fila("POTENCIA_CONTRATADA_P3").ToString.Replace(",", ".") <> "0", fila("POTENCIA_CONTRATADA_P3").ToString.Replace(",", "."), "")
+            fila("MARCA") = fila("MARCA").ToString.Replace("'", "")
+            fila("TIPO_CONTADOR") = fila("TIPO_CONTADOR").ToString.Replace("'", "")
+
+            ' Cuts SITUACION to its first 6 characters, for example "Instalado" becomes "Instal".
+            If fila("SITUACION").ToString.Length > 6 Then
+                fila("SITUACION") = fila("SITUACION").ToString.Substring(0, 6)
+            End If
+
+            Dim salida As Double
+            ' ICP is kept only when it parses as a number no greater than 99. Text that does not
+            ' parse, and values such as 100, are blanked.
+            If Not Double.TryParse(fila("ICP").ToString, salida) Then
+                fila("ICP") = ""
+            Else
+                If salida > 99 Then
+                    fila("ICP") = ""
+                End If
+            End If
+
+            Dim salida2 As Date
+            If DateTime.TryParse(fila("FECHA_INSTALACION").ToString, salida2) Then
+                fila("FECHA_INSTALACION") = salida2
+            Else
+                fila("FECHA_INSTALACION") = DBNull.Value
+            End If
+
+            If DateTime.TryParse(fila("FECHA_REVISION").ToString, salida2) Then
+                fila("FECHA_REVISION") = salida2
+            Else
+                fila("FECHA_REVISION") = ""
+            End If
+
+            fila("PROPIEDAD") = fila("PROPIEDAD").ToString.Replace("'", "")
+        Next
     End Sub
 
     Private Sub btnActualizar_Click(sender As Object, e As EventArgs) Handles btnActualizar.Click
