@@ -108,10 +108,11 @@ Partial Public Class frmControlFactuTelsaNorMulti
                                          "left join Abonados on FacturasPDFClientes.empresa=Abonados.empresa and FacturasPDFClientes.Cliente=Abonados.CodAbonado " & _
                                          "left join usuarios ug on facturaspdfclientes.empresa=ug.empresa and facturaspdfclientes.gestorgenerado=ug.codusuario " & _
                                          "left join usuarios ue on facturaspdfclientes.empresa=ue.empresa and facturaspdfclientes.gestorenviado=ue.codusuario " & _
-                                         " where " & filtro
-        ' All four parameters are always added, but the query only uses the ones whose clause was
-        ' appended above. The values are sent as text, so SQL Server converts them to the column
-        ' types.
+                                         " where FacturasPDFClientes.empresa=@Empresa and " & filtro
+        ' The company is always used. The four filter parameters are always added, but the query
+        ' only uses the ones whose clause was appended above. The values are sent as text, so SQL
+        ' Server converts them to the column types.
+        comando.Parameters.AddWithValue("@Empresa", CodigoEmpresa)
         comando.Parameters.AddWithValue("@DesdeCliente", txtDesdeCliente.Text)
         comando.Parameters.AddWithValue("@HastaCliente", txtHastaCliente.Text)
         comando.Parameters.AddWithValue("@FechaDesde", txtFechaDesde.Text)

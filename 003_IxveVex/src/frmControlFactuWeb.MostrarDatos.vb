@@ -58,7 +58,7 @@ Partial Public Class frmControlFactuWeb
                     Cadsql = "ImpresionFactura='E' and FechaEnviado is null"
                 Else
                     If FiltroError.Checked Then
-                        Cadsql = " ImpresionFactura='E' and Factura in (Select factura from facturaspdfclienteserrores)"
+                        Cadsql = " ImpresionFactura='E' and Factura in (Select factura from facturaspdfclienteserrores where empresa=@Empresa)"
                     Else
                         Cadsql = "ImpresionFactura='E' and not FechaEnviado is null"
                     End If
@@ -74,7 +74,7 @@ Partial Public Class frmControlFactuWeb
                         Cadsql = "ImpresionFactura='W' and FechaEnviado is null"
                     Else
                         If FiltroError.Checked Then
-                            Cadsql = " ImpresionFactura='W' and Factura in (Select factura from facturaspdfclienteserrores)"
+                            Cadsql = " ImpresionFactura='W' and Factura in (Select factura from facturaspdfclienteserrores where empresa=@Empresa)"
 
                         Else
                             Cadsql = "ImpresionFactura='W' and not FechaEnviado is null"
@@ -139,6 +139,7 @@ Partial Public Class frmControlFactuWeb
 
         Dim cmdDatos As New SqlCommand
         cmdDatos.Connection = Datos.db
+        cmdDatos.Parameters.AddWithValue("@Empresa", Datos.CodigoEmpresa)
         ' Parameters are added under the same empty-text tests as their placeholders, so both must
         ' change together. Values go in as text and are converted by the server.
         If txtDesdeCliente.Text <> "" Then
@@ -157,7 +158,7 @@ Partial Public Class frmControlFactuWeb
         ' Boton is 1 when the invoice has a PDF name, otherwise 0. Mail takes the first non-empty
         ' of EmailEnvio, EmailFactu and EmailTitular, falling back to [E-mail]. The embedded tab
         ' is only whitespace in the SQL.
-        cmdDatos.CommandText = "Select FacturasPDFClientes.*, Abonados.AltaTension, (case isnull(facturaspdfclientes.nombrepdf,'') when '' then 0 else 1 end) as Boton, Abonados.NombreTitular, Abonados.NIF, Abonados.ImpresionFactura, ug.nomusuario as nomgen, ue.nomusuario as nomenv,  ISNULL(VariosTipoReport,'') as VariosTipoReport,   (case isnull(Abonados.EmailEnvio,'') when '' then (case isnull(Abonados.EmailFactu,'') when '' then" & vbTab & "(case isnull(Abonados.EmailTitular,'')  when '' then Abonados.[E-mail] else Abonados.EmailTitular end) else Abonados.EmailFactu end) else Abonados.EmailEnvio end ) as Mail  from FacturasPDFClientes left join Abonados on FacturasPDFClientes.empresa=Abonados.empresa and FacturasPDFClientes.Cliente=Abonados.CodAbonado left join usuarios ug on facturaspdfclientes.empresa=ug.empresa and facturaspdfclientes.gestorgenerado=ug.codusuario left join usuarios ue on facturaspdfclientes.empresa=ue.empresa and facturaspdfclientes.gestorenviado=ue.codusuario  where " & Cadsql
+        cmdDatos.CommandText = "Select FacturasPDFClientes.*, Abonados.AltaTension, (case isnull(facturaspdfclientes.nombrepdf,'') when '' then 0 else 1 end) as Boton, Abonados.NombreTitular, Abonados.NIF, Abonados.ImpresionFactura, ug.nomusuario as nomgen, ue.nomusuario as nomenv,  ISNULL(VariosTipoReport,'') as VariosTipoReport,   (case isnull(Abonados.EmailEnvio,'') when '' then (case isnull(Abonados.EmailFactu,'') when '' then" & vbTab & "(case isnull(Abonados.EmailTitular,'')  when '' then Abonados.[E-mail] else Abonados.EmailTitular end) else Abonados.EmailFactu end) else Abonados.EmailEnvio end ) as Mail  from FacturasPDFClientes left join Abonados on FacturasPDFClientes.empresa=Abonados.empresa and FacturasPDFClientes.Cliente=Abonados.CodAbonado left join usuarios ug on facturaspdfclientes.empresa=ug.empresa and facturaspdfclientes.gestorgenerado=ug.codusuario left join usuarios ue on facturaspdfclientes.empresa=ue.empresa and facturaspdfclientes.gestorenviado=ue.codusuario  where FacturasPDFClientes.empresa=@Empresa and " & Cadsql
         Dim da1 As New SqlDataAdapter(cmdDatos)
         ' A new table is filled on each call, and the grid is rebound to it.
         dtDatos = New DataTable
