@@ -250,7 +250,7 @@ Partial Public Class frmConsulFacturasIE
         Dim DatosTabla As New DataTable
         Dim Informe As New crConsulFacturas
         Try
-            ' #tmpcrConsulFacturas is a session temp table filled by SELECT INTO, which fails if the table
+            ' #tmpcrConsulFacturas is a temp table filled by SELECT INTO, which fails if the table
             ' still exists, so it is dropped first. Errors from the drop are ignored here and only
             ' show up when the SELECT INTO runs.
             sql = "IF OBJECT_ID('tempdb..#tmpcrConsulFacturas') IS NOT NULL DROP TABLE #tmpcrConsulFacturas"
@@ -292,10 +292,9 @@ Partial Public Class frmConsulFacturasIE
             cmd.Parameters.Add("@FechaInicial", SqlDbType.DateTime).Value = DateTime.Parse(TxtDesde.Text)
             cmd.Parameters.Add("@FechaFinal", SqlDbType.DateTime).Value = DateTime.Parse(TxtHasta.Text)
             cmd.Parameters.Add("@Comunidad", SqlDbType.Int).Value = CodCom
-            cmd.ExecuteNonQuery()
-
-            sql = "SELECT * FROM #tmpcrConsulFacturas"
-            cmd = New SqlCommand(sql, db)
+            ' A temp table made by a parameterized command lasts only as long as that command, so
+            ' it is read back in the same batch.
+            cmd.CommandText &= "; SELECT * FROM #tmpcrConsulFacturas"
             da = New SqlDataAdapter(cmd)
             da.Fill(DatosTabla)
             Titulo = "Listado General según Pantalla"
@@ -317,9 +316,9 @@ Partial Public Class frmConsulFacturasIE
             cmd.Parameters.Add("@EMPRESA", SqlDbType.Int).Value = CodigoEmpresa
             cmd.Parameters.Add("@FechaInicial", SqlDbType.DateTime).Value = DateTime.Parse(TxtDesde.Text)
             cmd.Parameters.Add("@FechaFinal", SqlDbType.DateTime).Value = DateTime.Parse(TxtHasta.Text)
-            cmd.ExecuteNonQuery()
-            sql = "SELECT * FROM #tmpcrConsulFacturas"
-            cmd = New SqlCommand(sql, db)
+            ' A temp table made by a parameterized command lasts only as long as that command, so
+            ' it is read back in the same batch.
+            cmd.CommandText &= "; SELECT * FROM #tmpcrConsulFacturas"
             da = New SqlDataAdapter(cmd)
             da.Fill(DatosTabla)
             Titulo = "Listado General por Comunidades"
