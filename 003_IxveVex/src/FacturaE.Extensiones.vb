@@ -322,8 +322,8 @@ Partial Public Class FacturaE
                         XMLW.WriteEndElement() 'TipoLectura
                     End If
                     XMLW.WriteStartElement("ConsumoCalculado")
-                    Dim consumoC As Double = Double.Parse(dtPeaje(0)("LecturaReacP" & x & "Act")) - _
-                       Double.Parse(dtPeaje(0)("LecturaReacP" & x & "Ant"))
+                    Dim consumoC As Double = lecturaPF - _
+                       lecturaPA
                     XMLW.WriteString(consumoC.ToString("F").Replace(",", "."))
                     XMLW.WriteEndElement() 'Consumo Calculado
 
@@ -337,20 +337,24 @@ Partial Public Class FacturaE
             'Desgloses de consumo
             XMLW.WriteStartElement("UtilitiesDesgloseConsumos")
             XMLW.WriteStartElement("DesglosesConsumos")
-            ' All six active periods are always listed. Their readings and consumptions are parsed
-            ' without a null check.
+            ' All six active periods are always listed. Only the values that are null are left
+            ' out.
             For x As Integer = 1 To 6
 
                 XMLW.WriteStartElement("DesgloseConsumos")
                 XMLW.WriteStartElement("Tipo")
                 XMLW.WriteString("Periodo " & x & " Activa")
                 XMLW.WriteEndElement()
-                XMLW.WriteStartElement("ConsumoLeido")
-                XMLW.WriteString(Double.Parse(dtPeaje(0)("LecturaP" & x & "Act")).ToString("F").Replace(",", "."))
-                XMLW.WriteEndElement() 'ConsumoLeido
-                XMLW.WriteStartElement("ConsumoCalculado")
-                XMLW.WriteString(Double.Parse(dtPeaje(0)("ConsumoP" & x)).ToString("F").Replace(",", "."))
-                XMLW.WriteEndElement() 'ConsumoCalculado
+                If dtPeaje(0)("LecturaP" & x & "Act") IsNot DBNull.Value Then
+                    XMLW.WriteStartElement("ConsumoLeido")
+                    XMLW.WriteString(Double.Parse(dtPeaje(0)("LecturaP" & x & "Act")).ToString("F").Replace(",", "."))
+                    XMLW.WriteEndElement() 'ConsumoLeido
+                End If
+                If dtPeaje(0)("ConsumoP" & x) IsNot DBNull.Value Then
+                    XMLW.WriteStartElement("ConsumoCalculado")
+                    XMLW.WriteString(Double.Parse(dtPeaje(0)("ConsumoP" & x)).ToString("F").Replace(",", "."))
+                    XMLW.WriteEndElement() 'ConsumoCalculado
+                End If
                 XMLW.WriteStartElement("UnidadMedida")
                 XMLW.WriteString("kWh")
                 XMLW.WriteEndElement() 'UnidadMedida
