@@ -228,8 +228,8 @@ Partial Module Datos
         End If
         dtEmail = Nothing
 
-        ' With no address found, nothing is sent and no log row is written. The completion message
-        ' still shows unless an error already cleared bEnviado.
+        ' With no address found, nothing is sent and no log row is written, and the send is
+        ' reported as failed with the reason in the error log.
         If EmailDestinatario <> "" Then
 
             Dim Mensaje As String = ""
@@ -280,10 +280,10 @@ Partial Module Datos
             Dim MultiDest As String() = EmailDestinatario.Split(";")
 
             For NumeroDestinatarios As Integer = 0 To MultiDest.Length - 1
-                ' An empty or malformed address, such as the empty piece after a trailing ';',
-                ' makes Add raise an error. The handler logs it and marks the send as failed,
-                ' while the loop goes on with the next address.
-                Mail.To.Add(MultiDest(NumeroDestinatarios))
+                ' An empty piece, as left by a trailing ';', is skipped because Add rejects it. A
+                ' malformed address makes Add raise an error. The handler logs it and marks the
+                ' send as failed, while the loop goes on with the next address.
+                If MultiDest(NumeroDestinatarios).Trim <> "" Then Mail.To.Add(MultiDest(NumeroDestinatarios))
             Next
 
             Dim MultiCCo As String()
@@ -293,7 +293,7 @@ Partial Module Datos
 
                     If MultiCCo.ToString.Trim <> "" Then
                         For NumeroDestinatarios As Integer = 0 To MultiCCo.Length - 1
-                            Mail.Bcc.Add(MultiCCo(NumeroDestinatarios))
+                            If MultiCCo(NumeroDestinatarios).Trim <> "" Then Mail.Bcc.Add(MultiCCo(NumeroDestinatarios))
                         Next
                     End If
                 End If
@@ -329,6 +329,9 @@ Partial Module Datos
                 Insertar.ExecuteNonQuery()
             End If
 
+        Else
+            bEnviado = False
+            LogErrores = LogErrores & "El abonado " & ClienteReclamacion & " no tiene dirección de e-mail" & ControlChars.CrLf
         End If
 
         If SmtpBushido IsNot Nothing Then SmtpBushido.Dispose()
