@@ -432,15 +432,13 @@ Err_:
                 If Not IO.Directory.Exists(rutaCarpetaTemporal) Then
                     IO.Directory.CreateDirectory(rutaCarpetaTemporal)
                 End If
-                'Movemos el fichero a esa carpeta.
-                File.Move(Ruta, RutaNoFirmado)
                 Dim api As VerifactuAPI = New VerifactuAPI("")
 
 
 
                 Dim xmlDoc As New XmlDocument()
                 xmlDoc.PreserveWhitespace = True
-                xmlDoc.Load(RutaNoFirmado)
+                xmlDoc.Load(Ruta)
                 Dim cm As New SqlClient.SqlCommand("Select max(codigo) as Maximo from LogEnvioAPIExterna  where empresa=@Empresa ", db)
                 cm.Parameters.AddWithValue("@Empresa", CodigoEmpresa)
                 Dim da As New SqlClient.SqlDataAdapter(cm)
@@ -465,6 +463,10 @@ Err_:
                 System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls12
 
                 Dim Respuesta As String = api.EnvioAEATFactura(xmlDoc, URL, certificado)
+                ' The file is moved only once the send has an answer, so after a failed send it
+                ' stays where it was and can be sent again.
+                'Movemos el fichero a esa carpeta.
+                File.Move(Ruta, RutaNoFirmado)
                 Dim FechaRespuesta As Date = Now
 
                 ' The log row is written only after a response comes back. If the send throws,
