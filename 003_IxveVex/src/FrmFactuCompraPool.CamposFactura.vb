@@ -121,7 +121,7 @@ Partial Public Class FrmFactuCompraPool
                                 ' The loop stops at the first row for this supplier, so the order
                                 ' of dtMover decides which of its invoices is displayed.
                                 For Each Fila As DataRow In dtMover.Rows
-                                    If Fila.Item("PROVEEDOR").ToString = TxtCodProv.Text Then
+                                    If Fila.Item("PROVEEDOR").ToString = Integer.Parse(TxtCodProv.Text).ToString Then
                                         Exit For
                                     End If
                                     iMover = iMover + 1
@@ -285,7 +285,7 @@ Partial Public Class FrmFactuCompraPool
                                 For Each Fila As DataRow In dtMover.Rows
                                     ' A row matches only on supplier and series together; the
                                     ' first such row is shown.
-                                    If Fila.Item("PROVEEDOR").ToString = TxtCodProv.Text And Fila.Item("serie").ToString = TxtSerie.Text Then
+                                    If Fila.Item("PROVEEDOR").ToString = Integer.Parse(TxtCodProv.Text).ToString And Fila.Item("serie").ToString.ToUpper = TxtSerie.Text.ToUpper Then
                                         Exit For
                                     End If
                                     iMover = iMover + 1
@@ -357,7 +357,7 @@ Partial Public Class FrmFactuCompraPool
                                 For Each Fila As DataRow In dtMover.Rows
                                     ' Supplier, series and invoice number must all match for the
                                     ' row to be chosen.
-                                    If Fila.Item("PROVEEDOR").ToString = TxtCodProv.Text And Fila.Item("serie").ToString = TxtSerie.Text And Fila.Item("NumeroFactura").ToString = TxtFactura.Text Then
+                                    If Fila.Item("PROVEEDOR").ToString = Integer.Parse(TxtCodProv.Text).ToString And Fila.Item("serie").ToString.ToUpper = TxtSerie.Text.ToUpper And Fila.Item("NumeroFactura").ToString.ToUpper = TxtFactura.Text.ToUpper Then
                                         Exit For
                                     End If
                                     iMover = iMover + 1
