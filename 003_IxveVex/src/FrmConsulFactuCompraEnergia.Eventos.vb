@@ -57,6 +57,7 @@ Partial Public Class FrmConsulFactuCompraEnergia
             ' first row.
             dvGen = New DataView(dtGen)
             gridGen.SetDataBinding(dvGen, "", True)
+            GridGen1.SetDataBinding(dvGen, "", True)
             ' The sort is picked from the sender's name, so renamed radio buttons would leave the
             ' order unchanged.
             If CType(sender, RadioButton).Name.ToUpper = "RBPROVEEDOR" Then

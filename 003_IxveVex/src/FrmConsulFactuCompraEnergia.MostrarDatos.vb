@@ -27,9 +27,10 @@ Partial Public Class FrmConsulFactuCompraEnergia
         TabPage2.BringToFront()
 
         ' The view adds the sort by supplier, series and number, and replaces the unsorted binding
-        ' that Mostrardatos set on gridGen.
+        ' that Mostrardatos set on both grids, so GridGen1 keeps listing gridGen's rows.
         dvGen = New DataView(dtGen)
         gridGen.SetDataBinding(dvGen, "", True)
+        GridGen1.SetDataBinding(dvGen, "", True)
         dvGen.Sort = "Proveedor,Serie,NumeroFactura"
         Exit Sub
 Error1:

@@ -374,10 +374,11 @@ vbError:
     Private Sub ExcelExportacion_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExcelExportacion.Click
 
         Try
-            ' Tab 0 exports the table bound to gridGen. Any other tab exports dtLineas.
+            ' Tab 0 exports the rows bound to gridGen, in the order shown. Any other tab exports
+            ' dtLineas.
             If Tab1.SelectedIndex = 0 Then
                 'Exportamos a Excel el Listado que se visualice
-                ExcelLineas(gridGen.DataSource, 1)
+                ExcelLineas(If(TypeOf gridGen.DataSource Is DataView, DirectCast(gridGen.DataSource, DataView).ToTable(), gridGen.DataSource), 1)
             Else
                 'Exportamos a Excel el Listado que se visualice
                 ExcelLineas(dtLineas, 1)

@@ -73,6 +73,32 @@ Public Class PantallasTests
     End Sub
 
     <Fact>
+    Public Sub ConsulFactuCompraEnergia_LaFacturaElegidaEnLaListaOrdenadaEsLaDeSusLineas()
+        Dim f As IxveVex.FrmConsulFactuCompraEnergia = Nothing
+        Mensajes(Sub() f = New IxveVex.FrmConsulFactuCompraEnergia)
+        Using f
+            Dim datos As New DataTable
+            datos.Columns.Add("Proveedor", GetType(Integer))
+            For Each c In {"Serie", "NumeroFactura"}
+                datos.Columns.Add(c)
+            Next
+            datos.Rows.Add(3, "C", "30")
+            datos.Rows.Add(1, "A", "10")
+            datos.Rows.Add(2, "B", "20")
+            GetType(IxveVex.FrmConsulFactuCompraEnergia).GetField("dtGen", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, datos)
+            ' Both grids bound to the loaded table, as Mostrardatos leaves them.
+            Mensajes(Sub() f.gridGen.SetDataBinding(datos, "", True))
+            Mensajes(Sub() f.GridGen1.SetDataBinding(datos, "", True))
+            ' Choosing the supplier order lists the invoices as 1, 2, 3; the lines are read from GridGen1.
+            ' Each move of GridGen1 then loads that invoice's lines, which ends in a message box here (no database).
+            Mensajes(Sub() f.RBProveedor.Checked = Not f.RBProveedor.Checked)
+            Mensajes(Sub() f.gridGen.Bookmark = 2)
+            Assert.Equal(3, f.gridGen.Columns(0).Value)
+            Assert.Equal(3, f.GridGen1.Columns(0).Value)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub FactuCompraPool_CancelarSinFacturasDesmarcaElIEDeLaTerceraLinea()
         ' The form writes its pickers' dates as dd/MM/yyyy, as the Spanish culture it runs under reads them.
         Dim cultura = Threading.Thread.CurrentThread.CurrentCulture
