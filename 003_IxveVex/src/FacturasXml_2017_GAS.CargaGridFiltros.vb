@@ -42,7 +42,8 @@ Partial Public Class FacturasXml_2017_GAS
                 tipo = "%"
             Else
                 If rbEnergia.Checked = True Then
-                    tipo = "Energia"
+                    ' The gas imports store their toll invoices with the type "Peaje".
+                    tipo = "Peaje"
                 Else
                     tipo = "Varios"
                 End If

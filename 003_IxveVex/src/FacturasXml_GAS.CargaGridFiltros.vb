@@ -44,7 +44,8 @@ Partial Public Class FacturasXml_GAS
                 tipo = "%"
             Else
                 If rbEnergia.Checked Then
-                    tipo = "Energia"
+                    ' The gas imports store their toll invoices with the type "Peaje".
+                    tipo = "Peaje"
                 Else
                     tipo = "Varios"
                 End If
