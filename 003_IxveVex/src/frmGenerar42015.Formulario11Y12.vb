@@ -257,7 +257,7 @@ Partial Public Class frmGenerar42015
             Dim codigoEmpresaR1 = CodigoEmpR1(Datos.CodigoEmpresa)
 
             Dim query = "Select centros.nudo, centros.Potencia, centros.Tension, centros.TipoInstalacion, t.Centro, '' as CINI, t.CodigoInterno as maquina, "
-            query += "p.Potencia as potencia, t.Titularidad "
+            query += "p.Potencia as potenciaTrafo, t.Titularidad "
             query += " from TransformadoresBajaMedia t "
             query += " left join centros on t.Empresa=centros.empresa and t.Centro = centros.codcentro "
             query += " left join InstalacionesPotencias p on t.Empresa=p.Empresa and t.Potencia=p.Codigo "
@@ -302,8 +302,8 @@ Partial Public Class frmGenerar42015
                 registro("ct") = r("Centro")
                 registro("cini") = getCINIFrm11(r("Potencia").ToString, r("TipoInstalacion").ToString, r("Tension").ToString)
                 registro("maquina") = r("maquina").ToString
-                If r("potencia").ToString <> "" Then
-                    registro("potencia") = r("potencia")
+                If r("potenciaTrafo").ToString <> "" Then
+                    registro("potencia") = r("potenciaTrafo")
                 Else
                     registro("potencia") = DBNull.Value
                 End If

@@ -14,7 +14,7 @@ Partial Public Class frmGenerar82022
         Try
 
             Dim Dis As String = CodigoEmpR1(CodigoEmpresa)
-            Dim sentizaje As String = "Select centros.nudo, centros.Potencia, centros.Tension, centros.TipoInstalacion, t.Centro, '' as CINI, t.CodigoInterno as maquina, p.Potencia as potencia, t.Titularidad,t.estado,t.fechainstalacion,Centros.Codigocini " _
+            Dim sentizaje As String = "Select centros.nudo, centros.Potencia, centros.Tension, centros.TipoInstalacion, t.Centro, '' as CINI, t.CodigoInterno as maquina, p.Potencia as potenciaTrafo, t.Titularidad,t.estado,t.fechainstalacion,Centros.Codigocini " _
                 & " from TransformadoresBajaMedia t " _
                 & " inner join centros on t.Empresa=centros.empresa and t.Centro = centros.codcentro " _
                 & " left join InstalacionesPotencias p on t.Empresa=p.Empresa and t.Potencia=p.Codigo " _
@@ -67,8 +67,8 @@ Partial Public Class frmGenerar82022
                 newrowt("maquina") = dr("maquina").ToString
                 ' A transformer with no matching power code gets a null power from the left join.
                 ' That null is kept, and the file gets an empty field for it.
-                If Not dr("potencia").ToString = "" Then
-                    newrowt("potencia") = dr("potencia")
+                If Not dr("potenciaTrafo").ToString = "" Then
+                    newrowt("potencia") = dr("potenciaTrafo")
                 Else
                     newrowt("potencia") = DBNull.Value
                 End If
