@@ -57,7 +57,7 @@ Partial Public Class frmGenerar82022
             For Each r1 As DataRow In dt1.Rows
                 Dim row0 As DataRow = dt0.NewRow()
 
-                Dim sql2 As Object = "SELECT distinct left(recibografico.CUPS,20) as CUPS,m.descripcion,con.telefono, abonados.codabonado,(case isnull([abonados historico].empresa,0) when 0 then Abonados.acfactura else [abonados historico].acfactura end) as Acfactura, AD, ten.Fases as fases, alq.PrecioActual as alquiler, Abonados.PCKW_AB as potencia, con.numeroserie, tar.Descripcion as tarifa, Abonados." & fechaAlta & " as Ainstalacion, (case isdate(con.instal) when 0 then '' else con.instal end) as Cinstalacion " _
+                Dim sql2 As Object = "SELECT distinct left(recibografico.CUPS,20) as CUPS,m.descripcion,con.telefono, abonados.codabonado,(case isnull([abonados historico].empresa,0) when 0 then Abonados.acfactura else [abonados historico].acfactura end) as Acfactura, AD, ten.Fases as fases, alq.PrecioActual as alquiler, Abonados.PCKW_AB as potencia, con.numeroserie, tar.Descripcion as tarifa, Abonados." & fechaAlta & " as Ainstalacion, (case isdate(con.instal) when 0 then '' else con.instal end) as Cinstalacion,isnull(con.situaciontg,0) as SituacionTG " _
                              & " FROM recibografico left join abonados " _
                              & "on recibografico.empresa=abonados.empresa and recibografico.codabonado=abonados.codabonado left join [abonados historico] " _
                              & "on recibografico.empresa=[abonados historico].empresa and [abonados historico].cambiotd=1 and recibografico.codabonado=[abonados historico].codabonado and recibografico.fecha<[abonados historico].fechatraspaso  left join contadores con on Abonados.empresa = con.empresa " _
@@ -65,7 +65,7 @@ Partial Public Class frmGenerar82022
                              & " left join [TIPOS Alquiler] alq on Abonados.empresa = alq.Empresa and Abonados.TAlqReac = alq.CodAlquiler  left join EstructuraTarifasPeajes tar on (case isnull([abonados historico].empresa,0) when 0 then Abonados.empresa else [abonados historico].empresa end) = tar.Empresa and (case isnull([abonados historico].empresa,0) " _
                              & "when 0 then Abonados.tarifapeaje else [abonados historico].tarifapeaje end) = tar.Tarifa   left join TENSIONSUMINISTRO ten on ten.Empresa = Abonados.empresa and ten.CODIGO = Abonados.tensión left join marcas m on con.marca = m.codigo " _
                              & " WHERE recibografico.Empresa= " & CodigoEmpresa & " and left(recibografico.cups,20) = @cups AND YEAR(recibografico.fecha) = " & Now.Year - 1 _
-                             & " group by abonados.codabonado, (case isnull([abonados historico].empresa,0) when 0 then Abonados.acfactura else [abonados historico].acfactura end), AD, recibografico.cups,m.descripcion,con.telefono, ten.Fases, alq.PrecioActual, Abonados.PCKW_AB, con.numeroserie, tar.Descripcion, con.instal, abonados." & fechaAlta & " "
+                             & " group by abonados.codabonado, (case isnull([abonados historico].empresa,0) when 0 then Abonados.acfactura else [abonados historico].acfactura end), AD, recibografico.cups,m.descripcion,con.telefono, ten.Fases, alq.PrecioActual, Abonados.PCKW_AB, con.numeroserie, tar.Descripcion, con.instal, abonados." & fechaAlta & ",isnull(con.situaciontg,0) "
 
 
                 Dim c As New SqlCommand(CType(sql2, String), db)
