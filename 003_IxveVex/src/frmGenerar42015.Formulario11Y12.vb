@@ -19,7 +19,7 @@ Partial Public Class frmGenerar42015
             Dim codigoEmpresaR1 = CodigoEmpR1(Datos.CodigoEmpresa)
 
 
-            Dim query = "Select Centros.*, Ciudades.CodigoINE As CiudadINE, Tablaprovincias.CodigoINE As ProvinciaINE "
+            Dim query = "Select Centros.*, Ciudades.CodigoINE As CiudadINE, Tablaprovincias.CodigoINE As CodigoProvinciaINE "
             query += " FROM Centros "
             query += " LEFT JOIN Tablaprovincias On Centros.ProvinciaINE = Tablaprovincias.[prov-cod] And Centros.Empresa = Tablaprovincias.[prov-emp] "
             query += " LEFT JOIN Ciudades On Centros.Empresa = Ciudades.empresa And Centros.MunicipioINE = Ciudades.codigo "
@@ -79,8 +79,8 @@ Partial Public Class frmGenerar42015
 
                 ' Only a five-character province code is used, keeping its first two characters
                 ' ("12345" becomes "12"). Other lengths leave the field empty.
-                If r("ProvinciaINE").ToString.Length = 5 Then
-                    registro("provincia") = r("ProvinciaINE").ToString.Substring(0, 2)
+                If r("CodigoProvinciaINE").ToString.Length = 5 Then
+                    registro("provincia") = r("CodigoProvinciaINE").ToString.Substring(0, 2)
                 End If
                 ' Empty high-side voltage is stored as null, so its field comes out empty.
                 registro("tension") = IIf(r("TensionLadoAlta").ToString <> "", r("TensionLadoAlta"), DBNull.Value)
