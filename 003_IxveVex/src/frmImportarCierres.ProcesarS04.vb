@@ -362,7 +362,7 @@ Partial Public Class frmImportarCierres
 
                 Dim fs As New FileInfo(Fichero)
                 Dim NombreFichero As String = fs.Name
-                If Facturar = True Then
+                If Facturar = True AndAlso Not ArchivoError Then
                     If Not Directory.Exists(rutaImportarManual & "Procesados\" & rptname & "\") Then
                         Directory.CreateDirectory(rutaImportarManual & "Procesados\" & rptname & "\")
                     End If
@@ -405,9 +405,7 @@ Partial Public Class frmImportarCierres
 
 ErrorHandler:
 
-        If Facturado = True Then
-            ArchivoError = True
-        End If
+        ArchivoError = True
         If HayLecturaAnterior = True Then
             TablaActual = True
         Else

@@ -100,4 +100,29 @@ Public Class TareasTests
         End Try
     End Sub
 
+    ''' <summary>frmImportarCierres: an S04 file whose database steps fail is reported as not processed and is not filed under Procesados.</summary>
+    <Fact>
+    Public Sub ImportarCierres_UnS04QueFallaSeAvisaYNoPasaAProcesados()
+        Dim carpeta As String = Path.Combine(Path.GetTempPath(), "CierresS04_" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
+        Directory.CreateDirectory(carpeta)
+        Dim fichero = Path.Combine(carpeta, "cierres_S04_0001.xml")
+        File.WriteAllText(fichero, "<Report IdRpt=""S04"" IdPet=""0"" Version=""3.1.c""><Cnc Id=""CIR0000000001""><Cnt Id=""CIR0000000002"">" &
+                          "<S04 Ctr=""1"" Pt=""0"" Fhi=""20240301000000000W"" Fhf=""20240401000000000W"" Mx=""1200"" Fx=""20240315120000000W"">" &
+                          "<Value AIa=""1500"" AIi=""100"" AEa=""0"" AEi=""0"" R1a=""10"" R1i=""1"" R4a=""0"" R4i=""0""/></S04></Cnt></Cnc></Report>")
+        Dim errores = Path.Combine(IxveVex.Datos.AppPath(False), "FicherosS04")
+        Dim habiaErrores = Directory.Exists(errores)
+        Try
+            Using f As New IxveVex.frmImportarCierres
+                Campo(f, "rutaImportarManual", carpeta)
+                ' No database here: the company's settings and the meters cannot be read.
+                Dim avisos = Mensajes(Sub() f.ProcesarS04(fichero))
+                Assert.Contains(avisos, Function(m) m.StartsWith("MSG El fichero") AndAlso m.EndsWith("no se pudo procesar"))
+                Assert.False(File.Exists(Path.Combine(carpeta, "Procesados", "S04", "cierres_S04_0001.xml")))
+            End Using
+        Finally
+            Directory.Delete(carpeta, True)
+            If Not habiaErrores AndAlso Directory.Exists(errores) Then Directory.Delete(errores, True)
+        End Try
+    End Sub
+
 End Class
