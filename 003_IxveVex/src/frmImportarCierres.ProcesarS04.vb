@@ -71,8 +71,11 @@ Partial Public Class frmImportarCierres
                         Dim añoOrg As String
                         Dim MesOrg As String
 
-                        añoOrg = año
-                        MesOrg = Format(mes + 1, "00")
+                        ' The closing of the chosen month falls on day 1 of the next one, in January of
+                        ' the next year for December. The month is read from the screen because a
+                        ' bimonthly meter below sets mes to the bimester for the files that follow.
+                        añoOrg = año + CInt(cmbMes.SelectedItem) \ 12
+                        MesOrg = Format(CInt(cmbMes.SelectedItem) Mod 12 + 1, "00")
                         For fila As Integer = 0 To dsFichero.Tables("Cnc").Rows.Count - 1
 
 
