@@ -16,8 +16,9 @@ Partial Public Class FrmConsulFactuCompraEnergia
         Dim RecuperaComprasLiquidaciones As System.Data.DataTable
 
         ' An error in any statement below shows its message and then resumes at the next
-        ' statement, so the rest of the loop still runs after a failed read or Update. This
-        ' includes the line that flags the invoice as transferred.
+        ' statement. Inside the loop it also marks the current invoice as failed, so that
+        ' invoice's writes and its transferred flag are skipped.
+        Dim FacturaConError As Boolean
         On Error GoTo Err_
 
         If MessageBox.Show("¿Desea Traspasar a Facturas de Proveedores las Facturas de Compra de Energía que no hayan sido traspasadas?", "Welnerio", MessageBoxButtons.YesNo) <> Windows.Forms.DialogResult.Yes Then
@@ -135,6 +136,7 @@ Partial Public Class FrmConsulFactuCompraEnergia
 
 
         For indiceFactura = 0 To dttraspaso.Rows.Count - 1
+            FacturaConError = False
 
             ' The counter is zero-based and shown before the row is processed, so the first row
             ' reads "0 de N".
@@ -625,22 +627,23 @@ Partial Public Class FrmConsulFactuCompraEnergia
                 End If
 
 
-                daDetalle.Update(dtPedido)
+                If Not FacturaConError Then daDetalle.Update(dtPedido)
                 ' dtpool and dtrenrolio keep their rows across passes. After a successful Update
                 ' the adapter accepts the changes, so each later Update inserts only the rows
-                ' added in the current pass.
-                da1.Update(dtpool)
+                ' added in the current pass. A failed invoice's rows are dropped below instead.
+                If Not FacturaConError Then da1.Update(dtpool)
                 'GUARDA INSERTO DE RENROLIO
-                daBe.Update(dtrenrolio)
+                If Not FacturaConError Then daBe.Update(dtrenrolio)
                 ' The invoice is flagged 'SI' only after its supplier invoice and receipt tables
-                ' have been sent. Later runs select only rows whose Traspasado is null or 'NO', so
-                ' a flagged invoice is never picked up again.
+                ' have been sent without error. Later runs select only rows whose Traspasado is
+                ' null or 'NO', so a flagged invoice is never picked up again and a failed one is.
                 Dim SqlUpdatealbaranes = New SqlCommand("update PoolComprasFacturasDatos set Traspasado='SI' where empresa=@Empresa and Proveedor=@Proveedor and Serie=@Serie and NumeroFactura=@NumeroFactura", db)
                 SqlUpdatealbaranes.Parameters.Add("@Empresa", SqlDbType.Int).Value = Datos.CodigoEmpresa
                 SqlUpdatealbaranes.Parameters.Add("@Proveedor", SqlDbType.Int).Value = dttraspaso.Rows(indiceFactura).Item("Proveedor")
                 SqlUpdatealbaranes.Parameters.Add("@Serie", SqlDbType.NVarChar).Value = dttraspaso.Rows(indiceFactura).Item("Serie").ToString
                 SqlUpdatealbaranes.Parameters.Add("@NumeroFactura", SqlDbType.NVarChar).Value = dttraspaso.Rows(indiceFactura).Item("NumeroFactura").ToString
-                SqlUpdatealbaranes.ExecuteNonQuery()
+                If Not FacturaConError Then SqlUpdatealbaranes.ExecuteNonQuery()
+                If FacturaConError Then dtpool.RejectChanges() : dtrenrolio.RejectChanges()
             Else
                 ' This branch covers an invoice whose linked receipt has a state other than 'N'.
                 ' Nothing is written except the transferred flag.
@@ -669,6 +672,7 @@ Partial Public Class FrmConsulFactuCompraEnergia
         Exit Sub
 Err_:
         MsgBox(Err.Description)
+        FacturaConError = True
         Resume Next
     End Sub
 
