@@ -85,8 +85,8 @@ Partial Public Class FrmFactuCompraPool
 
             If rutaArchivoXML = "" Then Continue For
 
-            ' The counter goes up before parsing. The final message therefore includes files whose
-            ' later steps raised errors.
+            ' The counter goes up before parsing, and goes back down when a later step of the file
+            ' raises an error, so the final message counts only the files imported whole.
             fic = fic + 1
 
             Dim ds As New DataSet
@@ -338,6 +338,7 @@ Partial Public Class FrmFactuCompraPool
             DT3.Rows(0)("PorcentajeIE") = PorcentajeIE
             DT3.Rows(0)("CuotaIE") = CuotaIE
             DT3.Rows(0)("TipoEnergia") = "E"
+            If flag Then fic = fic - 1 : Continue For
 
             ' This first Update writes the header before the lines are inserted. After it the row
             ' counts as unchanged, so the changes made further down are sent as an UPDATE by the
@@ -457,10 +458,12 @@ Partial Public Class FrmFactuCompraPool
 
                 dblImporteLinea = dblImporteLinea + (Importe * Coeficiente)
 
+                If flag Then Exit For
                 If db.State = ConnectionState.Open Then Else db.Open()
                 CMD4.ExecuteNonQuery()
 
             Next
+            If flag Then fic = fic - 1 : Continue For
 
 
             If Vendida = True Then
@@ -500,6 +503,7 @@ Partial Public Class FrmFactuCompraPool
             End If
 
             SDA3.Update(DT3)
+            If flag Then fic = fic - 1
 
         Next
 
@@ -510,10 +514,10 @@ Partial Public Class FrmFactuCompraPool
 
         Exit Sub
 salir:
-        ' Resume Next continues with the statement after the one that failed. A bad file therefore
-        ' does not skip the rest of its invoice: the remaining steps still run with whatever
-        ' values were set, and the loop goes on.
+        ' Resume Next continues with the statement after the one that failed. flag marks the
+        ' file as failed, so it stops before its next write, is not counted, and the loop goes on.
         MessageBox.Show(Err.Description, "Welnerio")
+        flag = True
         Resume Next
 
 

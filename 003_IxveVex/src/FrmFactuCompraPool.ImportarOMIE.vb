@@ -20,8 +20,8 @@ Partial Public Class FrmFactuCompraPool
         Dim EsFacturaCompra As Boolean
 
         ' Any runtime error shows its description, and Resume Next continues at the statement
-        ' after the one that failed. The import therefore carries on with whatever values were
-        ' already set instead of stopping.
+        ' after the one that failed. The handler also clears procesarArchivo, so the current file
+        ' stops before its next write and is not counted as imported.
         On Error GoTo Salir
 
         lbFicherosLocales.Items.Clear()
@@ -51,7 +51,7 @@ Partial Public Class FrmFactuCompraPool
             ' file.
             pbrImportacion.Value = RegistroN + 1
             pbrImportacion.Refresh()
-            procesarArchivo = False
+            procesarArchivo = True
 
             Dim CuentaExcepciones As Integer = 0
             Dim ValorCelda As String
@@ -299,6 +299,7 @@ Partial Public Class FrmFactuCompraPool
                     dtb.Rows(0)("CuotaIE") = CuotaIE
                     dtb.Rows(0)("TipoEnergia") = "E"
                     dtb.Rows(0)("CargoAbono") = "C"
+                    If Not procesarArchivo Then numFacturas = numFacturas - 1 : Continue For
                     ' This first Update accepts the changes, so the second Update below issues an
                     ' UPDATE for the ISP and SumaImportes changes rather than a second INSERT.
                     adtBus.Update(dtb)
@@ -463,10 +464,12 @@ Partial Public Class FrmFactuCompraPool
                         ' Line amounts add up with their signs, unlike the energy totals below.
                         SumaImportes = SumaImportes + ImporteLinea
 
+                        If Not procesarArchivo Then Exit For
                         If db.State <> ConnectionState.Open Then db.Open()
                         CmdInsertaLinea.ExecuteNonQuery()
 
                     Next
+                    If Not procesarArchivo Then numFacturas = numFacturas - 1 : Continue For
 
                     If IE <> 0 Then
                         '*********
@@ -576,8 +579,10 @@ Partial Public Class FrmFactuCompraPool
                     cmdActualizar.Parameters.Add("@SERIE", SqlDbType.NVarChar).Value = SerieFactura
                     cmdActualizar.Parameters.Add("@NUMEROFACTURA", SqlDbType.NVarChar).Value = Format(NumeroFactura, "0000")
 
+                    If Not procesarArchivo Then numFacturas = numFacturas - 1 : Continue For
                     If db.State <> ConnectionState.Open Then db.Open()
                     cmdActualizar.ExecuteNonQuery()
+                    If Not procesarArchivo Then numFacturas = numFacturas - 1
 
                 Else
                     numFacturas = numFacturas - 1
@@ -586,14 +591,14 @@ Partial Public Class FrmFactuCompraPool
             End If
         Next
 
-        ' The count excludes files without tax bases, but files that hit errors may still be
-        ' included.
+        ' The count excludes files without tax bases and files that hit errors.
         MessageBox.Show("Proceso Completado. Se importaron " & numFacturas & " facturas.", "Welnerio")
         PanelImportacion.Visible = False : pbrImportacion.Value = 0
         Exit Sub
 
 Salir:
         MessageBox.Show(Err.Description, "Welnerio")
+        procesarArchivo = False
         Resume Next
 
     End Sub

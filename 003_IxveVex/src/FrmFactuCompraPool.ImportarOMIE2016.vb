@@ -7,8 +7,8 @@ Partial Public Class FrmFactuCompraPool
 
     Public Sub ImportarFacturasXML_OMIE_2016(ruta As String)
         ' Any error shows its message and then resumes at the statement after the one that failed.
-        ' A file that fails partway therefore keeps running with whatever values were already set,
-        ' and the loop moves on.
+        ' It also sets LineaError, so a file that fails partway stops before its next write, is not
+        ' counted, and the loop moves on.
         On Error GoTo Salir
         Dim fichero As String
         Dim facturas As Integer
@@ -302,6 +302,7 @@ Partial Public Class FrmFactuCompraPool
                 dt.Rows(0).Item("CuotaIE") = CuotaIE
                 dt.Rows(0).Item("PorcentajeIE") = PorcentajeIE
 
+                If LineaError Then facturas = facturas - 1 : Continue For
                 ' The header is saved before the lines are written. It is saved again after the
                 ' lines with the totals derived from them.
                 dp.Update(dt)
@@ -388,9 +389,11 @@ Partial Public Class FrmFactuCompraPool
                     cmdInsertLinea.Parameters("@IMPORTE").Value = Importe11 * Multiplicador
                     SumaImportes += Importe11 * Multiplicador
 
+                    If LineaError Then Exit For
                     If db.State <> ConnectionState.Open Then db.Open()
                     cmdInsertLinea.ExecuteNonQuery()
                 Next
+                If LineaError Then facturas = facturas - 1 : Continue For
 
                 If OrdenInsercion = True Then
                     dt.Rows(0).Item("EnergiaVendida") = SumaEnergia
@@ -428,6 +431,7 @@ Partial Public Class FrmFactuCompraPool
                     dt.Rows(0).Item("CargoAbono") = "V"
                 End If
                 dp.Update(dt)
+                If LineaError Then facturas = facturas - 1
 
             End If
 
@@ -441,6 +445,7 @@ Partial Public Class FrmFactuCompraPool
         Exit Sub
 Salir:
         MessageBox.Show(Err.Description, "Welnerio")
+        LineaError = True
         Resume Next
 
 
