@@ -389,6 +389,24 @@ Partial Public Class SIPS
                         End Using
                     End If
                 End If
+                ' One value pattern checks one cell, so a code would pass on its city or its province
+                ' alone. With both given after a distributor, tariff or postal code index, the codes
+                ' are first cut to those of the city, which then counts as matched (distriCiudad 1).
+                If distriTarifaCPbool And listaCups.Count > 0 And txtFiltroCiudad.Text <> "" And txtFiltroCiudad.Text <> "Ciudad..." And txtFiltroProvincia.Text <> "" And txtFiltroProvincia.Text <> "Provincia..." Then
+                    Dim scanCiudad As ScanSpec = New ScanSpec().AddRow(listaCups)
+                    scanCiudad.KeysOnly = True
+                    scanCiudad.AddColumn("municipioPS")
+                    scanCiudad.ValueRegex = "(?i:" & txtFiltroCiudad.Text & ")"
+                    listaCups = New List(Of String)
+                    Using s As ITableScanner = table.CreateScanner(scanCiudad)
+                        Dim cell As New Cell()
+                        While s.Next(cell)
+                            listaCups.Add(cell.Key.Row)
+                        End While
+                    End Using
+                    distriTarifaCPbool = False
+                    distriCiudad = 1
+                End If
                 ' With no codes found, including when no filter was filled in, the result is one
                 ' empty page numbered 1 rather than no pages.
                 If listaCups.Count = 0 Then
@@ -408,9 +426,9 @@ Partial Public Class SIPS
                 If distriTarifaCPbool Then
                     If txtFiltroCiudad.Text <> "" And txtFiltroCiudad.Text <> "Ciudad..." Then
                         scanSpec1.AddColumn("municipioPS")
-                        ' The city and province patterns are joined with "|", so with both present
-                        ' a row passes if either column value matches, not both. The text goes in
-                        ' unescaped, so regex symbols typed by the user take effect.
+                        ' With both city and province the codes were already cut to the city above,
+                        ' so only one of the patterns is added here. The text goes in unescaped, so
+                        ' regex symbols typed by the user take effect.
                         scanSpec1.ValueRegex &= "(?i:" & txtFiltroCiudad.Text & ")"
 
                     End If

@@ -122,6 +122,25 @@ Public Class BusquedaTests
     End Sub
 
     <Fact>
+    Public Sub ConDistribuidoraYTarifaLaCiudadYLaProvinciaSeCumplenAmbas()
+        File.AppendAllText(Path.Combine(almacen, "SIPS", "Datos.tsv"), Cups1 & vbTab & "distriTarifa" & vbTab & "DISTRIBUIDORA A2.0TD" & vbLf &
+                           Cups3 & vbTab & "distriTarifa" & vbTab & "DISTRIBUIDORA A2.0TD" & vbLf)
+        Using f = Formulario()
+            Dim buscar = Function(ciudad As String, provincia As String)
+                             f.txtDis.Text = "DISTRIBUIDORA A"
+                             f.txtTar.Text = "2.0TD"
+                             f.txtFiltroCiudad.Text = ciudad
+                             f.txtFiltroProvincia.Text = provincia
+                             Llamar(f, "cargarDatos")
+                             Return f.toddo.Paginas(0).Abonados.Select(Function(a) a.CUPS).ToArray()
+                         End Function
+            Assert.Equal({Cups1}, buscar("valencia", "Valencia"))
+            Assert.Empty(buscar("VALENCIA", "Madrid"))
+            Assert.Equal({Cups3}, buscar("", "Madrid"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub PaginaDeCienEnCienYAvanzaHastaLaUltima()
         Using f = Formulario()
             f.txtFiltroCP.Text = "46002"
