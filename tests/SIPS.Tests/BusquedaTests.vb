@@ -306,6 +306,18 @@ Public Class BusquedaTests
     End Sub
 
     <Fact>
+    Public Sub UnaBusquedaLopdNuevaEmpiezaEnSuPrimeraPagina()
+        Using f = Formulario()
+            f.txtFiltroNombreV1.Text = "garcia"
+            Llamar(f, "cargarDatosV1")
+            f.paginaMostradaV1 = 1
+            Assert.Empty(Mensajes(Sub() Llamar(f, "BuscarExcelBGV1_RunWorkerCompleted", Nothing, Nothing)))
+            Assert.Equal("Página 1 de 1", f.lblPaginaV1.Text)
+            Assert.Same(f.toddoV1.Paginas(0).Abonados, f.gridDatosV1.DataSource)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub LaBusquedaLopdPorTarifaSeDetieneAlCancelar()
         Using f = Formulario()
             f.CargarGridBGV1.CancelAsync()
