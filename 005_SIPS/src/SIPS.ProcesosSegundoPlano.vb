@@ -418,7 +418,7 @@ Partial Public Class SIPS
             End If
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "Welnerio")
         End Try
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Welnerio")

@@ -339,6 +339,13 @@ Public Class BusquedaTests
     End Sub
 
     <Fact>
+    Public Sub SiLaHojaExcelDelTraspasoNoSePuedeLeerSeAvisa()
+        Using f = Formulario()
+            Assert.Single(Mensajes(Sub() Llamar(f, "ImportarExcelBG_DoWork", Nothing, Nothing)))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ElDetalleAvisaSiNoPuedeLeerLosConsumos()
         Using f = Formulario()
             f.txtFiltroCUPS.Text = Cups1
