@@ -224,9 +224,9 @@ Partial Public Class SIPS
                 For Each rows In tablaRev2.Rows
                     Dim enc As Boolean = False
                     For Each abo In conAbo
-                        ' Both sides are cut to 20 characters, so any CUPS shorter than that
-                        ' raises here and ends the load through the Catch.
-                        If rows(0).ToString.Substring(0, 20) = abo.Substring(0, 20) Then
+                        ' Both sides are cut to 20 characters; a CUPS shorter than that, such as
+                        ' an empty one, is taken as not found.
+                        If rows(0).ToString.Length >= 20 AndAlso rows(0).ToString.Substring(0, 20) = abo.Substring(0, 20) Then
                             enc = True
                             Exit For
                         End If
@@ -245,7 +245,7 @@ Partial Public Class SIPS
                 For x As Integer = 0 To tablaRev2.Rows.Count - 1
                     Dim encontrado As Boolean = False
                     For Each abo In conAbo
-                        If tablaRev2.Rows(x).Item("cup").ToString.Substring(0, 20) = abo.Substring(0, 20) Then
+                        If tablaRev2.Rows(x).Item("cup").ToString.Length >= 20 AndAlso tablaRev2.Rows(x).Item("cup").ToString.Substring(0, 20) = abo.Substring(0, 20) Then
                             encontrado = True
                             Exit For
                         End If
