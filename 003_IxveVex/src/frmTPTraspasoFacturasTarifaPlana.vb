@@ -135,11 +135,13 @@ Public Class frmTPTraspasoFacturasTarifaPlana
             ' left out, so running the same range again does not pick them up. Each invoice takes
             ' one plan row of its client, preferring the one in force on the invoice date. DISTINCT
             ' only collapses identical rows, so an invoice still yields one row for each distinct
-            ' receipt amount; the loop below transfers only the first of them.
+            ' receipt amount; the loop below transfers only the first of them. No deduction is
+            ' worked out here, so DeduccionTarifaPlana is NULL (written as 0) and RActual keeps the
+            ' receipt amount, as the apply screens do for an invoice without a flat-rate change.
             sql = "SELECT DISTINCT RG.Fecha, RG.NumFactura, RG.CodAbonado, RG.NombreAbonado, " & _
                   " RG.NIF, RG.CUPS, TPC.TIPO, TPC.Aplicacion, RG.BaseImponible, " & _
                   " RG.BaseImponible AS BaseImponibleFacturada, RG.ImporteIVA, RG.Importe, " & _
-                  " R.IMPORTE AS Recibo " & _
+                  " R.IMPORTE AS Recibo, NULL AS DeduccionTarifaPlana, R.IMPORTE AS RActual " & _
                   "FROM ReciboGrafico RG " & _
                   "INNER JOIN Recibo R ON RG.CodAbonado = R.CODIGO_CLIENTE " & _
                   " AND RG.NumFactura=R.CODIGO_FACTURA AND RG.Empresa=R.CODIGO_EMPRESA " & _
