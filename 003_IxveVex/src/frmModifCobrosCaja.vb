@@ -152,9 +152,10 @@ Public Class frmModifCobrosCaja
     Private Sub Guardar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Guardar.Click
         Try
             If rbModificar.Checked = True Then
-                ' Here the row is identified by FECHACOBRO. All three edit fields must hold
-                ' parseable values; an empty one makes Parse throw before anything is written.
-                Dim cmdGuardar As New SqlCommand("UPDATE COBROSCAJA SET FECHAPAGO=@FECHAPAGO, IMPORTECOBRADO=@IMPORTECOBRADO, IMPORTEGASTOS=@IMPORTEGASTOS WHERE EMPRESA=@EMPRESA AND NUMERORECIBO=@NUMERORECIBO AND FECHACOBRO=@FECHACOBRO", db)
+                ' The row is identified by FECHAPAGO, as in the lookup and the delete. All three
+                ' edit fields must hold parseable values; an empty one makes Parse throw before
+                ' anything is written.
+                Dim cmdGuardar As New SqlCommand("UPDATE COBROSCAJA SET FECHAPAGO=@FECHAPAGO, IMPORTECOBRADO=@IMPORTECOBRADO, IMPORTEGASTOS=@IMPORTEGASTOS WHERE EMPRESA=@EMPRESA AND NUMERORECIBO=@NUMERORECIBO AND FECHAPAGO=@FECHACOBRO", db)
                 cmdGuardar.Parameters.Add("@EMPRESA", SqlDbType.Int).Value = CodigoEmpresa
                 cmdGuardar.Parameters.Add("@NUMERORECIBO", SqlDbType.Int).Value = Integer.Parse(txtNumeroRecibo.Text)
                 cmdGuardar.Parameters.Add("@FECHACOBRO", SqlDbType.DateTime).Value = DateTime.Parse(txtFechaCobro.Text)
@@ -172,7 +173,9 @@ Public Class frmModifCobrosCaja
                 cmdGuardar.ExecuteNonQuery()
 
 
-                ' Reload so the left column shows what was stored.
+                ' Reload so the left column shows what was stored. The row now carries the new
+                ' date, so the lookup follows it.
+                txtFechaCobro.Text = txtFechaPagoGuardar.Text
                 Call MostrarDatos()
             Else
                 ' Any answer other than Yes leaves the record untouched.
