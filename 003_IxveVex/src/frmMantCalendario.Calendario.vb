@@ -143,7 +143,7 @@ button1_Click_Error:
 
     End Sub
     Private t As String
-    Private Sub pnl1_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Label30.Click, Label23.Click, Label31.Click, Label24.Click, Label29.Click, Label22.Click, Label42.Click, Label41.Click, Label40.Click, Label39.Click, Label37.Click, Label38.Click, Label36.Click
+    Private Sub pnl1_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Label30.Click, Label23.Click, Label31.Click, Label24.Click, Label29.Click, Label22.Click, Label42.Click, Label41.Click, Label40.Click, Label39.Click, Label37.Click, Label38.Click, Label36.Click, Label1.Click, Label2.Click, Label3.Click, Label4.Click, Label5.Click, Label6.Click, Label7.Click, Label8.Click, Label9.Click, Label10.Click, Label11.Click, Label12.Click, Label13.Click, Label14.Click, Label15.Click, Label16.Click, Label17.Click, Label18.Click, Label19.Click, Label20.Click, Label21.Click, Label25.Click, Label26.Click, Label27.Click, Label28.Click, Label32.Click, Label33.Click, Label34.Click, Label35.Click
 
         '    INACTIVO          SUPENDIDO       AZUL    S
         '    VISPERA           VISPERA         ROJO    V

@@ -574,6 +574,20 @@ Public Class PantallasTests
         End Using
     End Sub
 
+    ''' <summary>Calendar: a day in the first weeks of the month takes the chosen type when clicked, as the later ones do.</summary>
+    <Fact>
+    Public Sub MantCalendario_UnDiaDeLasPrimerasSemanasTomaElTipoElegido()
+        Dim f As IxveVex.frmMantCalendario = Nothing
+        Mensajes(Sub() f = New IxveVex.frmMantCalendario)
+        Using f
+            f.rbFESTIVO.Checked = True
+            f.Label5.Text = "5"
+            ' The colour is set before the save, which here ends in the database's message boxes.
+            Mensajes(Sub() Lanzar(f.Label5, "Click", EventArgs.Empty))
+            Assert.Equal(Color.HotPink, f.pnl5.BackColor)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub TPApliTarifaPlana_UnaFlechaConUnCodigoNoEnteroNoRompeLaPantalla()
         Dim clientes As New DataTable
