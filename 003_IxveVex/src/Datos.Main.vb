@@ -550,12 +550,6 @@ Partial Module Datos
 
                 Dim pass As String = temp(3)
 
-                guid = "eb78da3a-7727-4a6f-b256-4d6380cf73a8"
-                tiempoEpocUnix = "638192437771026948"
-
-                USER = "<usuario>"
-                pass = "<password>"
-
                 Dim DataDis As New DatadisConsole.DataDisInterface(USER, pass, UrlDatadis)
 
                 Dim peticionEstado As New DatadisConsole.ClasesPeticion.GetEstado With {

@@ -7,9 +7,8 @@ Imports ICSharpCode.SharpZipLib.BZip2
 ''' <summary>Sub Main's jobs that run here without a database, started through the launcher as their callers start them.</summary>
 Public Class TareasTests
 
-    ''' <summary>Option 1000: logs in to the platform named by [Datadis] URL= and posts the command line's self-consumption fields.</summary>
-    <Fact>
-    Public Sub Opcion1000EnviaElAutoconsumoDeLaLineaAlaPlataforma()
+    ''' <summary>Starts 003 with linea while [Datadis] URL= points at a local platform, and returns the requests it received.</summary>
+    Private Function PeticionesALaPlataforma(linea As String) As List(Of String)
         Dim libre As New TcpListener(IPAddress.Loopback, 0)
         libre.Start()
         Dim url = "http://127.0.0.1:" & CType(libre.LocalEndpoint, IPEndPoint).Port
@@ -42,15 +41,29 @@ Public Class TareasTests
         Dim original = File.ReadAllText(ini)
         Try
             File.WriteAllText(ini, original.Replace("URL=", "URL=" & url))
-            Arrancar("1----usuario----1000----C----ES0021000000000001AA1FA000;;12;a;a0;5;True;False;1;b11;usu;clave")
+            Arrancar(linea)
         Finally
             File.WriteAllText(ini, original)
             servidor.Close()
         End Try
+        Return peticiones
+    End Function
 
+    ''' <summary>Option 1000: logs in to the platform named by [Datadis] URL= and posts the command line's self-consumption fields.</summary>
+    <Fact>
+    Public Sub Opcion1000EnviaElAutoconsumoDeLaLineaAlaPlataforma()
         Assert.Equal({"POST /autenticar  {""usuario"":""usu"",""contraseña"":""clave""}",
                       "POST /autoconsumo Bearer tok1 {""cau"":""ES0021000000000001AA1FA000"",""cau_Antiguo"":null,""tipoAutoConsumo"":""12"",""seccion"":""a"",""subseccion"":""a0""," &
-                      """potenciaInstaladaGeneracion"":5,""Colectivo"":true,""InstalacionProximaRed"":false,""NoDisponeUnicoContratoSuministro"":true,""Tecnologia"":""b11""}"}, peticiones)
+                      """potenciaInstaladaGeneracion"":5,""Colectivo"":true,""InstalacionProximaRed"":false,""NoDisponeUnicoContratoSuministro"":true,""Tecnologia"":""b11""}"},
+                     PeticionesALaPlataforma("1----usuario----1000----C----ES0021000000000001AA1FA000;;12;a;a0;5;True;False;1;b11;usu;clave"))
+    End Sub
+
+    ''' <summary>Option 1001: logs in with the command line's credentials and asks the state of the request it names.</summary>
+    <Fact>
+    Public Sub Opcion1001PideElEstadoDeLaPeticionDeLaLinea()
+        Assert.Equal({"POST /autenticar  {""usuario"":""usu"",""contraseña"":""clave""}",
+                      "GET /estado/1700000000000/g-1 Bearer tok1 "},
+                     PeticionesALaPlataforma("1----usuario----1001----C----g-1;1700000000000;usu;clave"))
     End Sub
 
     ''' <summary>Option 106: the file named on the command line is written beside it as .bz2, which decompresses to the same bytes.</summary>
